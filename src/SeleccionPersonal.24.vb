@@ -1,0 +1,5 @@
+Partial Public Class SeleccionPersonal
+    Inherits System.Windows.Forms.Form
+
+
+End Class
