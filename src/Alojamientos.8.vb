@@ -6,7 +6,7 @@ Partial Public Class Alojamientos
 
     Private Sub enviarEmail(mensaje As AlternateView, destinatario As String, asunto As String)
         ' Port 587 with EnableSsl set means the connection is upgraded with STARTTLS.
-        Dim SmtpServer As New SmtpClient("mail.empresa.example", 587)
+        Dim SmtpServer As New SmtpClient(My.Settings.ServidorSMTP, 587)
 
         Dim mail As New MailMessage()
         ' A malformed destinatario makes MailAddress throw FormatException before anything is

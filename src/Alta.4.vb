@@ -24,7 +24,8 @@ Partial Public Class Alta
                 AddHandler dtg.DataBindingComplete, AddressOf dgv_DataBindingComplete_solo_alternar_color_filas
                 AddHandler dtg.DataBindingComplete, AddressOf consultasB.formato_dtg_empleados_alta
                 AddHandler dtg.DataBindingComplete, AddressOf consultasB.dtg_empleados_ajustar_contenido
-                AddHandler dtg.DataBindingComplete, AddressOf consultasB.dtg_empleados_ocultar_columnas
+                AddHandler dtg.DataBindingComplete, AddressOf consultasB.dgv_DataBindingComplete_ocultar_id
+                AddHandler dtg.DataBindingComplete, AddressOf consultasB.dgv_DataBindingComplete_ocultar_codigo_empleado
         End Select
     End Sub
     Public Sub dgv_DataBindingComplete_solo_alternar_color_filas(sender As DataGridView, e As DataGridViewBindingCompleteEventArgs)

@@ -12,7 +12,7 @@ Partial Public Class ArchivosExcel
     ''' Hashtable: a two-entry table is a group row, and any other is a candidate row.
     ''' </summary>
     Public Sub excel_listados(ruta As String, nombre_archivo As String, excel_listado As ArrayList)
-        Dim consultas_captador As New SeleccionPersonal.ConsultasCaptador(id_asunto, _auth_id, id_cliente)
+        Dim consultas_captador As New ConsultasCaptador(id_asunto, _auth_id, id_cliente)
         Dim xlApp As Excel.Application = Nothing
         Dim xlBook As Excel.Workbook = Nothing
         Dim xlSheet As Excel.Worksheet = Nothing

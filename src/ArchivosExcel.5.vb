@@ -8,7 +8,7 @@ Partial Public Class ArchivosExcel
     Public Sub excel_bajas(ruta As String, nombre_archivo As String, excel_listado As DataSet, ccc As Hashtable)
         '-----------------Obtenemos Dataset para consulta----------------------
 
-        Dim consulta As SeleccionPersonal.ConsultasCaptador = New SeleccionPersonal.ConsultasCaptador(id_asunto, _auth_id, id_cliente)
+        Dim consulta As ConsultasCaptador = New SeleccionPersonal.ConsultasCaptador(id_asunto, _auth_id, id_cliente)
         '----------------------Dataset excel----------------------------
         Dim tabla As DataTable = excel_listado.Tables(0)
 

@@ -175,7 +175,7 @@ ORDER BY d.cod_empleado DESC, d.f_alta_baja ASC) as a GROUP BY a.nif")
                 AddHandler dtg.DataBindingComplete, AddressOf dgv_DataBindingComplete_solo_alternar_color_filas
                 ' This handler belongs to a ConsultasCaptador created for this call; the grid's
                 ' event keeps it alive.
-                AddHandler dtg.DataBindingComplete, AddressOf consultas.dgv_DataBindingComplete_pintar
+                AddHandler dtg.DataBindingComplete, AddressOf consultas.formato_dtg_empleados_alta
             Case 3
 
         End Select

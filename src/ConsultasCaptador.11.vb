@@ -182,7 +182,7 @@ Partial Public Class ConsultasCaptador
 #End Region
 
 #Region "creación de objeto"
-    Public Function nuevo_objeto(ByVal id_cuadro_herramienta As Integer, nombre As String, texto As String, tag As String)
+    Public Function nuevo_objeto(ByVal id_cuadro_herramienta As Integer, nombre As String, Optional texto As String = "", Optional tag As String = "")
         Dim F_NUEVO_OBJETO As New Object
         ' Ids 1 to 9 each build one kind of control. Any other id returns a bare Object, not a
         ' control.

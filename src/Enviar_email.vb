@@ -88,7 +88,7 @@ LEFT JOIN lineas_telefonicas AS lt ON lt.id_linea = hle.id_linea LEFT JOIN email
                 Next
             End If
             If (modo_de_envio = "Email") Then
-                Dim SmtpServer As New SmtpClient("mail.empresa.example", 587)
+                Dim SmtpServer As New SmtpClient(My.Settings.ServidorSMTP, 587)
                 Dim direccion As New MailAddress(email)
                 Dim mailCC() As String = copiados.Split(";")
                 Dim mensaje As New MailMessage
@@ -245,7 +245,7 @@ WHERE a.id_solicitud_altabaja = " & id_solicitud_altabaja & " AND a.f_eliminar I
                 Dim nombre_fichero As String = ""
 
                 Dim ruta_servidor As String = consultas.consulta_string("SELECT ruta FROM rutas WHERE id_ruta = " & ruta, "ruta")
-                Dim cliente_sftp As New SftpClient("203.0.113.10", 222, "SFTP_USER", "SFTP_PASSWORD")
+                Dim cliente_sftp As New SftpClient(My.Settings.ServidorSFTP, 222, "SFTP_USER", "SFTP_PASSWORD")
                 cliente_sftp.Connect()
                 Dim files As IEnumerable(Of Sftp.ISftpFile) = cliente_sftp.ListDirectory(ruta_servidor)
                 For Each fichero_remoto As Sftp.ISftpFile In files
@@ -959,7 +959,7 @@ WHERE e.cod_empleado in (2202,3802,3804,3889,3896,3940,3988,4321,4327,4334,4342,
         Dim resultado As Long = 0
         Try
             'direccion servidor correo
-            Dim SmtpServer As New SmtpClient("mail.empresa.example", 587)
+            Dim SmtpServer As New SmtpClient(My.Settings.ServidorSMTP, 587)
             Dim mensaje As New MailMessage
             Dim textDestinatario As String = ""
             Dim textoCopy As String = ""

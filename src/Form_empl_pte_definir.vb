@@ -448,36 +448,6 @@ Public Class Form_empl_pte_definir
         End If
     End Sub
 
-    Sub lista_autocomplete_KeyUp(sender As Object, e As KeyEventArgs)
-        Dim lbx As New ListBox
-        lbx = CType(sender, ListBox)
-
-        Dim tb As New TextBox
-
-        For Each Ctrl As Control In ObtenerControles(Of TextBox)(lbx.Parent)
-            If Ctrl.Tag = 1 Then
-
-                tb = Ctrl
-
-            End If
-        Next
-
-        If e.KeyCode = Keys.Enter Then
-
-            If lbx.SelectedItem = Nothing Then
-
-                lbx.SelectedIndex = 0
-
-            End If
-            tb.Text = lbx.SelectedItem.ToString
-            lbx.Hide()
-            elegirEmpleado(lbx, tb)
-
-
-        End If
-
-    End Sub
-
     Function codigo_empleado(txt As String) As Integer
         'saca código de empleado de los parentesis
         Dim cadena1 As String = "("
@@ -496,102 +466,6 @@ Public Class Form_empl_pte_definir
 
     End Function
 
-    Sub elegirEmpleado(lbx As ListBox, tb As TextBox)
-        If lbx.SelectedIndex < 0 Then
-        Else
-            Dim fromPos As Integer = lbx.SelectedItem.ToString.IndexOf(" ") + 1
-            Dim toPos As Integer = lbx.SelectedItem.ToString.Length - fromPos
-            Dim num As String = lbx.SelectedItem.ToString.Substring(fromPos, toPos)
-
-            Dim empleado As String = lbx.SelectedItem.ToString
-            RemoveHandler tb.TextChanged, AddressOf tb_TextChanged
-            tb.Text = empleado
-            tb.ReadOnly = True
-            tb.BackColor = Color.White
-            AddHandler tb.TextChanged, AddressOf tb_TextChanged
-            lbx.Items.Clear()
-            lbx.Hide()
-        End If
-
-    End Sub
-
-
-    Sub tb_TextChanged(sender As Object, e As EventArgs)
-
-        Dim tb As New TextBox
-        tb = CType(sender, TextBox)
-
-        Dim txt As String
-
-        Dim lbx As New ListBox
-        For Each Ctrl As Control In ObtenerControles(Of TextBox)(tb.Parent)
-            Ctrl.Tag = 0
-        Next
-        tb.Tag = 1
-
-        For Each Ctrl As Control In ObtenerControles(Of ListBox)(tb.Parent)
-            If Ctrl.Name.Contains("lbx") Then
-
-                lbx = Ctrl
-
-            End If
-        Next
-
-        If sender.Text.ToString.Count > 1 Then
-
-            txt = tb.Text.ToLower
-
-            Dim args() As String = txt.Split(New Char() {" "c})
-
-            lbx.Items.Clear()
-
-            Dim collection As String()
-            collection = todosEmpleados.ToArray()
-            For Each x As String In args
-                If x <> "" Then
-                    collection = (From s In collection Where RemoveDiacritics(s.ToLower).Contains(RemoveDiacritics(x)) Select s).Distinct.ToArray
-                End If
-            Next
-
-            If collection.Count = 1 Then
-                lbx.Items.AddRange(collection)
-                lbx.SetSelected(0, True)
-                elegirEmpleado(lbx, tb)
-
-                lbx.Hide()
-
-            ElseIf collection.Count = 0 Then
-
-                tb.Text = tb.Text.Remove(tb.Text.Length - 1)
-                tb.Select(tb.Text.Length, 0)
-            Else
-                lbx.Items.AddRange(collection)
-                lbx.Show()
-                lbx.BringToFront()
-            End If
-
-
-            lbx.Height = lbx.ItemHeight * (lbx.Items.Count + 1)
-
-        ElseIf sender.Text.ToString.Count = 0 Then
-        End If
-
-    End Sub
-
-
-    Shared Function RemoveDiacritics(s As String) As String
-        Dim normalizedString As String = s.Normalize(System.Text.NormalizationForm.FormD)
-        Dim stringBuilder As New System.Text.StringBuilder()
-
-        For i As Integer = 0 To normalizedString.Length - 1
-            Dim c As Char = normalizedString(i)
-            If Globalization.CharUnicodeInfo.GetUnicodeCategory(c) <> Globalization.UnicodeCategory.NonSpacingMark Then
-                stringBuilder.Append(c)
-            End If
-        Next
-
-        Return stringBuilder.ToString()
-    End Function
     Public Function ObtenerControles(Of T As Control)(contenedor As Control) As List(Of T)
         Dim resultado As New List(Of T)
         For Each ctrl As Control In contenedor.Controls

@@ -436,4 +436,20 @@ Public Class Formatos_dtg
         End Try
     End Sub
 
+    'Ajusta columnas y filas al contenido tras cada enlace de datos
+    Public Sub dgv_autosize(sender As DataGridView, e As DataGridViewBindingCompleteEventArgs)
+        sender.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
+        sender.AutoResizeRows(DataGridViewAutoSizeRowsMode.DisplayedCells)
+    End Sub
+
+    'Filas alternas de la rejilla de procesos (formato 8)
+    Public Sub dgv_proyecto_captacion_DataBindingComplete(sender As DataGridView, e As DataGridViewBindingCompleteEventArgs)
+        sender.CellBorderStyle = DataGridViewCellBorderStyle.Raised
+        sender.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+        For Each row As DataGridViewRow In sender.Rows
+            row.DefaultCellStyle.BackColor = If(row.Index Mod 2 = 0, Color.LightGray, Color.WhiteSmoke)
+        Next
+        dgv_autosize(sender, e)
+    End Sub
+
 End Class

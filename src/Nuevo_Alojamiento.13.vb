@@ -304,7 +304,7 @@ Partial Public Class Nuevo_Alojamiento
         dgv = dgv_relacion_reservas(dt_listado_reservas, "dtg_relacion_reservas")
 
         AddHandler dgv.DataBindingComplete, AddressOf formatos.dgv_autosize
-        AddHandler dgv.CellDoubleClick, AddressOf formatos.mostrar_est_jr_schp_manual
+        AddHandler dgv.CellDoubleClick, AddressOf formatos.recuperar_reserva
         tlp.Controls.Add(dgv, 0, 1)
         tlp.SetColumnSpan(dgv, 10)
         tlp.SetRowSpan(dgv, 9)

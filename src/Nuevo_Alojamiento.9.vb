@@ -120,10 +120,10 @@ Partial Public Class Nuevo_Alojamiento
         ' These handlers are lambdas with no stored reference, so RemoveHandler cannot detach
         ' them.
         AddHandler dgv_reservas.DataBindingComplete, Sub(sender1 As Object, e1 As DataGridViewBindingCompleteEventArgs)
-                                                         f.formato_dtg_reservas_alojamiento(sender1, e1)
+                                                         f.dgv_DataBindingComplete_listado_reservas(sender1, e1)
                                                      End Sub
         AddHandler dgv_reservas.CellDoubleClick, Sub(sender1 As Object, e1 As DataGridViewCellEventArgs)
-                                                     f.listados_color_filas2(sender1, e1)
+                                                     f.recuperar_reserva(sender1, e1)
                                                  End Sub
 
         Dim bt_cerrar_cursos As New Button

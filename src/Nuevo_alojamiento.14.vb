@@ -428,10 +428,10 @@ Partial Public Class Nuevo_Alojamiento
         dg_registros = dgv_relacion_reservas(dt_viajes, "dtg_relacion_viajes")
         ' Both grid handlers live on the Formatos_dtg instance built with the current permissions
         ' and user.
-        AddHandler dg_registros.DataBindingComplete, AddressOf fp.dtgs_general_DataBindingComplete
+        AddHandler dg_registros.DataBindingComplete, AddressOf fp.dgv_DataBindingComplete_listado_viajes
 
         '/////////// evento para abrir el objeto clickado
-        AddHandler dg_registros.CellDoubleClick, AddressOf fp.guardar_seleccion_fila_dtg_dt_viaje_
+        AddHandler dg_registros.CellDoubleClick, AddressOf fp.recuperar_viaje
 
 
         '/////////////////////////////////////////////////////////////////////////////////////////

@@ -24,7 +24,7 @@ Public Class Panel_Inicio
     Private Sub btn_autenticar_Click(sender As Object, e As EventArgs) Handles btn_autenticar.Click
         If email.Text <> Nothing And password.Text <> Nothing Then
             'recupermos las credenciales y validamos con LDAP
-            Dim r = auth.autenticarUsuarioLDAP("LDAP://", "mail.empresa.example", email.Text, password.Text)
+            Dim r = auth.autenticarUsuarioLDAP("LDAP://", My.Settings.ServidorLDAP, email.Text, password.Text)
             If r Then
                 'si login correcto cargamos permisos usuario
                 recuperar_permisos()

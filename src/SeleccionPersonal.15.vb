@@ -1,4 +1,4 @@
-Imports MySql.Data.MySqlClient
+Imports MySqlConnector
 Imports Renci.SshNet
 Imports System.Security.Cryptography
 Imports DataGridViewAutoFilter

@@ -204,7 +204,7 @@ Partial Public Class SeleccionPersonal
                 AddHandler dtg.CellDoubleClick, AddressOf configurar_proyecto
                 AddHandler dtg.DataBindingComplete, AddressOf dgv_DataBindingComplete_solo_alternar_color_filas
             Case 2
-                AddHandler dtg.CellDoubleClick, AddressOf dobleclick_procesos_activos_ficha_individual
+                AddHandler dtg.CellDoubleClick, AddressOf configurar_proyecto
                 AddHandler dtg.DataBindingComplete, AddressOf dgv_DataBindingComplete_procesos_individuales
             Case 3
                 AddHandler dtg.CellDoubleClick, AddressOf ficha_individual

@@ -65,11 +65,11 @@ Partial Public Class empleados_para_proceso
         AddHandler bt_turno_observ.MouseWheel, AddressOf crearNodoconlabel.Button1_MouseWheel
 
         '...selección de los botones principales del listado
-        AddHandler bt_estructura_observ.Click, AddressOf crearNodoconlabel.sl_cap
-        AddHandler bt_capitulo_turno_observ.Click, AddressOf crearNodoconlabel.sl_cap_turno
-        AddHandler bt_subcapitulo_observ.Click, AddressOf crearNodoconlabel.sl_subcap
-        AddHandler bt_categoria_observ.Click, AddressOf crearNodoconlabel.sl_cat
-        AddHandler bt_turno_observ.Click, AddressOf crearNodoconlabel.sl_trno
+        AddHandler bt_estructura_observ.MouseClick, AddressOf crearNodoconlabel.seleccionar_boton
+        AddHandler bt_capitulo_turno_observ.MouseClick, AddressOf crearNodoconlabel.seleccionar_boton
+        AddHandler bt_subcapitulo_observ.MouseClick, AddressOf crearNodoconlabel.seleccionar_boton
+        AddHandler bt_categoria_observ.MouseClick, AddressOf crearNodoconlabel.seleccionar_boton
+        AddHandler bt_turno_observ.MouseClick, AddressOf crearNodoconlabel.seleccionar_boton
 
         '...control de botones de la consulta a la b.d.
         AddHandler bt_confirmado.Click, AddressOf botones_listado
