@@ -377,7 +377,7 @@ Partial Public Class ArchivosExcel
             If xlApp IsNot Nothing Then
                 xlApp.DisplayAlerts = True
                 xlApp.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
+                If System.Runtime.InteropServices.Marshal.IsComObject(xlApp) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
                 xlApp = Nothing
             End If
         End Try

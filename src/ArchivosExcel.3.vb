@@ -1461,7 +1461,7 @@ Partial Public Class ArchivosExcel
                 ' in ruta.
                 app.DisplayAlerts = True
                 app.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(app)
+                If System.Runtime.InteropServices.Marshal.IsComObject(app) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(app)
                 app = Nothing
             End If
         End Try

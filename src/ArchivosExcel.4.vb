@@ -239,7 +239,7 @@ Partial Public Class ArchivosExcel
                 ' Alerts are restored before Quit, after the workbook has been closed.
                 appXLS1.DisplayAlerts = True
                 appXLS1.Quit()
-                Marshal.ReleaseComObject(appXLS1)
+                If Marshal.IsComObject(appXLS1) Then Marshal.ReleaseComObject(appXLS1)
                 appXLS1 = Nothing
             End If
         End Try

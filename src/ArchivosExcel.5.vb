@@ -8,7 +8,7 @@ Partial Public Class ArchivosExcel
     Public Sub excel_bajas(ruta As String, nombre_archivo As String, excel_listado As DataSet, ccc As Hashtable)
         '-----------------Obtenemos Dataset para consulta----------------------
 
-        Dim consulta As ConsultasCaptador = New SeleccionPersonal.ConsultasCaptador(id_asunto, _auth_id, id_cliente)
+        Dim consulta As ConsultasCaptador = New ConsultasCaptador(id_asunto, _auth_id, id_cliente)
         '----------------------Dataset excel----------------------------
         Dim tabla As DataTable = excel_listado.Tables(0)
 
@@ -173,7 +173,7 @@ Partial Public Class ArchivosExcel
             If (aplicacion_excel IsNot Nothing) Then
                 aplicacion_excel.DisplayAlerts = True
                 aplicacion_excel.Quit()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(aplicacion_excel)
+                If System.Runtime.InteropServices.Marshal.IsComObject(aplicacion_excel) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(aplicacion_excel)
                 aplicacion_excel = Nothing
             End If
 

@@ -117,7 +117,7 @@ Partial Public Class ArchivosExcel
                 app.DisplayAlerts = True
                 app.Quit()
 
-                Marshal.ReleaseComObject(app)
+                If Marshal.IsComObject(app) Then Marshal.ReleaseComObject(app)
 
                 app = Nothing
             End If

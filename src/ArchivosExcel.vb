@@ -145,7 +145,7 @@ Partial Public Class ArchivosExcel
                 'Salimos
                 aplicacionExcel.Quit()
                 ' The COM object is released so the Excel process can exit.
-                Call Runtime.InteropServices.Marshal.ReleaseComObject(aplicacionExcel)
+                If Runtime.InteropServices.Marshal.IsComObject(aplicacionExcel) Then Runtime.InteropServices.Marshal.ReleaseComObject(aplicacionExcel)
                 aplicacionExcel = Nothing
             End If
         End Try
@@ -257,7 +257,7 @@ Partial Public Class ArchivosExcel
                 aplicacionExcel.DisplayAlerts = True
                 'Salimos
                 aplicacionExcel.Quit()
-                Call Runtime.InteropServices.Marshal.ReleaseComObject(aplicacionExcel)
+                If Runtime.InteropServices.Marshal.IsComObject(aplicacionExcel) Then Runtime.InteropServices.Marshal.ReleaseComObject(aplicacionExcel)
                 aplicacionExcel = Nothing
             End If
         End Try
