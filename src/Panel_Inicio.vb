@@ -43,6 +43,7 @@ Public Class Panel_Inicio
                 If permisos_cptcn.Contains(comp) = False Then
                     MsgBox("No tiene acceso a SELECCION DE PERSONAL")
                     Application.ExitThread()
+                    Exit Sub
                 End If
 
                 If cnx.isOpen = False Then cnx.abrirConexion()

@@ -1,0 +1,81 @@
+Imports MySqlConnector
+
+''' <summary>Ayudas de las pruebas: consultas directas a la base de datos y cierre de los mensajes modales.</summary>
+Public Module Ayudas
+
+    Public Const DEMO As Integer = 1
+
+    Public Function Consulta(sql As String, Optional puerto As Integer = 23306) As DataTable
+        Using cn As New MySqlConnection("server=127.0.0.1;port=" & puerto & ";database=intranet;user id=app.usuario;password=<DB_PASSWORD>;SslMode=none;Allow User Variables=True")
+            cn.Open()
+            Dim dt As New DataTable
+            Using da As New MySqlDataAdapter(sql, cn)
+                da.Fill(dt)
+            End Using
+            Return dt
+        End Using
+    End Function
+
+    Public Function Escalar(sql As String, Optional puerto As Integer = 23306) As Object
+        Dim dt = Consulta(sql, puerto)
+        Return If(dt.Rows.Count = 0, Nothing, dt.Rows(0)(0))
+    End Function
+
+    ''' <summary>
+    ''' Ejecuta la acción contestando cada ventana modal que abra (MsgBox, MessageBox, InputBox)
+    ''' con Aceptar o, si se da, con la respuesta indicada; devuelve los textos que mostraron.
+    ''' </summary>
+    Public Function Contestando(accion As Action, Optional respuestas As Queue(Of String) = Nothing) As List(Of String)
+        Dim textos As New List(Of String)
+        Dim reloj As New Timer With {.Interval = 150}
+        AddHandler reloj.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                       If f.Modal Then
+                                           textos.Add(TextoDe(f))
+                                           Dim caja = f.Controls.OfType(Of TextBox).FirstOrDefault
+                                           If caja IsNot Nothing AndAlso respuestas IsNot Nothing AndAlso respuestas.Count > 0 Then caja.Text = respuestas.Dequeue()
+                                           f.DialogResult = If(f.AcceptButton IsNot Nothing, f.AcceptButton.DialogResult, DialogResult.OK)
+                                           If f.DialogResult = DialogResult.None Then f.DialogResult = DialogResult.OK
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        Try
+            accion()
+            Application.DoEvents()
+        Finally
+            reloj.Stop()
+        End Try
+        Return textos
+    End Function
+
+    Private Function TextoDe(f As Form) As String
+        Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim texto As String = If(campo IsNot Nothing, CStr(campo.GetValue(f)), "")
+        For Each c As Control In f.Controls
+            If TypeOf c Is Label Then texto &= " " & c.Text
+        Next
+        Return f.Text & ": " & texto
+    End Function
+
+    Public Function Ventana(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T).LastOrDefault
+    End Function
+
+    Public Sub CerrarVentanas()
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+            f.Dispose()
+        Next
+    End Sub
+End Module
+
+Public Module Controles
+    Public Function ControlesDe(Of T As Control)(contenedor As Control) As List(Of T)
+        Dim lista As New List(Of T)
+        For Each c As Control In contenedor.Controls
+            If TypeOf c Is T Then lista.Add(c)
+            lista.AddRange(ControlesDe(Of T)(c))
+        Next
+        Return lista
+    End Function
+End Module
