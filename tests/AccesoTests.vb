@@ -12,8 +12,10 @@ Public Class AccesoTests
     <Fact>
     Public Sub Acceso_correcto_abre_la_principal_con_sesion_y_recuerda_el_usuario()
         CerrarVentanas()
+        Dim abierta = CLng(Escalar("INSERT INTO gstpr_acceso (usuario, fecha_acceso) VALUES (1, NOW()); SELECT LAST_INSERT_ID()"))
         Dim textos = Entrar("demo@empresa.example", "demo1234")
         Dim principal = Ventana(Of SeleccionPersonal)()
+        Assert.False(IsDBNull(Escalar("SELECT fecha_salida FROM gstpr_acceso WHERE id_acceso = " & abierta)))
         Assert.Empty(textos)
         Assert.NotNull(principal)
         Assert.Contains("Acceso", principal._permisos_cptcn.Cast(Of String))
@@ -25,6 +27,22 @@ Public Class AccesoTests
 
         Dim id_acceso = principal.id_acceso
         Contestando(Sub() principal.Close())
+        Assert.False(IsDBNull(Escalar("SELECT fecha_salida FROM gstpr_acceso WHERE id_acceso = " & id_acceso)))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub La_inactividad_cierra_la_principal_y_la_sesion()
+        CerrarVentanas()
+        Entrar("demo@empresa.example", "demo1234")
+        Dim principal = Ventana(Of SeleccionPersonal)()
+        Dim id_acceso = principal.id_acceso
+        Dim tic = GetType(Timer).GetMethod("OnTick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        principal.inactividad = 3598
+        tic.Invoke(principal.tmr_cerrarprograma, {EventArgs.Empty})
+        Assert.False(principal.IsDisposed)
+        Contestando(Sub() tic.Invoke(principal.tmr_cerrarprograma, {EventArgs.Empty}))
+        Assert.True(principal.IsDisposed)
         Assert.False(IsDBNull(Escalar("SELECT fecha_salida FROM gstpr_acceso WHERE id_acceso = " & id_acceso)))
         CerrarVentanas()
     End Sub
@@ -99,6 +117,12 @@ Public Class AccesoTests
         Next
         Dim procesos = ControlesDe(Of DataGridView)(principal).First(Function(g) g.Columns.Contains("cod_proceso_seleccion"))
         Assert.True(procesos.Rows.Count > 0)
+
+        ' El filtro de la cabecera (DataGridViewAutoFilter) deja solo las filas del valor elegido
+        Dim columna = procesos.Columns("delegacion")
+        CType(columna.HeaderCell, DataGridViewAutoFilter.DataGridViewAutoFilterColumnHeaderCell).ApplyFilter("BARCELONA")
+        Assert.True(procesos.Rows.Count > 0)
+        Assert.All(procesos.Rows.Cast(Of DataGridViewRow), Sub(f) Assert.Equal("BARCELONA", f.Cells("delegacion").Value))
         CerrarVentanas()
     End Sub
 
