@@ -339,6 +339,76 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & Integer.Parse(cod_vb), 
 
     End Sub
 
+    Private Sub bt_anular_baja_Click(sender As Object, e As EventArgs) Handles bt_anular_baja.Click
+        ' Como en Altas: se anula un empleado cada vez.
+        If Me.dtg_empleados.SelectedRows.Count = 1 Then
+        Else
+            logUI.Aviso("Solo puede anular empleados de uno en uno. Proceso cancelado")
+            Exit Sub
+        End If
+
+        Dim gestor_principal_string As String = "Gestor Central"
+        Dim that_can_anular As String = "Administrativo"
+
+        Dim c As New ConsultasCaptador(id_asunto_, _auth_id, id_cliente_)
+        Dim email As New Enviar_email(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
+
+        Dim id_solicitud_altabaja = Integer.Parse(tb_codigo.Tag)
+        Dim estado As String = c.consulta_string("SELECT id_tipodeestado FROM cptcn_altasbajas_solicitud_estados WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id_solicitud_altabaja, "id_tipodeestado")
+
+        Dim id_dato_solicitud_altabaja As Integer
+
+        For Each r As DataGridViewRow In Me.dtg_empleados.SelectedRows
+            id_dato_solicitud_altabaja = Me.dtg_empleados.Rows(r.Index).Cells("id_dato_solicitud_altabaja").Value
+
+            ' Users holding "Gestor Central" take the Gestor branch, which performs no
+            ' cancellation here (as in Altas).
+            If _permisos_cptcn.Contains(gestor_principal_string) Then
+                that_can_anular = "Gestor"
+            End If
+
+            If that_can_anular = "Administrativo" Then
+                If Not Me.dtg_empleados.Rows(r.Index).Cells("Anulado").Value = "Anulado" Then
+                    Dim uploads_string As String = ""
+                    Dim Observaciones As String = Me.dtg_empleados.Rows(r.Index).Cells("Observaciones").Value & ""
+                    ' The audit note is appended to the existing observations.
+                    Dim mensaje_anulado = Observaciones & " ANULACION por Empleado con cod_empleado: " & _auth_id & " en fecha y hora " & Now()
+                    Dim actualizado As Integer = c.ejecutar_update("UPDATE cptcn_altasbajas_solicitud_datos SET e_anular = " & _auth_id & ", f_eliminar = Now(), observaciones = '" & mensaje_anulado.Replace("\", "\\").Replace("'", "''") & "' 
+WHERE id_dato_solicitud_altabaja = " & id_dato_solicitud_altabaja)
+
+                    'comunicamos la anulacion por email
+                    Dim resultado_envio = email.enviar(4, 1, id_solicitud_altabaja, -1, uploads_string, 1, list_cc)
+
+                    ' A zero result means the send failed, so the update is reverted and the
+                    ' request state is left untouched.
+                    If resultado_envio = 0 Then
+                        logUI.ErrorLog("No se ha podido enviar la comunicación por email, puede haber un problema de servidor de correo, pongase en contacto con el departamento de desarrollo. Proceso cancelado")
+                        actualizado = c.ejecutar_update("UPDATE cptcn_altasbajas_solicitud_datos SET e_anular = NULL, f_eliminar = NULL, observaciones = '" & Observaciones.Replace("\", "\\").Replace("'", "''") & "' 
+WHERE id_dato_solicitud_altabaja = " & id_dato_solicitud_altabaja)
+                        Exit Sub
+                    End If
+
+                    'Cambio el estado a Cancelado
+                    estado = "7"
+                    Dim resultado = cambiar_estado_solicitud(estado)
+
+                    tb_estado.Tag = estado
+                    tb_estado.Text = c.texto_estado(estado)
+
+                    Dim bind = New BindingSource
+                    bind.DataSource = actualizar_solicitud_baja(CInt(_auth_id))
+                    Me.dtg_solicitudes.DataSource = bind
+                    logUI.Ok("Enhorabuena, su solicitud de anulación se ha generado con éxito.")
+
+                Else
+                    logUI.Aviso("El estado actual de la solicitud no permite su anulacion por el administrativo de delegación. Proceso cancelado")
+                    Exit Sub
+                End If
+            ElseIf that_can_anular = "Gestor" Then
+            End If
+        Next
+    End Sub
+
     ''' <summary>
     ''' Looks up the current state row of the request and passes its id to
     ''' update_insert_select_tabla with the new state type. The id it returns is parsed and

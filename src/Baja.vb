@@ -44,10 +44,7 @@ Partial Public Class Baja
     Public cliente_ As String
     Public id_cliente_ As Integer
 
-    ''' <summary>
-    ''' There is no initializer here, so this is Nothing until some code assigns a list.
-    ''' </summary>
-    Private list_cc As List(Of String) '-> lista concopias
+    Private list_cc As List(Of String) = New List(Of String) '-> lista concopias
 
     Public todosEmpleados As List(Of String) 'lista para guardar todos los empleados
     Public todos_datos As List(Of String)

@@ -1,0 +1,209 @@
+Imports ClosedXML.Excel
+
+''' <summary>
+''' Bajas (issue 11): solicitudes de baja de la creación a la tramitación, a través de los
+''' handlers del propio formulario Baja. Trabajadores y usuario de db/seed_bajas.sql:
+''' 97000 administrativo (sin "Gestor Central"), 97001 y 97002 en MADRID CENTRO, 97003 en BARCELONA PUERTO.
+''' </summary>
+Public Class BajasTests
+
+    Private Const ADMIN As Integer = 97000
+    Private Const CENTRO As String = "(1) MADRID CENTRO"
+
+    Private Function Abrir(auth As Integer) As Baja
+        Dim b As New Baja With {._auth_id = auth}
+        Contestando(Sub() b.Show())
+        Application.DoEvents()
+        Return b
+    End Function
+
+    Private Function NuevaSolicitud(b As Baja) As Integer
+        b.tb_centro_cotizacion.Text = CENTRO
+        Contestando(Sub() b.bt_nueva_solicitud.PerformClick())
+        Return CInt(b.tb_codigo.Tag)
+    End Function
+
+    ''' <summary>Como Contestando, pero responde "Sí" a las preguntas Sí/No.</summary>
+    Private Function ContestandoSi(accion As Action) As List(Of String)
+        Dim textos As New List(Of String)
+        Dim reloj As New Timer With {.Interval = 150}
+        AddHandler reloj.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                       If f.Modal Then
+                                           textos.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                                           f.DialogResult = DialogResult.Yes
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        Try
+            accion()
+            Application.DoEvents()
+        Finally
+            reloj.Stop()
+        End Try
+        Return textos
+    End Function
+
+    Private Function Log(b As Baja) As String
+        Return String.Join(" | ", b.flp_log.Controls.Cast(Of Control).Select(Function(c) c.Text))
+    End Function
+
+    ''' <summary>Busca al trabajador, rellena la fecha de baja y pulsa Añadir.</summary>
+    Private Sub AñadirLinea(b As Baja, cod As Integer, Optional observaciones As String = "")
+        b.tb_buscar_empleado.Text = Consulta("SELECT CONCAT('(', LPAD(cod_empleado, 6, '0'), ') ', UPPER(CONCAT(apellidos, ', ', nombre))) FROM empleados WHERE cod_empleado = " & cod).Rows(0)(0)
+        b.bt_seleccionar_empleado.PerformClick()
+        b.dtp_f_baja.Value = Today.AddDays(10)
+        b.tb_observaciones.Text = observaciones
+        Contestando(Sub() b.bt_añadir_empleado.PerformClick())
+    End Sub
+
+    Private Function Filas(id_solicitud As Integer) As DataTable
+        Return Consulta("SELECT * FROM cptcn_altasbajas_solicitud_datos WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id_solicitud & " ORDER BY cod_empleado")
+    End Function
+
+    Private Function Estado(id_solicitud As Integer) As Integer
+        Return CInt(Escalar("SELECT id_tipodeestado FROM cptcn_altasbajas_solicitud_estados WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id_solicitud))
+    End Function
+
+    ''' <summary>Doble clic en una celda de la fila: llega a los handlers unidos a la rejilla.</summary>
+    Private Sub DobleClic(dgv As DataGridView, fila As Integer)
+        Dim metodo = GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Contestando(Sub() metodo.Invoke(dgv, {New DataGridViewCellEventArgs(0, fila)}))
+    End Sub
+
+    Private Sub Reabrir(b As Baja, id_solicitud As Integer)
+        Dim fila = b.dtg_solicitudes.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("id").Value) = id_solicitud)
+        DobleClic(b.dtg_solicitudes, fila.Index)
+    End Sub
+
+    <Fact>
+    Public Sub Nueva_solicitud_desde_el_menu_se_lista_se_reabre_y_vacia_se_elimina()
+        CerrarVentanas()
+        Dim principal As New SeleccionPersonal With {._auth_id = DEMO}
+        Contestando(Sub() principal.Show())
+        Contestando(Sub() principal.abrir_bajas(Nothing, EventArgs.Empty))
+        Dim b = ControlesDe(Of Baja)(principal).Single()
+        Assert.Equal("Bajas", CType(b.Parent, TabPage).Text)
+
+        Dim id = NuevaSolicitud(b)
+        Assert.True(id > 0)
+        Dim s = Consulta("SELECT tipo, id_centro_cotizacion, e_crear FROM cptcn_altasbajas_solicitud WHERE id_solicitud_altabaja = " & id).Rows(0)
+        Assert.Equal("B", s("tipo"))
+        Assert.Equal(1, CInt(s("id_centro_cotizacion")))
+        Assert.Equal(1, Estado(id))
+        Assert.Equal(0, CInt(Escalar("SELECT revision FROM cptcn_altasbajas_solicitud_revisiones WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id)))
+        Assert.True(b.bt_solicitar_baja.Enabled)
+
+        ' Listada y reabierta (doble clic): código, estado y centro de la solicitud
+        Reabrir(b, id)
+        Assert.Equal(id, CInt(b.tb_codigo.Tag))
+        Assert.StartsWith(Format(id, "00000") & "-" & Year(Now) & " Rev 0", b.tb_codigo.Text)
+        Assert.Equal(CENTRO, b.tb_centro_cotizacion.Text)
+        Assert.Equal("1", b.tb_id_centro_cotizacion.Text)
+        Assert.Equal(1, CInt(b.tb_estado.Tag))
+
+        ' Vacía: se elimina (borrado lógico) y deja de listarse
+        Dim fila = b.dtg_solicitudes.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("id").Value) = id)
+        b.dtg_solicitudes.ClearSelection()
+        fila.Selected = True
+        b.bt_eliminar_solicitud.PerformClick()
+        Assert.False(IsDBNull(Escalar("SELECT f_eliminar FROM cptcn_altasbajas_solicitud WHERE id_solicitud_altabaja = " & id)))
+        Assert.DoesNotContain(b.dtg_solicitudes.Rows.Cast(Of DataGridViewRow), Function(r) CInt(r.Cells("id").Value) = id)
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Lineas_se_añaden_del_centro_se_actualizan_con_historia_y_se_eliminan()
+        CerrarVentanas()
+        Dim b = Abrir(ADMIN)
+        Dim id = NuevaSolicitud(b)
+
+        AñadirLinea(b, 97001, "primera")
+        AñadirLinea(b, 97002)
+        Dim dt = Filas(id)
+        Assert.Equal({97001, 97002}, dt.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("cod_empleado"))).ToArray)
+        Assert.Equal(Today.AddDays(10), CDate(dt.Rows(0)("f_alta_baja")))
+        Assert.Equal(93, CInt(dt.Rows(0)("id_causa_baja_contrato")))
+        Assert.Equal("401", dt.Rows(0)("tipo_contrato"))
+        Assert.Equal(2, b.dtg_empleados.Rows.Count)
+
+        ' El mismo trabajador dos veces no entra
+        AñadirLinea(b, 97001)
+        Assert.Contains("ya se encuentra en el listado", Log(b))
+        Assert.Equal(2, Filas(id).Rows.Count)
+
+        ' Un trabajador con el último contrato en otro centro no entra
+        AñadirLinea(b, 97003)
+        Assert.Contains("no pertenece a la cuenta de cotizacion", Log(b))
+        Assert.Equal(2, Filas(id).Rows.Count)
+
+        ' Actualizar: doble clic en la línea, cambio, y queda la copia histórica borrada
+        Dim fila = b.dtg_empleados.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("cod_empleado").Value) = "097001")
+        Dim id_dato = CInt(fila.Cells("id_dato_solicitud_altabaja").Value)
+        DobleClic(b.dtg_empleados, fila.Index)
+        Assert.Equal("097001", b.tb_codigo_empleado.Text)
+        Assert.Equal("primera", b.tb_observaciones.Text)
+        b.tb_observaciones.Text = "cambiada"
+        b.cb_causas_baja.SelectedValue = 51
+        fila = b.dtg_empleados.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("cod_empleado").Value) = "097001")
+        b.dtg_empleados.ClearSelection()
+        fila.Selected = True
+        Contestando(Sub() b.bt_actualizar_empleado.PerformClick())
+        Dim actual = Consulta("SELECT observaciones, id_causa_baja_contrato, f_eliminar FROM cptcn_altasbajas_solicitud_datos WHERE id_dato_solicitud_altabaja = " & id_dato).Rows(0)
+        Assert.Equal("cambiada", actual("observaciones"))
+        Assert.Equal(51, CInt(actual("id_causa_baja_contrato")))
+        Assert.True(IsDBNull(actual("f_eliminar")))
+        Dim historia = Consulta("SELECT observaciones FROM cptcn_altasbajas_solicitud_datos WHERE f_eliminar IS NOT NULL AND cod_empleado = 97001 AND id_solicitud_altabaja = " & id)
+        Assert.Equal("primera", historia.Rows.Cast(Of DataRow).Single()("observaciones"))
+
+        ' Eliminar la línea seleccionada
+        fila = b.dtg_empleados.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("cod_empleado").Value) = "097002")
+        b.dtg_empleados.ClearSelection()
+        fila.Selected = True
+        ContestandoSi(Sub() b.bt_eliminar_empleado.PerformClick())
+        Assert.Equal({97001}, Filas(id).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("cod_empleado"))).ToArray)
+        Assert.Equal(1, b.dtg_empleados.Rows.Count)
+
+        ' Con líneas, la solicitud no se elimina
+        fila = b.dtg_solicitudes.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("id").Value) = id)
+        b.dtg_solicitudes.ClearSelection()
+        fila.Selected = True
+        b.bt_eliminar_solicitud.PerformClick()
+        Assert.True(IsDBNull(Escalar("SELECT f_eliminar FROM cptcn_altasbajas_solicitud WHERE id_solicitud_altabaja = " & id)))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Con_copia_hasta_cuatro_se_guardan_se_recargan_al_reabrir_y_se_quitan_con_doble_clic()
+        CerrarVentanas()
+        Dim b = Abrir(ADMIN)
+        Dim id = NuevaSolicitud(b)
+        For Each correo In {"uno@empresa.example", "dos@empresa.example", "tres@empresa.example", "cuatro@empresa.example", "cinco@empresa.example", "uno@empresa.example"}
+            b.tb_concopia.Text = correo
+            Contestando(Sub() b.bt_anadir_concopia.PerformClick())
+        Next
+        b.tb_concopia.Text = "sin-arroba.example"
+        Contestando(Sub() b.bt_anadir_concopia.PerformClick())
+        Assert.Contains("no tiene el formato correcto", Log(b))
+        Dim guardados = Function() Consulta("SELECT cod_email_concopia FROM cptcn_altasbajas_email_concopia WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id & " ORDER BY id_email_concopia").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray
+        Assert.Equal({"uno@empresa.example", "dos@empresa.example", "tres@empresa.example", "cuatro@empresa.example"}, guardados())
+        Dim etiquetas = Function() b.tlp_concopia.Controls.OfType(Of Label).Where(Function(l) l.Name <> "lb_concopia").Select(Function(l) l.Text).ToList
+        Assert.Equal(4, etiquetas().Count)
+
+        ' Otra ventana: al reabrir la solicitud se cargan sus copias
+        Dim otra = Abrir(ADMIN)
+        Reabrir(otra, id)
+        Assert.Equal(4, etiquetas.Invoke().Count)
+        Dim etiquetas_otra = otra.tlp_concopia.Controls.OfType(Of Label).Where(Function(l) l.Name <> "lb_concopia").ToList
+        Assert.Equal(4, etiquetas_otra.Count)
+
+        ' Doble clic en una etiqueta: se quita
+        Dim dos = etiquetas_otra.First(Function(l) l.Text = "dos@empresa.example")
+        Contestando(Sub() GetType(Label).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dos, {EventArgs.Empty}))
+        Assert.Equal({"uno@empresa.example", "tres@empresa.example", "cuatro@empresa.example"}, guardados())
+        Assert.DoesNotContain("dos@empresa.example", otra.tlp_concopia.Controls.OfType(Of Label).Select(Function(l) l.Text))
+        CerrarVentanas()
+    End Sub
+
+End Class
