@@ -30,7 +30,8 @@ Public Class BajasTests
         AddHandler reloj.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
                                        If f.Modal Then
-                                           textos.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                                           Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                           textos.Add(f.Text & ": " & If(campo IsNot Nothing, CStr(campo.GetValue(f)), ""))
                                            f.DialogResult = DialogResult.Yes
                                        End If
                                    Next
@@ -204,6 +205,116 @@ Public Class BajasTests
         Assert.Equal({"uno@empresa.example", "tres@empresa.example", "cuatro@empresa.example"}, guardados())
         Assert.DoesNotContain("dos@empresa.example", otra.tlp_concopia.Controls.OfType(Of Label).Select(Function(l) l.Text))
         CerrarVentanas()
+    End Sub
+
+    ''' <summary>Solicitud del administrativo con 97001 y 97002, lista para enviar.</summary>
+    Private Function SolicitudConDos(b As Baja) As Integer
+        Dim id = NuevaSolicitud(b)
+        AñadirLinea(b, 97001, "fin de obra")
+        AñadirLinea(b, 97002)
+        Return id
+    End Function
+
+    Private Function Libro(id_solicitud As Integer) As String
+        Return "C:\Solvirel_SeleccionPersonal\Bajas\B_ MADRID CENTRO_ " & Today.AddDays(10).ToString("dd-MM-yyyy") & "_" & id_solicitud & ".xlsx"
+    End Function
+
+    <Fact>
+    Public Sub Enviar_escribe_el_libro_BAJAS_lo_manda_y_pasa_a_revision_central()
+        CerrarVentanas()
+        Assert.Null(Escalar("SELECT id_tramitar FROM cptcn_altasbajas_tramitar_gestor_central WHERE f_fin IS NULL"))
+        Dim b = Abrir(ADMIN)
+        Dim id = SolicitudConDos(b)
+        Dim textos = Contestando(Sub() b.bt_solicitar_baja.PerformClick())
+        Assert.Contains(textos, Function(t) t.Contains("Excel generado correctamente"))
+        Assert.DoesNotContain(textos, Function(t) t.Contains("Excepcion"))
+        Assert.Equal(3, Estado(id))
+        Assert.Equal(3, CInt(b.tb_estado.Tag))
+        Assert.False(b.bt_solicitar_baja.Enabled)
+
+        Using wb As New XLWorkbook(Libro(id))
+            Dim hoja = wb.Worksheet("Bajas")
+            Assert.Equal(CENTRO, hoja.Cell(3, 12).GetString())
+            Assert.Equal("28/1234567/01", hoja.Cell(4, 12).GetString())
+            Assert.Equal("1", hoja.Cell(4, 13).GetString())
+            ' Orden del código de empleado descendente: 97002 y luego 97001
+            Assert.Equal("97002", hoja.Cell(7, 5).GetString())
+            Assert.Equal("BAJA SEGUNDO, LUCIA", hoja.Cell(7, 6).GetString())
+            Assert.Equal("97001", hoja.Cell(8, 5).GetString())
+            Assert.Equal("97000001B", hoja.Cell(8, 3).GetString())
+            Assert.Equal("289700000001", hoja.Cell(8, 2).GetString())
+            Assert.Equal(Today.AddDays(10), hoja.Cell(8, 8).GetDateTime())
+            Assert.Equal(New Date(1979, 5, 3), hoja.Cell(8, 4).GetDateTime())
+            Assert.Equal("93", hoja.Cell(8, 7).GetString())
+            Assert.Equal("401", hoja.Cell(8, 11).GetString())
+            Assert.Equal("fin de obra", hoja.Cell(8, 12).GetString())
+            Assert.Equal(2, hoja.Cell(8, 1).GetDouble())
+            Assert.True(hoja.IsProtected)
+        End Using
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Gestor_central_la_manda_a_la_gestoria_la_tramita_y_el_administrativo_anula_una_linea()
+        CerrarVentanas()
+        Dim b = Abrir(ADMIN)
+        Dim id = SolicitudConDos(b)
+        Contestando(Sub() b.bt_solicitar_baja.PerformClick())
+        Assert.Equal(3, Estado(id))
+
+        Dim g = Abrir(DEMO)
+        Reabrir(g, id)
+        Assert.True(g.gb_gestor_central.Visible)
+        Assert.True(g.bt_enviar_gestoria.Enabled)
+        Dim textos = Contestando(Sub() g.bt_enviar_gestoria.PerformClick())
+        Assert.DoesNotContain(textos, Function(t) t.Contains("Excepcion"))
+        Assert.Equal(5, Estado(id))
+        Assert.True(g.bt_solicitud_tramitada.Enabled)
+        Contestando(Sub() g.bt_solicitud_tramitada.PerformClick())
+        Assert.Equal(6, Estado(id))
+        Assert.Equal(6, CInt(g.tb_estado.Tag))
+
+        ' Tramitada: el administrativo anula una línea
+        Dim a = Abrir(ADMIN)
+        Reabrir(a, id)
+        Assert.True(a.bt_anular_baja.Enabled)
+        Dim fila = a.dtg_empleados.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("cod_empleado").Value) = "097002")
+        a.dtg_empleados.ClearSelection()
+        fila.Selected = True
+        textos = Contestando(Sub() a.bt_anular_baja.PerformClick())
+        Assert.DoesNotContain(textos, Function(t) t.Contains("Excepcion"))
+        Dim anulada = Consulta("SELECT e_anular, f_eliminar, observaciones FROM cptcn_altasbajas_solicitud_datos WHERE id_solicitud_altabaja = " & id & " AND cod_empleado = 97002").Rows(0)
+        Assert.Equal(ADMIN, CInt(anulada("e_anular")))
+        Assert.False(IsDBNull(anulada("f_eliminar")))
+        Assert.Contains("ANULACION por Empleado con cod_empleado: " & ADMIN, CStr(anulada("observaciones")))
+        Assert.Equal(7, Estado(id))
+        Assert.Equal({97001}, Filas(id).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("cod_empleado"))).ToArray)
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Sin_revision_central_se_manda_tambien_a_la_gestoria_y_el_gestor_la_reactiva_al_abrir()
+        CerrarVentanas()
+        Dim id_tramitar As Integer = 0
+        Try
+            Consulta("INSERT INTO cptcn_altasbajas_tramitar_gestor_central (e_inicio, f_inicio) VALUES (" & ADMIN & ", Now()); SELECT 1")
+            id_tramitar = CInt(Escalar("SELECT MAX(id_tramitar) FROM cptcn_altasbajas_tramitar_gestor_central WHERE e_inicio = " & ADMIN & " AND f_fin IS NULL"))
+            Dim b = Abrir(ADMIN)
+            Dim id = SolicitudConDos(b)
+            Dim textos = Contestando(Sub() b.bt_solicitar_baja.PerformClick())
+            Assert.DoesNotContain(textos, Function(t) t.Contains("Excepcion"))
+            Assert.Equal(5, Estado(id))
+
+            ' El gestor central, al abrir Bajas, acepta volver a pasar por revisión central
+            textos = ContestandoSi(Sub() Abrir(DEMO))
+            Assert.Contains(textos, Function(t) t.Contains("activar de nuevo el paso por gestor central"))
+            Dim cerrada = Consulta("SELECT f_fin, e_fin FROM cptcn_altasbajas_tramitar_gestor_central WHERE id_tramitar = " & id_tramitar).Rows(0)
+            Assert.False(IsDBNull(cerrada("f_fin")))
+            Assert.Equal(DEMO, CInt(cerrada("e_fin")))
+        Finally
+            If id_tramitar > 0 Then Consulta("UPDATE cptcn_altasbajas_tramitar_gestor_central SET f_fin = IFNULL(f_fin, Now()), e_fin = IFNULL(e_fin, " & ADMIN & ") WHERE id_tramitar = " & id_tramitar & "; SELECT 1")
+            CerrarVentanas()
+        End Try
     End Sub
 
 End Class
