@@ -317,4 +317,79 @@ Public Class BajasTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Ejecuta la acción contestando el OpenFileDialog de Mono (un Form modal con la caja del
+    ''' nombre y Abrir como AcceptButton) con el fichero dado, y los mensajes con Aceptar.
+    ''' </summary>
+    Private Function EligiendoFichero(accion As Action, fichero As String) As List(Of String)
+        Dim textos As New List(Of String)
+        Dim reloj As New Timer With {.Interval = 200}
+        AddHandler reloj.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                       If Not f.Modal Then Continue For
+                                       Dim caja = ControlesDe(Of ComboBox)(f).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox))
+                                       If caja IsNot Nothing AndAlso f.AcceptButton IsNot Nothing Then
+                                           caja.Text = fichero
+                                           CType(f.AcceptButton, Button).PerformClick()
+                                       Else
+                                           Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                           textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
+                                           f.DialogResult = DialogResult.OK
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        Try
+            accion()
+            Application.DoEvents()
+        Finally
+            reloj.Stop()
+        End Try
+        Return textos
+    End Function
+
+    ''' <summary>Opción del menú de documentos (Subir/Adjuntar) del botón del tipo de fichero, como la crea rightbutton_menu_documentos.</summary>
+    Private Function Opcion(b As Baja, texto As String, manejador As String, id_tipo_fichero As Integer, fichero As String) As List(Of String)
+        Dim menu As New ContextMenuStrip()
+        Dim item As New ToolStripMenuItem With {.Text = texto, .Tag = id_tipo_fichero}
+        menu.Items.Add(item)
+        menu.Show(b, New Point(0, 0))
+        Dim metodo = GetType(Baja).GetMethod(manejador, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Try
+            Return EligiendoFichero(Sub() metodo.Invoke(b, {item, EventArgs.Empty}), fichero)
+        Finally
+            menu.Close()
+        End Try
+    End Function
+
+    <Fact>
+    Public Sub Documento_por_tipo_se_sube_por_SFTP_y_se_adjunta_a_la_solicitud()
+        CerrarVentanas()
+        Dim b = Abrir(ADMIN)
+        Dim id = SolicitudConDos(b)
+        Dim botones = ControlesDe(Of Button)(b.Controls.Find("gb_documentos_adjuntos", True).Single())
+        Assert.Equal({"Contrato", "Finiquito"}, botones.Select(Function(x) x.Text).ToArray)
+
+        Dim carpeta = IO.Path.Combine(IO.Path.GetTempPath(), "bajas_docs")
+        IO.Directory.CreateDirectory(carpeta)
+        Dim pdf = IO.Path.Combine(carpeta, "finiquito_" & id & ".pdf")
+        Dim contenido = "%PDF-1.4" & vbLf & "1 0 obj<</Type/Catalog/Pages 2 0 R>>endobj 2 0 obj<</Type/Pages/Kids[]/Count 0>>endobj" & vbLf & "trailer<</Root 1 0 R>>" & vbLf & "%%EOF " & id
+        IO.File.WriteAllText(pdf, contenido)
+        ' Enviar_email.subir_documento lee carpeta & "\" & nombre: en Linux es otro nombre de fichero
+        IO.File.WriteAllText(carpeta & "\" & IO.Path.GetFileName(pdf), contenido)
+        Dim fila = b.dtg_empleados.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("cod_empleado").Value) = "097001")
+        Dim id_dato = CInt(fila.Cells("id_dato_solicitud_altabaja").Value)
+        DobleClic(b.dtg_empleados, fila.Index)
+
+        Dim textos = Opcion(b, "Subir Documento", "subir_documento", 92, pdf)
+        Assert.Contains(textos, Function(t) t.Contains("Documento subido al servidor"))
+        Dim subido = Consulta("SELECT u.id_upload_documento_altabaja, u.id_upload, p.nombre_fichero FROM documentos_altasbajas_uploads AS u LEFT JOIN uploads AS p ON p.id_upload = u.id_upload WHERE u.f_eliminar IS NULL AND u.id_tipo_fichero = 92 AND u.id_dato_solicitud_altabaja = " & id_dato)
+        Assert.Equal(1, subido.Rows.Count)
+
+        textos = Opcion(b, "Adjuntar Documento", "adjuntar_documento", 92, pdf)
+        Assert.Contains(textos, Function(t) t.Contains("Documento listo para adjuntar"))
+        Assert.Equal(1L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_altasbajas_solicitud_documentos_adjuntos WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id & " AND id_upload_documento_altabaja = " & subido.Rows(0)("id_upload_documento_altabaja"))))
+        CerrarVentanas()
+    End Sub
+
 End Class
