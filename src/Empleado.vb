@@ -129,6 +129,8 @@ Public Class Empleado
 
             If collection.Count = 1 Then
                 lbx.Items.AddRange(collection)
+                'Mono: con la lista encogida a menos de una fila, SetSelected la desplaza fuera de rango
+                lbx.Height = lbx.ItemHeight * 2
                 lbx.SetSelected(0, True)
                 elegirEmpleado(lbx, tb)
 

@@ -802,10 +802,10 @@ WHERE i.f_eliminar IS NULL AND i.id_incidencia = " & id_incidencia & " LIMIT 1")
         Dim consulta As New ConsultasCaptador(id_asunto_, _auth_id, id_cliente_)
         Dim id As String = ""
 
-        id = consulta.consulta_string("SELECT id_bajadefinitida FROM cptcn_bajasdefinitivas WHERE f_eliminar IS NULL AND cod_empleado = " & valor_numerico_sql(cod_empleado), "id_bajadefinitida")
+        id = consulta.consulta_string("SELECT id_bajadefinitiva FROM cptcn_bajasdefinitivas WHERE f_eliminar IS NULL AND cod_empleado = " & valor_numerico_sql(cod_empleado), "id_bajadefinitiva")
 
         If id <> "" Then
-            id = consulta.update_tabla(dt, "cptcn_bajasdefinitivas", "id_bajadefinitida", id)
+            id = consulta.update_tabla(dt, "cptcn_bajasdefinitivas", "id_bajadefinitiva", id)
         End If
 
         Return id

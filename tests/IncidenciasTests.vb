@@ -1,0 +1,145 @@
+''' <summary>
+''' Incidencias (abrir_incidencias): abrir, recargar y levantar una incidencia con "No contratar", y
+''' una incidencia sin valoración. Empleada 95001 de db/seed_incidencias.sql.
+''' </summary>
+Public Class IncidenciasTests
+
+    Private Const EMPLEADA As Integer = 95001
+
+    ''' <summary>Abre Incidencias desde el botón del menú PERSONAL y espera a que carguen las listas.</summary>
+    Private Function Abrir() As Incidencias
+        CerrarVentanas()
+        Dim principal As New SeleccionPersonal With {._auth_id = DEMO}
+        Contestando(Sub() principal.Show())
+        Dim boton = ControlesDe(Of Button)(principal.TCmenus).First(Function(b) b.Name = "abrir_incidencias")
+        principal.abrir_incidencias(boton, EventArgs.Empty)
+        Dim frm = ControlesDe(Of Incidencias)(principal).Single()
+        Dim limite = Now.AddSeconds(30)
+        While frm.BackgroundWorker_empleados.IsBusy AndAlso Now < limite
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return frm
+    End Function
+
+    ''' <summary>Lanza un evento protegido de un control (doble clic, rueda del ratón).</summary>
+    Private Sub Lanzar(control As Control, metodo As String, e As EventArgs)
+        GetType(Control).GetMethod(metodo, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {e})
+    End Sub
+
+    ''' <summary>
+    ''' Como Contestando, pero a las preguntas Sí/No(/Cancelar) del MsgBox responde Sí; devuelve los
+    ''' textos mostrados.
+    ''' </summary>
+    Friend Shared Function ContestandoSi(accion As Action) As List(Of String)
+        Dim textos As New List(Of String)
+        Dim banderas = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim reloj As New Timer With {.Interval = 150}
+        AddHandler reloj.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                       If f.Modal Then
+                                           Dim texto = f.GetType().GetField("msgbox_text", banderas)
+                                           Dim botones = f.GetType().GetField("msgbox_buttons", banderas)
+                                           textos.Add(f.Text & ": " & If(texto Is Nothing, "", CStr(texto.GetValue(f))))
+                                           Dim pregunta = botones IsNot Nothing AndAlso {MessageBoxButtons.YesNo, MessageBoxButtons.YesNoCancel}.Contains(CType(botones.GetValue(f), MessageBoxButtons))
+                                           f.DialogResult = If(pregunta, DialogResult.Yes, DialogResult.OK)
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        Try
+            accion()
+            Application.DoEvents()
+        Finally
+            reloj.Stop()
+        End Try
+        Return textos
+    End Function
+
+    Private Sub BorrarMisFilas()
+        Consulta("DELETE FROM cptcn_incidencias WHERE cod_empleado = " & EMPLEADA)
+        Consulta("DELETE FROM cptcn_incidencias_triple_AAA WHERE cod_empleado = " & EMPLEADA)
+        Consulta("DELETE FROM cptcn_bajasdefinitivas WHERE cod_empleado = " & EMPLEADA)
+    End Sub
+
+    <Fact>
+    Public Sub Incidencia_con_No_contratar_se_registra_se_recarga_y_se_levanta()
+        BorrarMisFilas()
+        Dim frm = Abrir()
+        Try
+            ' Buscar a la empleada: el buscador elige solo la única coincidencia.
+            frm.tb_buscar_empleado.Text = "pruebas incidencias"
+            Assert.Equal("(095001) PRUEBAS INCIDENCIAS, EVA", frm.tb_buscar_empleado.Text)
+            frm.bt_seleccionar_empleado.PerformClick()
+            Assert.Equal("95001001A", frm.tb_dni.Text)
+            Assert.Equal("ALTA", frm.tb_estado.Text)
+
+            frm.tb_abierta_por.Text = "demo usuario"
+            frm.tb_centro_incidencia.Text = "madrid"
+            frm.tb_cliente.Text = "refinerias del"
+            frm.tb_centro_trabajo.Text = "refineria norte"
+            frm.tb_titulo.Text = "Abandono de obra"
+            frm.tb_incidencia.Text = "Se marchó sin avisar"
+            frm.dtp_f_incidencia.Value = New Date(2025, 3, 14)
+
+            ' Valoración AA: el doble clic en el grupo habilita los botones.
+            Lanzar(frm.gb_tripleA, "OnDoubleClick", EventArgs.Empty)
+            Assert.True(frm.rb_2a.Enabled)
+            frm.rb_2a.Checked = True
+
+            ' No contratar: la causa se elige con la rueda del ratón sobre su botón.
+            frm.ck_no_contratar.Checked = True
+            Assert.True(frm.bt_causa_bajadefinitiva.Visible)
+            Lanzar(frm.bt_causa_bajadefinitiva, "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 0, 0, -120))
+            Dim causa = New ConsultasCaptador(0, DEMO, 0).id_dato(frm.bt_causa_bajadefinitiva.Text)
+            Assert.NotEqual("4", causa)
+
+            Dim textos = ContestandoSi(Sub() frm.bt_añadir_incidencia.PerformClick())
+            Assert.Contains(textos, Function(t) t.Contains("Incidencia generada"))
+
+            Dim fila = Consulta("SELECT * FROM cptcn_incidencias WHERE f_eliminar IS NULL AND cod_empleado = " & EMPLEADA).Rows.Cast(Of DataRow).Single()
+            Assert.Equal(1, CInt(fila("abierta_por")))
+            Assert.Equal("1", fila("centro_incidencia"))
+            Assert.Equal(New Date(2025, 3, 14), CDate(fila("f_incidencia")))
+            Assert.Equal("Abandono de obra", fila("titulo"))
+            Assert.Equal(2, CInt(fila("id_triple_a")))
+            Assert.Equal(1, CInt(fila("id_cliente")))
+            Assert.Equal(1, CInt(fila("id_centro_trabajo")))
+            Assert.Equal(1, CInt(fila("no_contratar")))
+            Assert.Equal(2L, CLng(Escalar("SELECT id_triple_a FROM cptcn_incidencias_triple_AAA WHERE f_eliminar IS NULL AND cod_empleado = " & EMPLEADA)))
+            Assert.Equal(CLng(causa), CLng(Escalar("SELECT id_causa FROM cptcn_bajasdefinitivas WHERE f_eliminar IS NULL AND cod_empleado = " & EMPLEADA)))
+            Assert.Equal(1, frm.dtg_incidencias.Rows.Count)
+
+            ' Recargar con doble clic en la fila.
+            frm.bt_empleado_sin_codigo.PerformClick()
+            Assert.Equal("", frm.tb_titulo.Text)
+            frm.recuperar_incidencia(frm.dtg_incidencias, New DataGridViewCellEventArgs(0, 0))
+            Assert.Equal("ABANDONO DE OBRA", frm.tb_titulo.Text)
+            Assert.Equal("Se marchó sin avisar", frm.tb_incidencia.Text)
+            Assert.Contains("PRUEBAS INCIDENCIAS", frm.tb_buscar_empleado.Text)
+            Assert.Equal("(1) MADRID", frm.tb_centro_incidencia.Text)
+            Assert.True(frm.rb_2a.Checked)
+            Assert.True(frm.ck_no_contratar.Checked)
+
+            ' Levantar la incidencia y su baja definitiva.
+            frm.tb_levantar.Text = "demo usuario"
+            frm.dtp_f_levantar.Value = New Date(2025, 4, 1)
+            frm.dtg_incidencias.ClearSelection()
+            frm.dtg_incidencias.Rows(0).Selected = True
+            textos = Contestando(Sub() frm.bt_levantar.PerformClick())
+            Assert.Contains(textos, Function(t) t.Contains("Proceso terminado"))
+
+            fila = Consulta("SELECT * FROM cptcn_incidencias WHERE cod_empleado = " & EMPLEADA).Rows.Cast(Of DataRow).Single()
+            Assert.False(IsDBNull(fila("f_eliminar")))
+            Assert.Equal(New Date(2025, 4, 1), CDate(fila("f_levantar")))
+            Assert.Equal(1, CInt(fila("e_levantar")))
+            Dim baja = Consulta("SELECT * FROM cptcn_bajasdefinitivas WHERE cod_empleado = " & EMPLEADA & " ORDER BY id_bajadefinitiva").Rows.Cast(Of DataRow).First()
+            Assert.False(IsDBNull(baja("f_eliminar")))
+            Assert.Equal(1, CInt(baja("e_levantar_bajadefinitiva")))
+            Assert.Equal(0L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_bajasdefinitivas WHERE f_eliminar IS NULL AND cod_empleado = " & EMPLEADA)))
+        Finally
+            CerrarVentanas()
+        End Try
+    End Sub
+
+End Class
