@@ -371,9 +371,9 @@ Public Class Incidencias
          Select bt
         Dim rb As RadioButton = rb_bt.FirstOrDefault
 
-        ' Stays the text "Null" when no rating is checked; otherwise it takes the Tag "1", "2" or
-        ' "3".
-        Dim id_triple_a As String = "Null"
+        ' Stays empty when no rating is checked, which insert_tabla writes as NULL; otherwise it
+        ' takes the Tag "1", "2" or "3".
+        Dim id_triple_a As String = ""
         If Not IsNothing(rb) Then
             'comprobacion triple A
             If Not IsDBNull(rb.Tag) Then

@@ -142,4 +142,44 @@ Public Class IncidenciasTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Incidencia_sin_valoracion_ni_No_contratar_se_guarda_sin_triple_A_y_sin_titulo_no_se_guarda()
+        BorrarMisFilas()
+        Dim frm = Abrir()
+        Try
+            frm.tb_buscar_empleado.Text = "pruebas incidencias"
+            frm.bt_seleccionar_empleado.PerformClick()
+            frm.tb_abierta_por.Text = "demo usuario"
+            frm.tb_centro_incidencia.Text = "sevilla"
+
+            ' Sin título: falta un dato obligatorio y no se escribe nada.
+            frm.tb_incidencia.Text = "Llegó tarde"
+            Dim textos = ContestandoSi(Sub() frm.bt_añadir_incidencia.PerformClick())
+            Assert.Contains(textos, Function(t) t.Contains("Faltan datos"))
+            Assert.Equal(0L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_incidencias WHERE cod_empleado = " & EMPLEADA)))
+
+            frm.tb_titulo.Text = "Retraso"
+            textos = ContestandoSi(Sub() frm.bt_añadir_incidencia.PerformClick())
+            Assert.Contains(textos, Function(t) t.Contains("Incidencia generada"))
+
+            Dim fila = Consulta("SELECT * FROM cptcn_incidencias WHERE cod_empleado = " & EMPLEADA).Rows.Cast(Of DataRow).Single()
+            Assert.Equal("3", fila("centro_incidencia"))
+            Assert.True(IsDBNull(fila("id_triple_a")))
+            Assert.True(IsDBNull(fila("id_cliente")))
+            Assert.Equal(0, CInt(fila("no_contratar")))
+            Assert.Equal(0L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_incidencias_triple_AAA WHERE cod_empleado = " & EMPLEADA)))
+            Assert.Equal(0L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_bajasdefinitivas WHERE cod_empleado = " & EMPLEADA)))
+
+            ' En la tabla sale sin valoración y, al recargarla, ningún botón de la triple A queda marcado.
+            Dim filaTabla = frm.dtg_incidencias.Rows(0)
+            Assert.True(IsDBNull(filaTabla.Cells("cod_triple_a").Value))
+            frm.recuperar_incidencia(frm.dtg_incidencias, New DataGridViewCellEventArgs(0, 0))
+            Assert.Equal("RETRASO", frm.tb_titulo.Text)
+            Assert.False(frm.rb_1a.Checked Or frm.rb_2a.Checked Or frm.rb_3a.Checked)
+            Assert.False(frm.ck_no_contratar.Checked)
+        Finally
+            CerrarVentanas()
+        End Try
+    End Sub
+
 End Class
