@@ -150,7 +150,7 @@ WHERE c.f_eliminar IS NULL AND c.id_asunto = @asunto GROUP BY c.mando ORDER BY n
         AddHandler bt_entrada_manual.Click, AddressOf form_puntuacion_manual
         Return tlp
     End Function
-    Public Sub puntuacion_media_resetear(sender As Button, e As MouseEventArgs)
+    Public Sub puntuacion_media_resetear(sender As Button, e As EventArgs)
         For Each control As Control In Me.tlp_puntuaciones.Controls
             Dim Ubicacion_del_control As TableLayoutPanelCellPosition = Me.tlp_puntuaciones.GetPositionFromControl(control)
             If Ubicacion_del_control.Column = 0 And Ubicacion_del_control.Row = 1 Then
@@ -693,7 +693,7 @@ ORDER BY nombre"
         Next
         Return filtro
     End Function
-    Private Sub generar_excel(sender As Button, e As MouseEventArgs)
+    Private Sub generar_excel(sender As Button, e As EventArgs)
         'Buscar los permisos de esta pantalla en la base de datos segun el codigo de empleado:
         Dim para_ver As String = "Generar Excel Punt" 'Cambiar por el permiso que queremos usar
         Dim n_ As New Panel_Inicio
@@ -759,7 +759,7 @@ ORDER BY nombre")
         Dim archivos As New ArchivosExcel(id_asunto, _auth_id, id_cliente_)
         archivos.crear_excel_puntuaciones(_ruta_puntuaciones, "puntuacion_" & nombre_mando & "_" & nombre_asunto, array_puntuaciones, nombre_asunto, nombre_mando, id_asunto, id_mando)
     End Sub
-    Private Sub importar_excel(sender As Button, e As MouseEventArgs)
+    Private Sub importar_excel(sender As Button, e As EventArgs)
         'Buscar los permisos de esta pantalla en la base de datos segun el codigo de empleado:
         Dim para_ver As String = "Importar Excel Punt"
         Dim n_ As New Panel_Inicio
@@ -777,6 +777,8 @@ ORDER BY nombre")
         Dim archivos_excel As New ArchivosExcel(Me.id_asunto_, _auth_id, id_cliente_)
         'recoger los valores de asunto y mando que hay en el documento
         carga_datos = archivos_excel.leer_excel_puntuaciones(_ruta_puntuaciones)
+        'con el diálogo cancelado (o un libro que no se puede leer) no llega nada y la pantalla se queda como estaba
+        If carga_datos Is Nothing Then Exit Sub
         'seleccionar asunto y mando a partir de los recibidos del excel
         For Each habt As DictionaryEntry In carga_datos
             If habt.Key = "id_asunto" Then
