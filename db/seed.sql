@@ -498,7 +498,7 @@ INSERT INTO cptcn_tipos_formacion (id_tipo_formacion, orden) VALUES (1, 1), (2, 
 INSERT INTO cptcn_incidencias_definicion_triple_AAA (id_triple_a, cod_triple_a) VALUES (1, 'A'), (2, 'AA'), (3, 'AAA');
 INSERT INTO cptcn_incidencias (cod_empleado, abierta_por, centro_incidencia, f_incidencia, titulo, descripcion, id_triple_a, id_cliente,
   id_centro_trabajo, no_contratar, id_incidencia_gravedad, e_crear, f_crear) VALUES
- (1004, 1, 'REFINERIA NORTE', '2023-11-15', 'Retraso reiterado', 'Llega tarde tres días seguidos', 1, 1, 1, 0, 1, 1, NOW());
+ (1004, 1, '1', '2023-11-15', 'Retraso reiterado', 'Llega tarde tres días seguidos', 1, 1, 1, 0, 1, 1, NOW());
 
 INSERT INTO cptcn_puntuaciones_mandos (id_puntuacion_mando, id_asunto, mando, id_tipo_obra, e_crear, f_crear) VALUES
  (1, 1, 1004, 1, 1, NOW()), (2, 2, 1, 1, 1, NOW());
