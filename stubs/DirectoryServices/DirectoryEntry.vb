@@ -92,12 +92,13 @@ Namespace System.DirectoryServices
                     End Try
                 End If
             Finally
-                Try
-                    If conn.Connected Then conn.Disconnect()
-                Catch
-                End Try
+                ' The connection stays open with the entry: Disconnect races Novell's reader thread,
+                ' which then dies with an unhandled ObjectDisposedException under Mono.
+                _conexion = conn
             End Try
         End Sub
+
+        Private _conexion As LdapConnection
 
         ''' <summary>Host and port of "LDAP://host[:port][/dn]" (port 389 by default).</summary>
         Private Shared Sub ParsePath(path As String, ByRef host As String, ByRef port As Integer)
