@@ -1,0 +1,120 @@
+''' <summary>Cursos y formación: Configurador_cursos, Formacion, Configuracion_generica_cursos y Asignar_roles.</summary>
+Public Class CursosTests
+
+    Private Const NOMBRE_CURSO As String = "PRUEBA CURSOS AUTO"
+
+    Private Function Principal() As SeleccionPersonal
+        Dim p As New SeleccionPersonal With {._auth_id = DEMO}
+        Contestando(Sub() p.Show())
+        Return p
+    End Function
+
+    ''' <summary>Pulsa (MouseClick, como el programa lo une) el botón de menú que llama al método.</summary>
+    Private Function PulsarMenu(p As SeleccionPersonal, metodo As String) As List(Of String)
+        Dim pestaña = p.TCmenus.TabPages.Cast(Of TabPage).First(Function(t) ControlesDe(Of Button)(t).Any(Function(b) b.Name = metodo))
+        p.TCmenus.SelectedTab = pestaña
+        Dim boton = ControlesDe(Of Button)(pestaña).First(Function(b) b.Name = metodo)
+        Return Contestando(Sub() p.asignar_evento_dinamico_button_name(boton, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)))
+    End Function
+
+    Private Function Control_(Of T As Control)(contenedor As Control, nombre As String) As T
+        Return ControlesDe(Of T)(contenedor).Last(Function(c) c.Name = nombre)
+    End Function
+
+    Private Function Pulsar(boton As Button) As List(Of String)
+        Dim textos = Contestando(Sub() boton.PerformClick())
+        Console.WriteLine(boton.Name & " -> " & String.Join(" | ", textos))
+        Return textos
+    End Function
+
+    Private Function Configurador(p As SeleccionPersonal) As Configurador_cursos
+        PulsarMenu(p, "abrir_configurador_cursos")
+        Return ControlesDe(Of Configurador_cursos)(p).First
+    End Function
+
+    Private Function Rejilla(conf As Configurador_cursos) As DataGridView
+        Return Control_(Of DataGridView)(conf.gb_relacion_cursos, "dtg_relacion_cursos")
+    End Function
+
+    Private Function IdsEn(dgv As DataGridView) As List(Of Integer)
+        Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("id_curso").Value)).ToList
+    End Function
+
+    ''' <summary>Entra en la fila del curso como lo haría un clic (CellEnter rellena los datos principales).</summary>
+    Private Sub ElegirCurso(conf As Configurador_cursos, id_curso As Integer)
+        Dim dgv = Rejilla(conf)
+        Dim fila = dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("id_curso").Value) = id_curso)
+        dgv.CurrentCell = Nothing
+        dgv.CurrentCell = fila.Cells(1)
+    End Sub
+
+    <Fact>
+    Public Sub Curso_nuevo_se_modifica_se_le_pone_fin_y_se_busca_y_filtra_por_vigencia()
+        CerrarVentanas()
+        Consulta("DELETE FROM cursos WHERE curso LIKE '" & NOMBRE_CURSO & "%'")
+        Dim p = Principal()
+        Dim conf = Configurador(p)
+        Dim datos = conf.gb_datos_principales
+
+        Control_(Of TextBox)(datos, "tb_curso").Text = NOMBRE_CURSO & " SOLDADURA"
+        Control_(Of TextBox)(datos, "tb_siglas").Text = "PCA"
+        Control_(Of TextBox)(datos, "tb_horas_duracion").Text = "12"
+        Control_(Of TextBox)(datos, "tb_nombre_mostar").Text = "PCA MOSTRAR"
+        Control_(Of TextBox)(datos, "tb_periodo_validez").Text = "1 año"
+        Control_(Of TextBox)(datos, "tb_tipo_curso").Text = "tecnico"
+        Assert.Equal("(1) 1 AÑO", Control_(Of TextBox)(datos, "tb_periodo_validez").Text)
+        Dim textos = Pulsar(Control_(Of Button)(conf.gb_botones, "bt_añadir"))
+        Assert.Contains(textos, Function(t) t.Contains("Se ha añadido un nuevo curso"))
+        Dim nuevo = Consulta("SELECT * FROM cursos WHERE curso = '" & NOMBRE_CURSO & " SOLDADURA'")
+        Assert.Equal(1, nuevo.Rows.Count)
+        Dim id As Integer = nuevo.Rows(0)("id_curso")
+        Assert.Equal(12, CInt(nuevo.Rows(0)("horas_duracion")))
+        Assert.Equal(1, CInt(nuevo.Rows(0)("id_periodo_validez")))
+        Assert.Equal(2, CInt(nuevo.Rows(0)("id_tipo_curso")))
+        Assert.True(IsDBNull(nuevo.Rows(0)("f_fin_vigencia")))
+        Assert.Equal(DEMO, CInt(nuevo.Rows(0)("cod_empleado_creacion")))
+        Assert.Contains(id, IdsEn(Rejilla(conf)))
+
+        ' Al entrar en su fila se cargan sus datos; se cambia la descripción y se guarda.
+        Control_(Of Button)(conf.gb_botones, "bt_limpiar").PerformClick()
+        ElegirCurso(conf, id)
+        Assert.Equal(CStr(id), Control_(Of TextBox)(datos, "tb_id_curso").Text)
+        Assert.Equal("(1) 1 AÑO", Control_(Of TextBox)(datos, "tb_periodo_validez").Text)
+        Control_(Of TextBox)(datos, "tb_descripcion").Text = "Descripción cambiada"
+        textos = Pulsar(Control_(Of Button)(conf.gb_botones, "bt_actualizar"))
+        Assert.Contains(textos, Function(t) t.Contains("Se han modificado los datos del curso"))
+        Dim cambiado = Consulta("SELECT * FROM cursos WHERE id_curso = " & id).Rows(0)
+        Assert.Equal("Descripción cambiada", cambiado("descripcion"))
+        Assert.Equal(1, CInt(cambiado("id_periodo_validez")))
+        Assert.Equal(DEMO, CInt(cambiado("cod_empleado_edicion")))
+
+        ' Fecha de fin: sin la marca se cancela; con ella se guarda la fecha elegida.
+        ElegirCurso(conf, id)
+        textos = Pulsar(Control_(Of Button)(conf.gb_botones, "bt_f_fin_vigencia"))
+        Assert.Contains(textos, Function(t) t.Contains("No hay fecha que modificar"))
+        Dim marca = Control_(Of CheckBox)(datos, "ck_f_fin_vigencia")
+        marca.Checked = True
+        conf.chceked_f_fin_vigencia(marca, EventArgs.Empty)
+        Assert.True(Control_(Of DateTimePicker)(datos, "dtp_f_fin_vigencia").Visible)
+        Control_(Of DateTimePicker)(datos, "dtp_f_fin_vigencia").Value = Today.AddDays(-1)
+        ' update_tabla solo escribe si algo cambia, y aquí lo único que cambia es fh_ult_edicion (al segundo).
+        Threading.Thread.Sleep(1100)
+        textos = Pulsar(Control_(Of Button)(conf.gb_botones, "bt_f_fin_vigencia"))
+        Assert.Contains(textos, Function(t) t.Contains("fecha de fin de vigencia"))
+        Assert.Equal(Today.AddDays(-1), CDate(Escalar("SELECT f_fin_vigencia FROM cursos WHERE id_curso = " & id)))
+
+        ' Buscar por texto y filtrar vigentes: el curso recién terminado y el 94003 caducado salen.
+        Control_(Of TextBox)(conf.gb_botones, "tb_buscar_curso").Text = "prueba cursos auto"
+        Assert.Equal({id}, IdsEn(Rejilla(conf)))
+        Control_(Of Button)(conf.gb_botones, "bt_limpiar_buscador").PerformClick()
+        Assert.Contains(94003, IdsEn(Rejilla(conf)))
+        Control_(Of Button)(conf.gb_botones, "bt_ver_solo_vigentes").PerformClick()
+        Dim vigentes = IdsEn(Rejilla(conf))
+        Assert.Contains(94000, vigentes)
+        Assert.DoesNotContain(94003, vigentes)
+        Assert.DoesNotContain(id, vigentes)
+        Control_(Of Button)(conf.gb_botones, "bt_ver_todos").PerformClick()
+        Assert.Contains(id, IdsEn(Rejilla(conf)))
+        CerrarVentanas()
+    End Sub
+End Class
