@@ -6,7 +6,7 @@
 --   94001 TIG avanzado validada (vence dentro del proceso), 94003 TIG validada y vencida,
 --   94004 TIG sin validar (id_estado 1).
 --   Proceso de selección 94000 (asunto 1) con inicio/fin y los candidatos 94000-94003.
---   Configuraciones genéricas 94000 (andamios) y 94001 (sin cursos); rol 94000.
+--   Configuraciones genéricas 94000 (andamios y TIG) y 94001 (sin cursos); rol 94000.
 
 INSERT IGNORE INTO empleados (cod_empleado, cod_RRHH, apellidos, nombre, dni, dni_num, dni_letra, num_seg_soc, f_nacimiento, sexo,
   nacionalidad, delegacion_domicilio, delegacion_por_defecto, oficio, categoria_tipo, id_origen, cod_empleado_creacion) VALUES
@@ -69,5 +69,5 @@ INSERT IGNORE INTO cptcn_listados (id_listado, id_proceso_seleccion, id_estructu
 INSERT IGNORE INTO cptcn_formacion_configuracion_generica (id_formacion_configuracion_generica, cod_formacion_configuracion_generica, visible, e_crear, f_crear) VALUES
  (94000, 'CONF PRUEBA ANDAMIOS', '1', 1, NOW()), (94001, 'CONF PRUEBA VACIA', '1', 1, NOW());
 INSERT IGNORE INTO cptcn_formacion_configuracion_generica_cursos (id_formacion_configuracion_generica_curso, id_formacion_configuracion_generica, id_curso, e_crear, f_crear) VALUES
- (94000, 94000, 94002, 1, NOW());
+ (94000, 94000, 94002, 1, NOW()), (94001, 94000, 94000, 1, NOW());
 INSERT IGNORE INTO cptcn_formacion_roles (id_formacion_rol, cod_formacion_rol) VALUES (94000, 'ROL PRUEBA CURSOS');

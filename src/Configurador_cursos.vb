@@ -1900,7 +1900,7 @@ DEALLOCATE PREPARE stmt;"
             ' DataTable, which is the shape both search handlers build.
             bs = dtg.DataSource
             datatable = bs.DataSource
-            DS.Tables.Add(datatable)
+            DS.Tables.Add(datatable.Copy())
 
             ' The folder is checked again because it may have been removed since Load created it.
             If Not System.IO.Directory.Exists(_ruta_formacion) Then

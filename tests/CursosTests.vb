@@ -117,4 +117,61 @@ Public Class CursosTests
         Assert.Contains(id, IdsEn(Rejilla(conf)))
         CerrarVentanas()
     End Sub
+
+    <Fact>
+    Public Sub Empleados_de_un_curso_cuentan_compatibles_validados_y_se_exportan_a_excel()
+        CerrarVentanas()
+        Dim p = Principal()
+        Dim conf = Configurador(p)
+        ElegirCurso(conf, 94000)
+        Pulsar(Control_(Of Button)(conf.gb_botones, "bt_empleados_curso"))
+        Dim dgv = Control_(Of DataGridView)(conf.gb_otros_datos, "dtg_empleados_curso")
+        Dim codigos = dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("cod_empleado").Value)).ToList
+        ' 94000 lo tiene, 94001 tiene el compatible y 94003 vencido; la subida de 94004 no está validada.
+        Assert.Equal({94000, 94001, 94003}, codigos.OrderBy(Function(c) c))
+        Assert.Equal("3", Control_(Of TextBox)(conf.gb_otros_datos, "tb_total_empleados_curso").Text)
+        Assert.Equal("2", Control_(Of TextBox)(conf.gb_otros_datos, "tb_total_empleados_curso_vigente").Text)
+
+        Dim fichero = conf._ruta_formacion & conf.crear_fichero(94000) & ".xlsx"
+        If IO.File.Exists(fichero) Then IO.File.Delete(fichero)
+        Dim textos = Pulsar(Control_(Of Button)(conf.gb_botones, "bt_excel"))
+        Assert.Contains(textos, Function(t) t.Contains("Excel generado correctamente"))
+        Using libro As New ClosedXML.Excel.XLWorkbook(fichero)
+            Dim hoja = libro.Worksheet("Listado")
+            Assert.Equal("cod_empleado", hoja.Cell(1, 2).GetString())
+            Assert.Equal("f_vencimiento", hoja.Cell(1, 8).GetString())
+            Dim filas = Enumerable.Range(2, 3).ToDictionary(Function(f) CInt(hoja.Cell(f, 2).GetDouble()), Function(f) hoja.Row(f))
+            Assert.Equal({94000, 94001, 94003}, filas.Keys.OrderBy(Function(c) c))
+            Assert.True(hoja.Cell(5, 1).IsEmpty())
+            Assert.Equal("CURSOS PRUEBA, ALBA", filas(94000).Cell(3).GetString())
+            Assert.Equal(Today.AddDays(-10), filas(94000).Cell(7).GetDateTime())
+            Assert.Equal(Today.AddDays(355), filas(94000).Cell(8).GetDateTime())
+        End Using
+
+        ' Exportar otra vez el mismo resultado vuelve a generar el libro.
+        IO.File.Delete(fichero)
+        textos = Pulsar(Control_(Of Button)(conf.gb_botones, "bt_excel"))
+        Assert.Contains(textos, Function(t) t.Contains("Excel generado correctamente"))
+        Assert.True(IO.File.Exists(fichero))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Empleados_por_configuracion_generica_llevan_una_columna_por_curso()
+        CerrarVentanas()
+        Dim p = Principal()
+        Dim conf = Configurador(p)
+        Control_(Of TextBox)(conf.gb_botones, "tb_configuraciones_genericas").Text = "(94000) CONF PRUEBA ANDAMIOS"
+        Pulsar(Control_(Of Button)(conf.gb_botones, "bt_empleados_curso_conf_genericas"))
+        Dim dgv = Control_(Of DataGridView)(conf.gb_otros_datos, "dtg_empleados_curso")
+        Assert.True(dgv.Columns.Contains("ANDAMIOS PRUEBA"))
+        Dim filas = dgv.Rows.Cast(Of DataGridViewRow).ToDictionary(Function(r) CInt(r.Cells("cod_empleado").Value))
+        Assert.True(filas.ContainsKey(94000))
+        ' El curso 94000 lleva la fecha de vencimiento de la subida de 94000 (sumada por el pivote: aaaammdd).
+        Assert.Equal(Today.AddDays(355).ToString("yyyyMMdd"), CStr(filas(94000).Cells("TIG PRUEBA").Value))
+        Assert.True(IsDBNull(filas(94002).Cells("TIG PRUEBA").Value))
+
+        Assert.Equal(CStr(dgv.Rows.Count), Control_(Of TextBox)(conf.gb_otros_datos, "tb_total_empleados_curso").Text)
+        CerrarVentanas()
+    End Sub
 End Class
