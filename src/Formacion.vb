@@ -756,9 +756,10 @@ FROM cursos AS c LEFT JOIN delegaciones as d ON d.id_delegacion=c.id_delegacion 
 
                 ' The breakdown grid must be fetched again after desglosar_configuracion_generica.
                 ' That call replaces the paginators, so the earlier reference points to a grid no
-                ' longer on screen. SelectAll makes every course of the chosen configuration part
-                ' of the addition.
-                dtg_cursos.SelectAll()
+                ' longer on screen. Every row is selected, so every course of the chosen
+                ' configuration is part of the addition (Mono's SelectAll selects only cells in
+                ' RowHeaderSelect mode, which leaves SelectedRows empty).
+                For Each fila As DataGridViewRow In dtg_cursos.Rows : fila.Selected = True : Next
 
                 id_asignado = anadir_curso_a_formacion_requerida(aplica_conf_generica, dtg_conf_genericas.Rows(dtg_conf_genericas.CurrentRow.Index).Cells("id").Value)
             Else
@@ -1111,9 +1112,10 @@ FROM cursos AS c LEFT JOIN delegaciones as d ON d.id_delegacion=c.id_delegacion 
                     dtg_conf_generica = seleccionar_datagrid_en_dgv_paginado(paginador_conf_generica)
                     formato_dtg(1, dtg_conf_generica)
 
+                    MsgBox("Se ha creado la nueva configuración generica " & nombre_nueva_conf_gener, , "CONFIGURACIÓN GENERICA")
+                Else
+                    MsgBox("El nombre introducido ya existe, proceso cancelado", , "CONFIGURACIÓN GENERICA")
                 End If
-
-                MsgBox("Se ha creado la nueva configuración generica " & nombre_nueva_conf_gener, , "CONFIGURACIÓN GENERICA")
             End If
         End If
     End Sub

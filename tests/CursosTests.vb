@@ -174,4 +174,116 @@ Public Class CursosTests
         Assert.Equal(CStr(dgv.Rows.Count), Control_(Of TextBox)(conf.gb_otros_datos, "tb_total_empleados_curso").Text)
         CerrarVentanas()
     End Sub
+
+    Private Const PROCESO As Integer = 94000
+
+    Private Function Formacion_(p As SeleccionPersonal) As Formacion
+        PulsarMenu(p, "abrir_formacion")
+        Return ControlesDe(Of Formacion)(p).First
+    End Function
+
+    Private Function RejillaDe(f As Form, paginado As String) As DataGridView
+        Return ControlesDe(Of dgv_paginado)(f).Last(Function(d) d.Name = paginado).dgv_datos
+    End Function
+
+    Private Function Panel(f As Form, nombre As String) As TableLayoutPanel
+        Return Control_(Of TableLayoutPanel)(f, nombre)
+    End Function
+
+    ''' <summary>Selecciona solo las filas de la rejilla cuyo campo vale uno de los valores, con la primera como actual.</summary>
+    Private Sub Seleccionar(dgv As DataGridView, campo As String, ParamArray valores As Integer())
+        dgv.ClearSelection()
+        Dim filas = dgv.Rows.Cast(Of DataGridViewRow).Where(Function(r) valores.Contains(CInt(r.Cells(campo).Value))).ToList
+        Assert.Equal(valores.Length, filas.Count)
+        dgv.CurrentCell = filas(0).Cells(0)
+        dgv.ClearSelection()
+        For Each fila In filas : fila.Selected = True : Next
+    End Sub
+
+    Private Function FilaRequerida(f As Formacion, id_curso As Integer) As DataGridViewRow
+        Return RejillaDe(f, "formacion_requerida").Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(r) CInt(r.Cells("id_curso").Value) = id_curso)
+    End Function
+
+    Private Sub LimpiarProceso()
+        Consulta("DELETE FROM cptcn_formacion_aplica_a WHERE id_formacion_requerida IN (SELECT id_formacion_requerida FROM cptcn_formacion_requerida WHERE id_proceso_seleccion = " & PROCESO & ")")
+        Consulta("DELETE FROM cptcn_formacion_requerida WHERE id_proceso_seleccion = " & PROCESO)
+        Consulta("DELETE FROM cptcn_formacion_rol_asignado WHERE id_proceso_seleccion = " & PROCESO)
+    End Sub
+
+    <Fact>
+    Public Sub Formacion_requerida_de_un_proceso_con_curso_y_configuracion_y_sus_recuentos()
+        CerrarVentanas()
+        LimpiarProceso()
+        Dim p = Principal()
+        Dim f = Formacion_(p)
+        Dim cb = Control_(Of ComboBox)(f, "cb_proceso")
+        cb.SelectedValue = PROCESO
+        Assert.Equal(0, RejillaDe(f, "formacion_requerida").Rows.Count)
+
+        ' Un curso suelto (entra por la configuración fija 4).
+        Seleccionar(RejillaDe(f, "cursos"), "id_curso", 94000)
+        Dim textos = Pulsar(Control_(Of Button)(Panel(f, "tlp_anadir_curso_ind"), "bt_mas"))
+        Assert.Contains(textos, Function(t) t.Contains("Se han añadido 1 cursos"))
+        Assert.Equal(1L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_formacion_requerida AS fr JOIN cptcn_formacion_configuracion_generica_cursos AS g ON g.id_formacion_configuracion_generica_curso = fr.id_formacion_configuracion_generica_curso WHERE fr.f_eliminar IS NULL AND g.id_formacion_configuracion_generica = 4 AND g.id_curso = 94000 AND fr.id_proceso_seleccion = " & PROCESO)))
+
+        ' Una configuración entera: TIG ya está, solo entra andamios.
+        Seleccionar(RejillaDe(f, "configuracion_generica"), "id", 94000)
+        textos = Pulsar(Control_(Of Button)(Panel(f, "tlp_anadir_cof_gener"), "bt_mas"))
+        Assert.Contains(textos, Function(t) t.Contains("Se han añadido 1 cursos"))
+        ' Recuentos frente a las fechas del proceso: 94000 al día, 94001 con el compatible que vence
+        ' durante el proceso, 94002 sin curso y 94003 vencido antes de empezar.
+        Dim tig = FilaRequerida(f, 94000)
+        Assert.Equal({1, 2, 1}, {CInt(tig.Cells("OK").Value), CInt(tig.Cells("PENDIENTE").Value), CInt(tig.Cells("RENOVAR").Value)})
+        Dim andamios = FilaRequerida(f, 94002)
+        Assert.Equal({0, 4, 0}, {CInt(andamios.Cells("OK").Value), CInt(andamios.Cells("PENDIENTE").Value), CInt(andamios.Cells("RENOVAR").Value)})
+
+        ' Quitar andamios del proceso: se marca f_eliminar y sale de la rejilla.
+        Seleccionar(RejillaDe(f, "formacion_requerida"), "id_curso", 94002)
+        Dim id_andamios = CInt(andamios.Cells("id").Value)
+        textos = Pulsar(Control_(Of Button)(Panel(f, "tlp_anadir_curso_ind"), "bt_menos"))
+        Assert.Contains(textos, Function(t) t.Contains("Se han eliminado 1 cursos"))
+        Assert.False(IsDBNull(Escalar("SELECT f_eliminar FROM cptcn_formacion_requerida WHERE id_formacion_requerida = " & id_andamios)))
+        Assert.Null(FilaRequerida(f, 94002))
+        Assert.NotNull(FilaRequerida(f, 94000))
+        CerrarVentanas()
+    End Sub
+
+    Private Const NOMBRE_CONF As String = "PRUEBA CURSOS CONF AUTO"
+
+    <Fact>
+    Public Sub Configuracion_generica_nueva_rechaza_nombre_repetido_y_gestiona_sus_cursos()
+        CerrarVentanas()
+        Consulta("DELETE FROM cptcn_formacion_configuracion_generica_cursos WHERE id_formacion_configuracion_generica IN (SELECT id_formacion_configuracion_generica FROM cptcn_formacion_configuracion_generica WHERE cod_formacion_configuracion_generica = '" & NOMBRE_CONF & "')")
+        Consulta("DELETE FROM cptcn_formacion_configuracion_generica WHERE cod_formacion_configuracion_generica = '" & NOMBRE_CONF & "'")
+        Dim p = Principal()
+        Dim f = Formacion_(p)
+        Dim boton_nueva = Control_(Of Button)(Panel(f, "tlp_botonera_conf_generica"), "bt_mas")
+        Dim textos = Contestando(Sub() boton_nueva.PerformClick(), New Queue(Of String)({NOMBRE_CONF}))
+        Assert.Contains(textos, Function(t) t.Contains("Se ha creado la nueva configuración generica " & NOMBRE_CONF))
+        Dim id_conf = CInt(Escalar("SELECT id_formacion_configuracion_generica FROM cptcn_formacion_configuracion_generica WHERE cod_formacion_configuracion_generica = '" & NOMBRE_CONF & "'"))
+        Assert.Contains(id_conf, RejillaDe(f, "configuracion_generica").Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("id").Value)))
+
+        ' El mismo nombre otra vez no crea nada ni dice que se ha creado.
+        textos = Contestando(Sub() boton_nueva.PerformClick(), New Queue(Of String)({NOMBRE_CONF}))
+        Assert.DoesNotContain(textos, Function(t) t.Contains("Se ha creado"))
+        Assert.Contains(textos, Function(t) t.Contains("ya existe"))
+        Assert.Equal(1L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_formacion_configuracion_generica WHERE cod_formacion_configuracion_generica = '" & NOMBRE_CONF & "'")))
+
+        ' Desglose: añadir dos cursos a la nueva configuración y quitar uno.
+        Seleccionar(RejillaDe(f, "configuracion_generica"), "id", id_conf)
+        Seleccionar(RejillaDe(f, "cursos"), "id_curso", 94000, 94002)
+        textos = Pulsar(Control_(Of Button)(Panel(f, "tlp_botonera_desglose_conf_generica"), "bt_mas"))
+        Assert.Contains(textos, Function(t) t.Contains("Se han añadido 2 cursos"))
+        Dim cursos_conf = "SELECT id_curso FROM cptcn_formacion_configuracion_generica_cursos WHERE f_eliminar IS NULL AND id_formacion_configuracion_generica = " & id_conf & " ORDER BY id_curso"
+        Assert.Equal({94000, 94002}, Consulta(cursos_conf).Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))))
+        Assert.Contains(NOMBRE_CONF, Control_(Of Button)(Panel(f, "tlp_botonera_desglose_conf_generica"), "bt_titulo").Text)
+        Assert.Equal(2, RejillaDe(f, "desglose_configuracion_generica").Rows.Count)
+
+        Seleccionar(RejillaDe(f, "configuracion_generica"), "id", id_conf)
+        Seleccionar(RejillaDe(f, "desglose_configuracion_generica"), "id_curso", 94002)
+        textos = Pulsar(Control_(Of Button)(Panel(f, "tlp_botonera_desglose_conf_generica"), "bt_menos"))
+        Assert.Contains(textos, Function(t) t.Contains("Se han eliminado 1 cursos"))
+        Assert.Equal({94000}, Consulta(cursos_conf).Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))))
+        CerrarVentanas()
+    End Sub
 End Class
