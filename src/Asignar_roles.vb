@@ -411,7 +411,8 @@ WHERE
             ' Name holds id_formacion_rol, Text holds cod_formacion_rol, and Tag starts at 0
             ' (unselected).
             bt = nuevo_objeto(5, row("id_formacion_rol"), row("cod_formacion_rol"), 0)
-            AddHandler bt.Click, AddressOf seleccionar_boton
+            ' MouseClick: seleccionar_boton reads MouseEventArgs, and Mono raises Click with EventArgs.Empty.
+            AddHandler bt.MouseClick, AddressOf seleccionar_boton
             bt.BackColor = SystemColors.Control
             tlp.Controls.Add(bt, col, fila)
             If col < (columnas - 1) Then
@@ -499,9 +500,10 @@ WHERE
         Next
 
         Dim frm_principal As Form = New Form
+        ' With no active form (Mono without a window manager) the last open form is kept.
         For Each frm As Form In Application.OpenForms
             frm_principal = frm
-            frm_principal = Form.ActiveForm
+            If Form.ActiveForm IsNot Nothing Then frm_principal = Form.ActiveForm
         Next
 
         Dim gb_roles As GroupBox = New GroupBox

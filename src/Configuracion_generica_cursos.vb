@@ -161,7 +161,8 @@ Public Class Configuracion_generica_cursos
             ' The button Name carries the category id and is later concatenated into the SQL as
             ' the id value. Tag starts as "0" and becomes 1 when the button is marked.
             btm_test = nuevo_objeto(5, dr("id_categoria"), dr("descripcion"), 0)
-            AddHandler btm_test.Click, AddressOf seleccionar_boton
+            ' MouseClick: seleccionar_boton reads MouseEventArgs, and Mono raises Click with EventArgs.Empty.
+            AddHandler btm_test.MouseClick, AddressOf seleccionar_boton
             btm_test.BackColor = System.Drawing.SystemColors.Control
             tlp_botones_categorias.Controls.Add(btm_test, col, row)
             If col < columnas - 1 Then
@@ -244,7 +245,8 @@ Public Class Configuracion_generica_cursos
             ' The button Name carries the role id and is used as the id value in the SQL. Tag
             ' starts as "0" and becomes 1 when the button is marked.
             btm_test = nuevo_objeto(5, dr("id_formacion_rol"), dr("cod_formacion_rol"), 0)
-            AddHandler btm_test.Click, AddressOf seleccionar_boton
+            ' MouseClick: seleccionar_boton reads MouseEventArgs, and Mono raises Click with EventArgs.Empty.
+            AddHandler btm_test.MouseClick, AddressOf seleccionar_boton
             btm_test.BackColor = System.Drawing.SystemColors.Control
             tlp_botones_categorias.Controls.Add(btm_test, col, row)
             If col < columnas - 1 Then
@@ -334,10 +336,10 @@ Public Class Configuracion_generica_cursos
         Dim frm_principal As Form = New Form()
 
         ' After the loop frm_principal holds Form.ActiveForm, the form with focus, not the last
-        ' open form.
+        ' open form. With no active form (Mono without a window manager) it keeps the last open one.
         For Each frm As Form In Application.OpenForms
             frm_principal = frm
-            frm_principal = Form.ActiveForm
+            If Form.ActiveForm IsNot Nothing Then frm_principal = Form.ActiveForm
         Next
         Dim gb_tramos As GroupBox = New GroupBox()
         ' When the active form has no "tramos" group, obtener_groupbox returns an empty GroupBox

@@ -202,7 +202,7 @@ LEFT JOIN (
 LEFT JOIN cptcn_listados AS l 
        ON l.id_proceso_seleccion = fr.id_proceso_seleccion
       AND l.f_eliminar IS NULL
-LEFT JOIN cptcn_formacion_rol_asignado AS r 
+LEFT JOIN (SELECT cod_empleado, MAX(id_rol_asignado) AS id_rol_asignado FROM cptcn_formacion_rol_asignado GROUP BY cod_empleado) AS r 
        ON r.cod_empleado = l.cod_empleado
 WHERE fr.id_proceso_seleccion = @id_proceso_seleccion;
 

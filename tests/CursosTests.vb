@@ -1,5 +1,17 @@
 ''' <summary>Cursos y formación: Configurador_cursos, Formacion, Configuracion_generica_cursos y Asignar_roles.</summary>
 Public Class CursosTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' Cada acción del programa abre conexiones (New Panel_Inicio no las cierra); al acabar cada prueba
+    ''' se cierran las ventanas y se devuelven al servidor, que es compartido, las conexiones del pool.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CerrarVentanas()
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
+        MySqlConnector.MySqlConnection.ClearAllPools()
+    End Sub
 
     Private Const NOMBRE_CURSO As String = "PRUEBA CURSOS AUTO"
 
@@ -284,6 +296,117 @@ Public Class CursosTests
         textos = Pulsar(Control_(Of Button)(Panel(f, "tlp_botonera_desglose_conf_generica"), "bt_menos"))
         Assert.Contains(textos, Function(t) t.Contains("Se han eliminado 1 cursos"))
         Assert.Equal({94000}, Consulta(cursos_conf).Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))))
+        CerrarVentanas()
+    End Sub
+
+    ''' <summary>Clic de ratón con el botón izquierdo (MouseClick, con su MouseEventArgs).</summary>
+    Private Sub ClicRaton(boton As Button)
+        GetType(Control).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boton, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+    End Sub
+
+    Private Function BotonDe(f As Form, grupo As String, nombre As String) As Button
+        Return ControlesDe(Of Button)(ControlesDe(Of GroupBox)(f).First(Function(g) g.Name = grupo)).First(Function(b) b.Name = nombre)
+    End Function
+
+    <Fact>
+    Public Sub Aplica_a_liga_categorias_y_roles_al_curso_requerido_y_los_quita()
+        CerrarVentanas()
+        LimpiarProceso()
+        Dim p = Principal()
+        Dim f = Formacion_(p)
+        Control_(Of ComboBox)(f, "cb_proceso").SelectedValue = PROCESO
+        Seleccionar(RejillaDe(f, "cursos"), "id_curso", 94000)
+        Pulsar(Control_(Of Button)(Panel(f, "tlp_anadir_curso_ind"), "bt_mas"))
+        Dim id_requerida = CInt(FilaRequerida(f, 94000).Cells("id").Value)
+        Assert.Equal(0, CInt(FilaRequerida(f, 94000).Cells("total_requeridos").Value))
+
+        Seleccionar(RejillaDe(f, "formacion_requerida"), "id_curso", 94000)
+        Pulsar(Control_(Of Button)(Panel(f, "tlp_botonera_formacion_requerida"), "bt_aplica_a"))
+        Dim aplica = Ventana(Of Configuracion_generica_cursos)()
+        Assert.Equal(1, aplica.aplica)
+        Assert.Equal(id_requerida, CInt(aplica.cb_aplica.SelectedValue))
+
+        ' "Todos" marca todas las categorías y "Ninguno" las desmarca; luego se marca SOLDADOR 1ª y un rol.
+        Dim soldador = BotonDe(aplica, "gb_categorias", "1")
+        Pulsar(BotonDe(aplica, "gb_categorias", "bt_todos"))
+        Assert.True(ControlesDe(Of Button)(Control_(Of TableLayoutPanel)(ControlesDe(Of GroupBox)(aplica).First(Function(g) g.Name = "gb_categorias"), "tlp_botones_categorias")).All(Function(b) CStr(b.Tag) = "1"))
+        Pulsar(BotonDe(aplica, "gb_categorias", "bt_ninguno"))
+        Assert.Equal("0", CStr(soldador.Tag))
+        ClicRaton(soldador)
+        ClicRaton(BotonDe(aplica, "gb_roles", "94000"))
+        Dim textos = Pulsar(Control_(Of Button)(aplica, "bt_mas"))
+        Assert.Contains(textos, Function(t) t.Contains("Se han añadido 1 categorias y 1 roles."))
+        Dim ligadas = "SELECT CONCAT(IFNULL(id_categoria, ''), '/', IFNULL(id_formacion_rol, '')) FROM cptcn_formacion_aplica_a WHERE f_eliminar IS NULL AND id_formacion_requerida = " & id_requerida & " ORDER BY 1"
+        Assert.Equal({"/94000", "1/"}, Consulta(ligadas).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+        ' Otra vez lo mismo no duplica.
+        Pulsar(Control_(Of Button)(aplica, "bt_mas"))
+        Assert.Equal(2, Consulta(ligadas).Rows.Count)
+
+        ' En Formación, al volver a elegir el proceso, el curso aplica a SOLDADOR 1ª (94000, 94001, 94003).
+        Dim cb = Control_(Of ComboBox)(f, "cb_proceso")
+        cb.SelectedValue = 12
+        cb.SelectedValue = PROCESO
+        Assert.Equal(3, CInt(FilaRequerida(f, 94000).Cells("total_requeridos").Value))
+        Assert.Equal("SOLDADOR 1ª", CStr(FilaRequerida(f, 94000).Cells("aplica_a").Value))
+
+        ' Quitar el rol deja la categoría.
+        ClicRaton(soldador)
+        textos = Pulsar(Control_(Of Button)(aplica, "bt_menos"))
+        Assert.Contains(textos, Function(t) t.Contains("1 roles."))
+        Assert.Equal({"1/"}, Consulta(ligadas).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Asignar_rol_cruza_candidatos_con_roles_sin_duplicar_y_todos_ninguno()
+        CerrarVentanas()
+        LimpiarProceso()
+        Dim p = Principal()
+        Dim f = Formacion_(p)
+        Control_(Of ComboBox)(f, "cb_proceso").SelectedValue = PROCESO
+        Seleccionar(RejillaDe(f, "cursos"), "id_curso", 94000)
+        Pulsar(Control_(Of Button)(Panel(f, "tlp_anadir_curso_ind"), "bt_mas"))
+        Pulsar(Control_(Of Button)(f, "bt_rol"))
+        Dim roles = Ventana(Of Asignar_roles)()
+        Assert.Equal(PROCESO, roles.id_proceso_seleccion)
+        Assert.Equal("PROCESO PRUEBA CURSOS", Control_(Of Label)(roles, "lb_proceso").Text)
+
+        ' Todos marca todos los roles y Ninguno los desmarca.
+        Pulsar(BotonDe(roles, "gb_roles", "bt_todos"))
+        Dim botones_roles = ControlesDe(Of Button)(Control_(Of TableLayoutPanel)(roles, "tlp_botones_categorias"))
+        Assert.True(botones_roles.Count >= 3 AndAlso botones_roles.All(Function(b) CStr(b.Tag) = "1"))
+        Pulsar(BotonDe(roles, "gb_roles", "bt_ninguno"))
+        Assert.True(botones_roles.All(Function(b) CStr(b.Tag) = "0"))
+
+        ' Dos candidatos por un rol.
+        Seleccionar(RejillaDe(roles, "empleados_proceso"), "cod_empleado", 94002, 94003)
+        ClicRaton(BotonDe(roles, "gb_roles", "94000"))
+        Dim textos = Pulsar(Control_(Of Button)(roles, "bt_rol"))
+        Assert.Contains(textos, Function(t) t.Contains("Se han añadido los roles indicados"))
+        Dim asignados = "SELECT cod_empleado FROM cptcn_formacion_rol_asignado WHERE f_eliminar IS NULL AND id_formacion_rol = 94000 AND e_crear = 1 AND id_proceso_seleccion = " & PROCESO & " ORDER BY cod_empleado"
+        Assert.Equal({94002, 94003}, Consulta(asignados).Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))))
+        Assert.Equal({94002, 94003}, RejillaDe(roles, "roles_empleados").Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("cod_empleado").Value)).OrderBy(Function(c) c))
+
+        ' Repetir no duplica.
+        Seleccionar(RejillaDe(roles, "empleados_proceso"), "cod_empleado", 94002, 94003)
+        Pulsar(Control_(Of Button)(roles, "bt_rol"))
+        Assert.Equal(2, Consulta(asignados).Rows.Count)
+
+        ' En Formación el curso requerido pasa a contar a los dos candidatos con rol.
+        Dim cb = Control_(Of ComboBox)(f, "cb_proceso")
+        cb.SelectedValue = 12
+        cb.SelectedValue = PROCESO
+        Assert.Equal(2, CInt(FilaRequerida(f, 94000).Cells("total_requeridos").Value))
+
+        ' Un segundo rol para 94002 no cuenta dos veces al candidato.
+        Seleccionar(RejillaDe(roles, "empleados_proceso"), "cod_empleado", 94002)
+        ClicRaton(BotonDe(roles, "gb_roles", "94000"))
+        ClicRaton(BotonDe(roles, "gb_roles", "1"))
+        Pulsar(Control_(Of Button)(roles, "bt_rol"))
+        cb.SelectedValue = 12
+        cb.SelectedValue = PROCESO
+        Dim tig = FilaRequerida(f, 94000)
+        Assert.Equal({2, 1, 2, 1}, {"total_requeridos", "OK", "PENDIENTE", "RENOVAR"}.Select(Function(c) CInt(tig.Cells(c).Value)))
         CerrarVentanas()
     End Sub
 End Class
