@@ -354,6 +354,18 @@ Public Class CursosTests
         textos = Pulsar(Control_(Of Button)(aplica, "bt_menos"))
         Assert.Contains(textos, Function(t) t.Contains("1 roles."))
         Assert.Equal({"1/"}, Consulta(ligadas).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+
+        ' Desde la barra de configuraciones, lo marcado se liga a la configuración elegida.
+        Consulta("DELETE FROM cptcn_formacion_aplica_a WHERE id_formacion_configuracion_generica = 94000")
+        Seleccionar(RejillaDe(f, "configuracion_generica"), "id", 94000)
+        Pulsar(Control_(Of Button)(Panel(f, "tlp_botonera_conf_generica"), "bt_aplica_a"))
+        Dim aplica_conf = Ventana(Of Configuracion_generica_cursos)()
+        Assert.Equal(2, aplica_conf.aplica)
+        Assert.Equal(94000, CInt(aplica_conf.cb_aplica.SelectedValue))
+        ClicRaton(BotonDe(aplica_conf, "gb_categorias", "4"))
+        textos = Pulsar(Control_(Of Button)(aplica_conf, "bt_mas"))
+        Assert.Contains(textos, Function(t) t.Contains("Se han añadido 1 categorias"))
+        Assert.Equal(4, CInt(Escalar("SELECT id_categoria FROM cptcn_formacion_aplica_a WHERE f_eliminar IS NULL AND id_formacion_requerida IS NULL AND id_formacion_configuracion_generica = 94000")))
         CerrarVentanas()
     End Sub
 
