@@ -1,8 +1,8 @@
--- Semilla del desarrollador "docs" (documentos y correo): una solicitud de alta con un empleado,
--- sobre la que las pruebas de DocumentosTests suben, adjuntan, ven y envían documentos.
+-- Semilla del desarrollador "docs" (documentos y correo): los datos de un empleado en la solicitud
+-- 91001, sobre los que las pruebas de DocumentosTests suben, adjuntan, ven y envían documentos (no
+-- hay fila en cptcn_altasbajas_solicitud: esa solicitud no sale en las pantallas de Altas y Bajas).
 INSERT IGNORE INTO empleados (cod_empleado, apellidos, nombre, dni, dni_num, dni_letra, cod_empleado_creacion) VALUES
  (91001, 'PRUEBA DOCUMENTOS', 'LUCIA', '91001001T', '91001001', 'T', 1);
-INSERT IGNORE INTO cptcn_altasbajas_solicitud (id_solicitud_altabaja, tipo, e_crear) VALUES (91001, 'A', 1);
 INSERT IGNORE INTO cptcn_altasbajas_solicitud_datos (id_dato_solicitud_altabaja, id_solicitud_altabaja, cod_empleado, nombre, nif, e_crear) VALUES
  (91001, 91001, 91001, 'PRUEBA DOCUMENTOS, LUCIA', '91001001T', 1);
 
