@@ -312,11 +312,11 @@ WHERE p.f_eliminar IS NULL AND p.acceso = '1' AND p.cod_empleado = " & cod_emple
         dt_.Columns.Add("f_crear")
         dt_.Rows.Add(id_permiso, id_empleado, acceso, _auth_id, Now())
 
-        ' Looks for a live row holding the opposite access value. If one exists it is flipped in
-        ' place; otherwise a new row is inserted. This keeps one live row per employee and
-        ' permission.
+        ' Looks for the live row of this employee and permission, whatever its access value. If one
+        ' exists it is updated in place; otherwise a new row is inserted. This keeps one live row
+        ' per employee and permission, also when the click lands on the text and not on the box.
         Dim id As String = cnsl.consulta_string("SELECT id_permiso_empleado FROM cptcn_permisos_empleado WHERE id_permiso = " & id_permiso & " 
-AND cod_empleado = " & id_empleado & " AND acceso = " & bloq & " AND f_eliminar IS NULL", "id_permiso_empleado")
+AND cod_empleado = " & id_empleado & " AND f_eliminar IS NULL", "id_permiso_empleado")
 
         If id <> "" Then
             cnsl.update_insert_select_tabla(dt_, "cptcn_permisos_empleado", "id_permiso_empleado", id)

@@ -368,8 +368,6 @@ window w as (PARTITION BY e.cod_empleado ORDER BY hc.f_alta DESC)) SELECT d.* FR
             End If
         Next
 
-        Dim id_empleado = Integer.Parse(preguntas.id_dato(impr_tb_empleado.Text))
-
         'buscamos el tlp
         Dim impr_tlp_notas As New TableLayoutPanel
         For Each control In preguntas.ObtenerControles(Of TableLayoutPanel)(Me)
@@ -383,6 +381,8 @@ window w as (PARTITION BY e.cod_empleado ORDER BY hc.f_alta DESC)) SELECT d.* FR
             MsgBox("Empleado no identificado. Proceso cancelado")
             Exit Sub
         End If
+
+        Dim id_empleado = Integer.Parse(preguntas.id_dato(impr_tb_empleado.Text))
 
         ' Buscar el botón seleccionado y obtener su Tag
         Dim selectedButton = _

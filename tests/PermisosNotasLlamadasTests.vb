@@ -1,0 +1,315 @@
+Imports System.Reflection
+
+''' <summary>Ayudas comunes de las pruebas de Permisos, Block de notas y Consultas de llamadas.</summary>
+Friend Module PermisosNotasLlamadas
+
+    ''' <summary>Acceso como el usuario demo por Panel_Inicio; devuelve la ventana principal.</summary>
+    Public Function EntrarComoDemo() As SeleccionPersonal
+        CerrarVentanas()
+        Dim acceso As New Panel_Inicio
+        acceso.Show()
+        acceso.email.Text = "demo@empresa.example"
+        acceso.password.Text = "demo1234"
+        Contestando(Sub() acceso.btn_autenticar.PerformClick())
+        Return Ventana(Of SeleccionPersonal)()
+    End Function
+
+    ''' <summary>Cierra la sesión abierta (la principal sella la salida) y el resto de ventanas.</summary>
+    Public Sub Salir()
+        For Each principal In Application.OpenForms.OfType(Of SeleccionPersonal).ToList
+            Contestando(Sub() principal.Close())
+        Next
+        CerrarVentanas()
+    End Sub
+
+    ''' <summary>Abre con el método del menú y devuelve el formulario incrustado en su pestaña.</summary>
+    Public Function AbrirDesdeMenu(Of T As Form)(principal As SeleccionPersonal, metodo As String) As T
+        Contestando(Sub() CallByName(principal, metodo, CallType.Method, New Button, EventArgs.Empty))
+        Return ControlesDe(Of T)(principal).LastOrDefault
+    End Function
+
+    Public Function Control(Of T As Control)(contenedor As Control, nombre As String) As T
+        Return ControlesDe(Of T)(contenedor).First(Function(c) c.Name = nombre)
+    End Function
+
+    ''' <summary>Un clic de ratón en un botón: Click con MouseEventArgs, como lo lanza el ratón.</summary>
+    Public Sub ClicRaton(boton As Button)
+        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(boton, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+    End Sub
+End Module
+
+''' <summary>Permisos: el árbol de permisos de un empleado y su efecto en el siguiente acceso.</summary>
+Public Class PermisosTests
+
+    Private Const PERMISO As String = "BlockNotas"
+
+    Private ReadOnly id_permiso As Integer = CInt(Escalar("SELECT id_permiso FROM cptcn_permisos WHERE cod_permiso = '" & PERMISO & "' AND f_eliminar IS NULL"))
+    Private ReadOnly ultima_fila As Long = CLng(Escalar("SELECT IFNULL(MAX(id_permiso_empleado), 0) FROM cptcn_permisos_empleado"))
+
+    Private Function FilasVivas(acceso As Integer) As Long
+        Return CLng(Escalar("SELECT COUNT(*) FROM cptcn_permisos_empleado WHERE f_eliminar IS NULL AND id_permiso = " & id_permiso & " AND cod_empleado = " & DEMO & " AND acceso = '" & acceso & "'"))
+    End Function
+
+    ''' <summary>Abre Permisos desde el menú, elige al usuario demo y devuelve el árbol y el nodo del permiso.</summary>
+    Private Function NodoDelPermiso(principal As SeleccionPersonal, ByRef arbol As TreeView) As TreeNode
+        Dim permisos = AbrirDesdeMenu(Of Permisos)(principal, "abrir_permisos")
+        Control(Of ComboBox)(permisos, "cb_empleados").SelectedValue = DEMO
+        For Each tw In ControlesDe(Of TreeView)(permisos)
+            Dim nodo = tw.Nodes.Find(id_permiso.ToString, True).FirstOrDefault
+            If nodo IsNot Nothing Then
+                arbol = tw
+                Return nodo
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Un clic en el nodo tal como lo lanza el TreeView (NodeMouseClick).</summary>
+    Private Sub Clic(arbol As TreeView, nodo As TreeNode)
+        GetType(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(arbol, {New TreeNodeMouseClickEventArgs(nodo, MouseButtons.Left, 1, 0, 0)})
+    End Sub
+
+    ''' <summary>Deja el permiso del demo como estaba (una fila viva concedida) y quita las filas de la prueba.</summary>
+    Private Sub Restaurar()
+        Salir()
+        Consulta("DELETE FROM cptcn_permisos_empleado WHERE id_permiso_empleado > " & ultima_fila & " AND id_permiso = " & id_permiso & " AND cod_empleado = " & DEMO)
+        If FilasVivas(1) = 0 Then
+            Consulta("UPDATE cptcn_permisos_empleado SET acceso = '1' WHERE f_eliminar IS NULL AND id_permiso = " & id_permiso & " AND cod_empleado = " & DEMO)
+        End If
+    End Sub
+
+    <Fact>
+    Public Sub Quitar_y_conceder_un_permiso_se_ve_en_el_siguiente_acceso()
+        Try
+            Dim arbol As TreeView = Nothing
+            Dim nodo = NodoDelPermiso(EntrarComoDemo(), arbol)
+            Assert.True(nodo.Checked)
+
+            nodo.Checked = False
+            Clic(arbol, nodo)
+            Assert.Equal(0L, FilasVivas(1))
+
+            Dim principal = EntrarComoDemo()
+            Assert.DoesNotContain(PERMISO, principal._permisos_cptcn.Cast(Of String))
+            Dim textos = Contestando(Sub() principal.abrir_blockk_notas(New Button, EventArgs.Empty))
+            Assert.Contains(textos, Function(t) t.Contains("No tiene acceso a " & PERMISO))
+            Assert.Empty(ControlesDe(Of blockNotas)(principal))
+
+            nodo = NodoDelPermiso(principal, arbol)
+            Assert.False(nodo.Checked)
+            nodo.Checked = True
+            Clic(arbol, nodo)
+            Assert.Equal(1L, FilasVivas(1))
+            Assert.Equal(0L, FilasVivas(0))
+
+            principal = EntrarComoDemo()
+            Assert.Contains(PERMISO, principal._permisos_cptcn.Cast(Of String))
+            Assert.NotNull(AbrirDesdeMenu(Of blockNotas)(principal, "abrir_blockk_notas"))
+        Finally
+            Restaurar()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Pulsar_el_texto_de_un_permiso_concedido_no_lo_duplica_y_quitarlo_lo_quita()
+        Try
+            Dim arbol As TreeView = Nothing
+            Dim nodo = NodoDelPermiso(EntrarComoDemo(), arbol)
+            Assert.True(nodo.Checked)
+
+            Clic(arbol, nodo)
+            Assert.Equal(1L, FilasVivas(1))
+
+            nodo.Checked = False
+            Clic(arbol, nodo)
+            Assert.Equal(0L, FilasVivas(1))
+            Assert.DoesNotContain(PERMISO, New Panel_Inicio().recuperar_permisos_cptcn(DEMO).Cast(Of String))
+        Finally
+            Restaurar()
+        End Try
+    End Sub
+End Class
+
+''' <summary>Block de notas: notas fechadas de un empleado, su histórico y el CV por GestorDocumental.</summary>
+Public Class BlocNotasTests
+
+    Private Const EMPLEADO As Integer = 98000
+
+    Private Function AbrirBlocNotas() As blockNotas
+        CerrarVentanas()
+        Dim principal As New SeleccionPersonal With {._auth_id = DEMO}
+        Contestando(Sub() principal.Show())
+        Return AbrirDesdeMenu(Of blockNotas)(principal, "abrir_blockk_notas")
+    End Function
+
+    Private Sub ElegirEmpleado(bloc As blockNotas)
+        Control(Of TextBox)(bloc, "tb_empleado").Text = bloc.todos_datos.First(Function(d) d.StartsWith("(" & EMPLEADO.ToString("000000") & ")"))
+    End Sub
+
+    Private Function Notas() As Long
+        Return CLng(Escalar("SELECT COUNT(*) FROM cptcn_blocknotas WHERE cod_empleado = " & EMPLEADO))
+    End Function
+
+    ''' <summary>Un PDF distinto en cada ejecución (su hash no está aún en uploads).</summary>
+    Private Function NuevoPdf() As String
+        Dim ruta = IO.Path.Combine(IO.Path.GetTempPath(), "cv_" & Guid.NewGuid.ToString("N") & ".pdf")
+        IO.File.WriteAllText(ruta, "%PDF-1.4" & vbLf & "% CV de prueba " & Guid.NewGuid.ToString & vbLf & "%%EOF" & vbLf)
+        Return ruta
+    End Function
+
+    <Fact>
+    Public Sub Dos_notas_salen_en_el_historico_y_el_CV_se_sube_y_se_ve()
+        Dim bloc = AbrirBlocNotas()
+        Dim marca = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim pdf As String = Nothing
+        Dim id_upload As Integer = -1
+        Try
+            ElegirEmpleado(bloc)
+            Dim fechas = {Today.AddDays(-2), Today}
+            For i = 0 To 1
+                Control(Of TextBox)(bloc, "tb_blocknotas").Text = "  Nota " & (i + 1) & " " & marca & "  "
+                Control(Of DateTimePicker)(bloc, "dtp_fecha").Value = fechas(i)
+                Control(Of Button)(bloc, "bt_guardar_notas").PerformClick()
+                Assert.Equal("", Control(Of TextBox)(bloc, "tb_blocknotas").Text)
+            Next
+
+            Dim filas = Consulta("SELECT nota, f_nota, e_crear FROM cptcn_blocknotas WHERE cod_empleado = " & EMPLEADO & " AND nota LIKE '%" & marca & "' ORDER BY id_blocknotas")
+            Assert.Equal(2, filas.Rows.Count)
+            For i = 0 To 1
+                Assert.Equal("Nota " & (i + 1) & " " & marca, filas.Rows(i)("nota"))
+                Assert.Equal(fechas(i), CDate(filas.Rows(i)("f_nota")))
+                Assert.Equal(DEMO, CInt(filas.Rows(i)("e_crear")))
+            Next
+
+            ' Histórico: las notas del captador para el empleado, la más reciente arriba.
+            Dim historico = Control(Of TableLayoutPanel)(bloc, "tlp_historico_notas")
+            Dim notas = ControlesDe(Of TextBox)(historico).Where(Function(t) t.Name = "tb_nota").ToList
+            Assert.Equal("Nota 2 " & marca, notas.First(Function(t) historico.GetRow(t) = 0).Text)
+            Assert.Contains(notas, Function(t) t.Text = "Nota 1 " & marca)
+
+            ' CV: lo que hace subir_documento después del diálogo de fichero.
+            Control(Of RadioButton)(bloc, "rb_curriculum").Checked = True
+            pdf = NuevoPdf()
+            Dim gestor As New GestorDocumental(bloc.id_asunto_, bloc._auth_id, bloc.id_cliente_, 8)
+            id_upload = gestor.subir_documento_solo_uploads(pdf)
+            Assert.True(id_upload > 0)
+            Dim subida = Consulta("SELECT nombre_fichero, extension, id_tipo_fichero, hash FROM uploads WHERE id_upload = " & id_upload).Rows(0)
+            Assert.Equal(IO.Path.GetFileNameWithoutExtension(pdf), subida("nombre_fichero"))
+            Assert.Equal(8, CInt(subida("id_tipo_fichero")))
+            Using sftp As New Renci.SshNet.SftpClient("127.0.0.1", 222, "usuario_sftp", "<SFTP_PASSWORD>")
+                sftp.Connect()
+                Assert.True(sftp.Exists("documentos_empleados/" & id_upload & ".pdf"))
+                sftp.Disconnect()
+            End Using
+            Dim textos = Contestando(Sub() Assert.Equal(-1, gestor.subir_documento_solo_uploads(pdf)))
+            Assert.Contains(textos, Function(t) t.Contains("ya existe"))
+
+            Consulta("INSERT INTO empleados_uploads_cv (id_empleado, id_upload, tipo_cv, id_empleado_creacion, fh_creacion) VALUES (" & EMPLEADO & ", " & id_upload & ", 'personal', " & DEMO & ", NOW())")
+            Contestando(Sub() Control(Of Button)(bloc, "bt_ver").PerformClick())
+            Dim visor = Ventana(Of Visor)()
+            Assert.NotNull(visor)
+            Assert.Equal(id_upload, visor._id_upload)
+            Assert.Equal("documentos_empleados", visor._directory_tipo)
+        Finally
+            CerrarVentanas()
+            If pdf IsNot Nothing Then IO.File.Delete(pdf)
+            Consulta("DELETE FROM cptcn_blocknotas WHERE cod_empleado = " & EMPLEADO & " AND nota LIKE '% " & marca & "';
+DELETE FROM empleados_uploads_cv WHERE id_empleado = " & EMPLEADO & " AND id_upload = " & id_upload & ";
+DELETE FROM uploads WHERE id_upload = " & id_upload & " AND id_tipo_fichero = 8")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Nota_vacia_no_se_guarda_y_sin_empleado_o_sin_tipo_el_documento_se_rechaza()
+        Dim bloc = AbrirBlocNotas()
+        Try
+            ElegirEmpleado(bloc)
+            Dim antes = Notas()
+            Control(Of TextBox)(bloc, "tb_blocknotas").Text = "   " & vbCrLf & "  "
+            Control(Of Button)(bloc, "bt_guardar_notas").PerformClick()
+            Assert.Equal(antes, Notas())
+
+            ' Con empleado y sin tipo de documento marcado; con el tipo Pd, que pide firma digital.
+            Dim textos = Contestando(Sub() Control(Of Button)(bloc, "bt_subir_documento").PerformClick())
+            Assert.Contains(textos, Function(t) t.Contains("Documento no identificado"))
+            Control(Of RadioButton)(bloc, "rb_proteccion_datos").Checked = True
+            textos = Contestando(Sub() Control(Of Button)(bloc, "bt_subir_documento").PerformClick())
+            Assert.Contains(textos, Function(t) t.Contains("firma digital"))
+
+            ' Sin empleado: los dos botones de documento avisan y no siguen.
+            Control(Of TextBox)(bloc, "tb_empleado").Text = ""
+            For Each boton In {"bt_ver", "bt_subir_documento"}
+                textos = Contestando(Sub() Control(Of Button)(bloc, boton).PerformClick())
+                Assert.Contains(textos, Function(t) t.Contains("Empleado no identificado"))
+            Next
+        Finally
+            CerrarVentanas()
+        End Try
+    End Sub
+End Class
+
+''' <summary>Consultas de llamadas: la tabla con sus filtros y los correos "volver a llamar".</summary>
+Public Class LlamadasTests
+
+    Private Const EMPLEADO As Integer = 98000
+    ' Llamadas creadas por las pruebas: una con "volver a llamar" hoy y otra con disponibilidad.
+    Private Const VOLVER As Integer = 98900
+    Private Const DISPONIBLE As Integer = 98901
+
+    Private Sub CrearLlamada(id As Integer, caracteristica As Integer, valor As String, detalle As String)
+        Consulta("INSERT INTO cptcn_conversacion (id_conversacion, cod_empleado, id_proceso_seleccion, id_asunto, e_crear, f_crear) VALUES (" & id & ", " & EMPLEADO & ", 1, 1, " & DEMO & ", NOW());
+INSERT INTO cptcn_datos_caracteristicas_conversacion (id_conversacion, id_caracteristica, id_valor, valor, e_crear, f_crear) VALUES
+(" & id & ", 8, 8, '" & detalle & "', " & DEMO & ", NOW()), (" & id & ", " & caracteristica & ", " & caracteristica & ", '" & valor & "', " & DEMO & ", NOW())")
+    End Sub
+
+    Private Sub BorrarLlamadas()
+        Consulta("DELETE FROM cptcn_datos_caracteristicas_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DISPONIBLE & ");
+DELETE FROM cptcn_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DISPONIBLE & ")")
+    End Sub
+
+    Private Function AbrirLlamadas() As Consultas_llamadas
+        CerrarVentanas()
+        Dim principal As New SeleccionPersonal With {._auth_id = DEMO}
+        Contestando(Sub() principal.Show())
+        Return AbrirDesdeMenu(Of Consultas_llamadas)(principal, "abrir_consulta_llamadas")
+    End Function
+
+    ''' <summary>Las llamadas de la tabla que se ve ahora (todas sus páginas).</summary>
+    Private Function LlamadasEnTabla(llamadas As Consultas_llamadas) As List(Of Integer)
+        Dim tabla = ControlesDe(Of dgv_paginado)(llamadas).Last
+        Return tabla.dt_original.Rows.Cast(Of DataRow).Where(Function(r) Not IsDBNull(r("id_conversacion"))).Select(Function(r) CInt(r("id_conversacion"))).ToList
+    End Function
+
+    <Fact>
+    Public Sub La_tabla_filtra_por_volver_a_llamar_y_disponible_y_se_resetea()
+        BorrarLlamadas()
+        Dim hoy = Today.ToString("dd-MM-yyyy")
+        CrearLlamada(VOLVER, 14, hoy, "Prueba volver a llamar")
+        CrearLlamada(DISPONIBLE, 10, hoy, "Prueba disponible")
+        Try
+            Dim llamadas = AbrirLlamadas()
+            Dim ids = LlamadasEnTabla(llamadas)
+            Assert.Contains(VOLVER, ids)
+            Assert.Contains(DISPONIBLE, ids)
+
+            Contestando(Sub() ClicRaton(Control(Of Button)(llamadas, "bt_volver_a_llamar")))
+            ids = LlamadasEnTabla(llamadas)
+            Assert.Contains(VOLVER, ids)
+            Assert.DoesNotContain(DISPONIBLE, ids)
+            Assert.Equal(Color.PaleGreen, Control(Of Button)(llamadas, "bt_volver_a_llamar").BackColor)
+
+            Contestando(Sub() ClicRaton(Control(Of Button)(llamadas, "bt_disponible")))
+            ids = LlamadasEnTabla(llamadas)
+            Assert.Contains(DISPONIBLE, ids)
+            Assert.DoesNotContain(VOLVER, ids)
+
+            Contestando(Sub() ClicRaton(Control(Of Button)(llamadas, "bt_resetear_tabla")))
+            ids = LlamadasEnTabla(llamadas)
+            Assert.Contains(VOLVER, ids)
+            Assert.Contains(DISPONIBLE, ids)
+        Finally
+            CerrarVentanas()
+            BorrarLlamadas()
+        End Try
+    End Sub
+End Class
