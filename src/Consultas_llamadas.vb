@@ -301,7 +301,7 @@ GROUP BY c.id_conversacion " & condicion & ";"
     ''' Pressing a filter button marks it (PaleGreen, Tag 1) and resets every other header button to
     ''' Tag 0. That includes the Asunto, Proceso and Cliente toggles set through seleccionar_boton.
     ''' </summary>
-    Public Function consultar_llamadas(sender As Button, e As MouseEventArgs)
+    Public Function consultar_llamadas(sender As Button, e As EventArgs)
         Dim bt As New Button
         bt = sender
         For Each bt_control As Control In tlp_encabezado.Controls

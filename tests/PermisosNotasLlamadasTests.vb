@@ -32,10 +32,6 @@ Friend Module PermisosNotasLlamadas
         Return ControlesDe(Of T)(contenedor).First(Function(c) c.Name = nombre)
     End Function
 
-    ''' <summary>Un clic de ratón en un botón: Click con MouseEventArgs, como lo lanza el ratón.</summary>
-    Public Sub ClicRaton(boton As Button)
-        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(boton, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
-    End Sub
 End Module
 
 ''' <summary>Permisos: el árbol de permisos de un empleado y su efecto en el siguiente acceso.</summary>
@@ -213,6 +209,13 @@ Public Class BlocNotasTests
         Finally
             CerrarVentanas()
             If pdf IsNot Nothing Then IO.File.Delete(pdf)
+            If id_upload > 0 Then
+                Using sftp As New Renci.SshNet.SftpClient("127.0.0.1", 222, "usuario_sftp", "<SFTP_PASSWORD>")
+                    sftp.Connect()
+                    If sftp.Exists("documentos_empleados/" & id_upload & ".pdf") Then sftp.DeleteFile("documentos_empleados/" & id_upload & ".pdf")
+                    sftp.Disconnect()
+                End Using
+            End If
             Consulta("DELETE FROM cptcn_blocknotas WHERE cod_empleado = " & EMPLEADO & " AND nota LIKE '% " & marca & "';
 DELETE FROM empleados_uploads_cv WHERE id_empleado = " & EMPLEADO & " AND id_upload = " & id_upload & ";
 DELETE FROM uploads WHERE id_upload = " & id_upload & " AND id_tipo_fichero = 8")
@@ -280,6 +283,7 @@ DELETE FROM cptcn_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DIS
         Return tabla.dt_original.Rows.Cast(Of DataRow).Where(Function(r) Not IsDBNull(r("id_conversacion"))).Select(Function(r) CInt(r("id_conversacion"))).ToList
     End Function
 
+    ' Con Mono un clic de ratón en un botón lanza Click con EventArgs vacíos, como PerformClick.
     <Fact>
     Public Sub La_tabla_filtra_por_volver_a_llamar_y_disponible_y_se_resetea()
         BorrarLlamadas()
@@ -292,18 +296,18 @@ DELETE FROM cptcn_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DIS
             Assert.Contains(VOLVER, ids)
             Assert.Contains(DISPONIBLE, ids)
 
-            Contestando(Sub() ClicRaton(Control(Of Button)(llamadas, "bt_volver_a_llamar")))
+            Contestando(Sub() Control(Of Button)(llamadas, "bt_volver_a_llamar").PerformClick())
             ids = LlamadasEnTabla(llamadas)
             Assert.Contains(VOLVER, ids)
             Assert.DoesNotContain(DISPONIBLE, ids)
             Assert.Equal(Color.PaleGreen, Control(Of Button)(llamadas, "bt_volver_a_llamar").BackColor)
 
-            Contestando(Sub() ClicRaton(Control(Of Button)(llamadas, "bt_disponible")))
+            Contestando(Sub() Control(Of Button)(llamadas, "bt_disponible").PerformClick())
             ids = LlamadasEnTabla(llamadas)
             Assert.Contains(DISPONIBLE, ids)
             Assert.DoesNotContain(VOLVER, ids)
 
-            Contestando(Sub() ClicRaton(Control(Of Button)(llamadas, "bt_resetear_tabla")))
+            Contestando(Sub() Control(Of Button)(llamadas, "bt_resetear_tabla").PerformClick())
             ids = LlamadasEnTabla(llamadas)
             Assert.Contains(VOLVER, ids)
             Assert.Contains(DISPONIBLE, ids)
