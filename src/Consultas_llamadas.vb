@@ -299,13 +299,14 @@ GROUP BY c.id_conversacion " & condicion & ";"
 
     ''' <summary>
     ''' Pressing a filter button marks it (PaleGreen, Tag 1) and resets every other header button to
-    ''' Tag 0. That includes the Asunto, Proceso and Cliente toggles set through seleccionar_boton.
+    ''' Tag 0. That includes the Asunto, Proceso and Cliente toggles set through seleccionar_boton,
+    ''' but not the two mail buttons, whose Tag holds the days of their reminder.
     ''' </summary>
     Public Function consultar_llamadas(sender As Button, e As EventArgs)
         Dim bt As New Button
         bt = sender
         For Each bt_control As Control In tlp_encabezado.Controls
-            If TypeOf bt_control Is Button Then
+            If TypeOf bt_control Is Button AndAlso Not bt_control.Name.StartsWith("bt_mail") Then
                 bt = bt_control
                 If bt.Name = sender.Name Then
                     bt.BackColor = Color.PaleGreen

@@ -258,6 +258,8 @@ Public Class LlamadasTests
     ' Llamadas creadas por las pruebas: una con "volver a llamar" hoy y otra con disponibilidad.
     Private Const VOLVER As Integer = 98900
     Private Const DISPONIBLE As Integer = 98901
+    Private Const SEMANA As Integer = 98902
+    Private Const BUZON As String = "/var/mail/buzon/new"
 
     Private Sub CrearLlamada(id As Integer, caracteristica As Integer, valor As String, detalle As String)
         Consulta("INSERT INTO cptcn_conversacion (id_conversacion, cod_empleado, id_proceso_seleccion, id_asunto, e_crear, f_crear) VALUES (" & id & ", " & EMPLEADO & ", 1, 1, " & DEMO & ", NOW());
@@ -266,8 +268,8 @@ INSERT INTO cptcn_datos_caracteristicas_conversacion (id_conversacion, id_caract
     End Sub
 
     Private Sub BorrarLlamadas()
-        Consulta("DELETE FROM cptcn_datos_caracteristicas_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DISPONIBLE & ");
-DELETE FROM cptcn_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DISPONIBLE & ")")
+        Consulta("DELETE FROM cptcn_datos_caracteristicas_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DISPONIBLE & ", " & SEMANA & ");
+DELETE FROM cptcn_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DISPONIBLE & ", " & SEMANA & ")")
     End Sub
 
     Private Function AbrirLlamadas() As Consultas_llamadas
@@ -311,6 +313,50 @@ DELETE FROM cptcn_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DIS
             ids = LlamadasEnTabla(llamadas)
             Assert.Contains(VOLVER, ids)
             Assert.Contains(DISPONIBLE, ids)
+        Finally
+            CerrarVentanas()
+            BorrarLlamadas()
+        End Try
+    End Sub
+
+    ''' <summary>Los correos "volver a llamar" que llegan al buzón después de desde, con la marca en su cuerpo.</summary>
+    Private Function Correos(desde As DateTime, marca As String) As List(Of String)
+        Dim hallados As New List(Of String)
+        For intento = 1 To 40
+            hallados = IO.Directory.GetFiles(BUZON).Where(Function(f) IO.File.GetLastWriteTimeUtc(f) >= desde) _
+                .Select(Function(f) IO.File.ReadAllText(f).Replace("=" & vbCrLf, "").Replace("=" & vbLf, "")) _
+                .Where(Function(t) t.Contains("Subject: Recordatorio: Volver a llamar") AndAlso t.Contains(marca) AndAlso t.Contains("X-Original-To: seleccion1@")).ToList
+            If hallados.Count > 0 Then Exit For
+            Threading.Thread.Sleep(250)
+        Next
+        Return hallados
+    End Function
+
+    <Fact>
+    Public Sub Los_correos_volver_a_llamar_del_dia_y_de_la_semana_llegan_al_buzon()
+        BorrarLlamadas()
+        Dim marca = Guid.NewGuid.ToString("N").Substring(0, 10)
+        CrearLlamada(VOLVER, 14, Today.ToString("dd-MM-yyyy"), "Llamar hoy " & marca)
+        CrearLlamada(SEMANA, 14, Today.AddDays(3).ToString("dd-MM-yyyy"), "Llamar en tres dias " & marca)
+        Try
+            Dim llamadas = AbrirLlamadas()
+            ' Un filtro antes del correo: los botones de correo guardan sus días.
+            Contestando(Sub() Control(Of Button)(llamadas, "bt_disponible").PerformClick())
+
+            Dim desde = DateTime.UtcNow.AddSeconds(-1)
+            Dim textos = Contestando(Sub() Control(Of Button)(llamadas, "bt_mail_volver_a_llamar_1").PerformClick())
+            Assert.Empty(textos)
+            Dim dia = Correos(desde, marca)
+            Assert.Single(dia)
+            Assert.Contains("Llamar hoy " & marca, dia(0))
+            Assert.DoesNotContain("Llamar en tres dias " & marca, dia(0))
+            Assert.Contains("Cc: supervision", dia(0))
+
+            textos = Contestando(Sub() Control(Of Button)(llamadas, "bt_mail_volver_a_llamar_7").PerformClick())
+            Assert.Empty(textos)
+            Dim semana = Correos(desde, "Llamar en tres dias " & marca)
+            Assert.Single(semana)
+            Assert.Contains("Llamar hoy " & marca, semana(0))
         Finally
             CerrarVentanas()
             BorrarLlamadas()
