@@ -319,13 +319,17 @@ DELETE FROM cptcn_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DIS
         End Try
     End Sub
 
-    ''' <summary>Los correos "volver a llamar" que llegan al buzón después de desde, con la marca en su cuerpo.</summary>
+    ''' <summary>
+    ''' Los correos "volver a llamar" que llegan al buzón Maildir del SMTP local después de desde con la
+    ''' marca en su cuerpo (quoted-printable, sin los saltos suaves), uno por Message-Id.
+    ''' </summary>
     Private Function Correos(desde As DateTime, marca As String) As List(Of String)
         Dim hallados As New List(Of String)
         For intento = 1 To 40
             hallados = IO.Directory.GetFiles(BUZON).Where(Function(f) IO.File.GetLastWriteTimeUtc(f) >= desde) _
                 .Select(Function(f) IO.File.ReadAllText(f).Replace("=" & vbCrLf, "").Replace("=" & vbLf, "")) _
-                .Where(Function(t) t.Contains("Subject: Recordatorio: Volver a llamar") AndAlso t.Contains(marca) AndAlso t.Contains("X-Original-To: seleccion1@")).ToList
+                .Where(Function(t) t.Contains("Subject: Recordatorio: Volver a llamar") AndAlso t.Contains(marca)) _
+                .GroupBy(Function(t) Text.RegularExpressions.Regex.Match(t, "(?im)^Message-Id:.*$").Value).Select(Function(g) g.First).ToList
             If hallados.Count > 0 Then Exit For
             Threading.Thread.Sleep(250)
         Next
