@@ -9,6 +9,7 @@ Partial Public Class Nuevo_Alojamiento
 
         Dim dt As New Data.DataTable
         dt = crear_dt_alojamientos()
+        If dt Is Nothing Then Exit Sub
 
         Dim dtg As New DataGridView
 
@@ -86,10 +87,7 @@ Partial Public Class Nuevo_Alojamiento
             MsgBox("fechas no validas, revisar checkin/checkout. Proceso cancelado")
             Exit Sub
 
-        ElseIf Not dt.Rows(0)("id_hotel") > 0 _
-                Or Not dt.Rows(0)("id_tipo_habitacion") > 0 _
-                Or Not dt.Rows(0)("id_regimen_alojamiento") > 0 _
-                Or Not dt.Rows(0)("id_canal_reserva") > 0 Then
+        ElseIf Not {"id_hotel", "id_tipo_habitacion", "id_regimen_alojamiento", "id_canal_reserva"}.All(AddressOf dt.Columns.Contains) Then
 
             MsgBox("Datos incompletos")
             Exit Sub
@@ -105,7 +103,7 @@ Partial Public Class Nuevo_Alojamiento
         Dim nombre As String
 
         Dim dt_reservas As New Data.DataTable
-        dt_reservas = crear_dt_alojamientos()
+        dt_reservas = dt.Copy
 
         Dim nombre_empleado As String
         Dim id_hotel_requerido_num As Integer
@@ -211,7 +209,7 @@ Partial Public Class Nuevo_Alojamiento
 
         Else
             'insertamos la reserva
-            If (Not dt_reservas.Rows(0)("cod_empleado") > 0) Then
+            If Not dt_reservas.Columns.Contains("cod_empleado") Then
 
                 MsgBox("Datos incompletos")
                 Exit Sub
@@ -247,9 +245,9 @@ Partial Public Class Nuevo_Alojamiento
         End If
 
 
-        For Each prueba_general As DateTimePicker In cptcn.ObtenerControles(Of DateTimePicker)(Me.gb_multiple)
+        For Each prueba_general As TableLayoutPanel In cptcn.ObtenerControles(Of TableLayoutPanel)(Me.gb_multiple)
 
-            gb_multiple.Name = "Multiple / Compartido"
+            gb_multiple.Text = "Multiple / Compartido"
             gb_multiple.Controls.Remove(prueba_general)
 
         Next

@@ -231,14 +231,14 @@ Partial Public Class Nuevo_Alojamiento
             dr("destino") = destino
         End If
 
-        ' Causa stays 1 whenever the dialog is not accepted. The message does not stop the build,
-        ' so the row is still returned with id_causa = 1.
+        ' If the dialog is not accepted, no row is returned (Nothing) and the caller stops.
         Dim causa As Integer = 1
         Dim formCausa As New Causas_checkout
         If formCausa.ShowDialog() = DialogResult.OK Then
             causa = formCausa.id_causa
         Else
             MessageBox.Show("Operación cancelada.")
+            Return Nothing
         End If
         ' Unlike the optional fields, these closing columns are always present in the row.
         dt.Columns.Add("id_causa")

@@ -134,7 +134,7 @@ Partial Public Class Nuevo_Alojamiento
 
         ' The boxes were checked as text above. This checks the values the built row carries,
         ' after id_dato has turned the texts into ids.
-        If Not dt_reservas.Rows(0).Item("id_medio_transporte") > 0 Or Not dt_reservas.Rows(0).Item("id_agencia") > 0 Or dt_reservas.Rows(0).Item("origen").ToString.Length <= 0 Or dt_reservas.Rows(0).Item("destino").ToString.Length <= 0 Then
+        If Not {"id_medio_transporte", "id_agencia", "origen", "destino"}.All(AddressOf dt_reservas.Columns.Contains) Then
             MsgBox("Datos incompletos")
             Exit Sub
         End If
@@ -184,7 +184,7 @@ Partial Public Class Nuevo_Alojamiento
 
             ' The single-employee path needs the code read from tb_cod_empleado_seleccionado to be
             ' greater than zero.
-            If Not dt_reservas_1.Rows(0).Item("cod_empleado") > 0 Then
+            If Not dt_reservas_1.Columns.Contains("cod_empleado") Then
                 MsgBox("Datos incompletos")
                 Exit Sub
             End If
@@ -341,10 +341,9 @@ Partial Public Class Nuevo_Alojamiento
             Dim tb_observaciones_internas = New TextBox
             If ctrl.Name = "tb_observaciones_internas" Then
                 tb_observaciones_internas = ctrl
-                ' An empty box gives the number 0, which becomes the text "0" in this String
-                ' variable. This column, texto_viaje, origen and destino are therefore added even
-                ' when nothing was typed.
-                observaciones = IIf(tb_observaciones_internas.Text = "", 0, tb_observaciones_internas.Text)
+                ' An empty box gives "", so this column, texto_viaje, origen and destino are left
+                ' out when nothing was typed.
+                observaciones = IIf(tb_observaciones_internas.Text = "", "", tb_observaciones_internas.Text)
                 Exit For
             End If
         Next
@@ -353,7 +352,7 @@ Partial Public Class Nuevo_Alojamiento
             Dim tb_observaciones_transporte = New TextBox
             If ctrl.Name = "tb_observaciones_transporte" Then
                 tb_observaciones_transporte = ctrl
-                observaciones_ = IIf(tb_observaciones_transporte.Text = "", 0, tb_observaciones_transporte.Text)
+                observaciones_ = IIf(tb_observaciones_transporte.Text = "", "", tb_observaciones_transporte.Text)
                 Exit For
             End If
         Next
@@ -401,7 +400,7 @@ Partial Public Class Nuevo_Alojamiento
             Dim tb_origen_ida = New TextBox
             If ctrl.Name = "tb_origen_ida" Then
                 tb_origen_ida = ctrl
-                origen = IIf(tb_origen_ida.Text = "", 0, tb_origen_ida.Text)
+                origen = IIf(tb_origen_ida.Text = "", "", tb_origen_ida.Text)
                 Exit For
             End If
         Next
@@ -410,7 +409,7 @@ Partial Public Class Nuevo_Alojamiento
             Dim tb_destino_ida = New TextBox
             If ctrl.Name = "tb_destino_ida" Then
                 tb_destino_ida = ctrl
-                destino = IIf(tb_destino_ida.Text = "", 0, tb_destino_ida.Text)
+                destino = IIf(tb_destino_ida.Text = "", "", tb_destino_ida.Text)
                 Exit For
             End If
         Next

@@ -155,7 +155,7 @@ WHERE vr.id_viaje_reserva = " & id_viaje_reserva)
             tb_empleado_seleccionado.Text = row("nombre_completo")
             tb_cod_empleado_seleccionado.Text = row("cod_empleado")
 
-            tb_destino_obra.Text = IIf(IsDBNull(row("destino")), "", row("destino"))
+            tb_destino_obra.Text = IIf(IsDBNull(row("destino_obra")), "", row("destino_obra"))
             ' Because of the alias, the requester's name goes to tb_solicitante and the code to
             ' tb_cod_solicitante.
             tb_solicitante.Text = IIf(IsDBNull(row("cod_solicitante")), "", row("cod_solicitante"))

@@ -220,7 +220,6 @@ Partial Public Class Nuevo_Alojamiento
         cb_camiar_delegacion = c.nuevo_objeto(1, "cb_camiar_delegacion", "", 7)
         Dim dt_delegaciones As New DataTable
         dt_delegaciones = c.consulta_datatable("SELECT DISTINCT id_delegacion as codigo, ucase(delegacion) as nombre FROM delegaciones WHERE id_empresa IN(1,3) AND cod_tipo NOT IN('Eliminada');")
-        c.cargar_combobox(cb_camiar_delegacion, dt_delegaciones, "nombre", "codigo")
         tlp_Botones_lista_reservas.Controls.Add(cb_camiar_delegacion, 6, 0)
 
         Dim bt_cambiar_delegacion As New Button
@@ -255,6 +254,9 @@ Partial Public Class Nuevo_Alojamiento
         tlp_nuevo_alojamiento.Controls.Add(gb_listado_reservas, 0, 6)
         tlp_nuevo_alojamiento.SetRowSpan(gb_listado_reservas, 6)
         tlp_nuevo_alojamiento.SetColumnSpan(gb_listado_reservas, 10)
+        ' The delegations are bound once the list is on the form: under Mono a combo bound before,
+        ' next to the already bound grid, is left with no items.
+        c.cargar_combobox(cb_camiar_delegacion, dt_delegaciones, "nombre", "codigo")
         ' One ToolTip instance serves every button and text box in the list.
         Dim tp_2 As New ToolTip
         ' This has to run after the controls are added to gb_listado_reservas, because the search

@@ -342,21 +342,21 @@ Partial Class Nuevo_Alojamiento
         ' The query filters on a single id_hotel, so at most one row is expected. With no row,
         ' every field keeps its empty initial text.
         For Each row In dt_hoteles.Rows
-            ' NULL columns are shown as "_" rather than as an empty field.
-            tb_hotel.Text = If(IsDBNull(row.Item("cod_hotel")), "_", row.Item("cod_hotel"))
-            tb_id_hotel.Text = If(IsDBNull(row.Item("id_hotel")), "_", row.Item("id_hotel"))
-            tb_direccion.Text = If(IsDBNull(row.Item("direccion")), "_", row.Item("direccion"))
-            tb_poblacion.Text = If(IsDBNull(row.Item("poblacion")), "_", row.Item("poblacion"))
-            tb_cod_postal.Text = If(IsDBNull(row.Item("codigo_postal")), "_", row.Item("codigo_postal"))
-            tb_com_autonoma.Text = If(IsDBNull(row.Item("comunidad_autonoma")), "_", row.Item("comunidad_autonoma"))
-            cb_provincia.Text = If(IsDBNull(row.Item("provincia")), "_", row.Item("provincia"))
-            tb_pais.Text = If(IsDBNull(row.Item("pais")), "_", row.Item("pais"))
-            tb_destino.Text = If(IsDBNull(row.Item("destino")), "_", row.Item("destino"))
-            tb_telefono.Text = If(IsDBNull(row.Item("telefono")), "_", row.Item("telefono"))
-            tb_email.Text = If(IsDBNull(row.Item("e_mail")), "_", row.Item("e_mail"))
-            tb_contacto.Text = If(IsDBNull(row.Item("contacto")), "_", row.Item("contacto"))
-            tb_coordenadas.Text = If(IsDBNull(row.Item("coordenadas")), "_", row.Item("coordenadas"))
-            tb_observaciones.Text = If(IsDBNull(row.Item("observaciones")), "_", row.Item("observaciones"))
+            ' NULL columns are shown as an empty field, which the save leaves out.
+            tb_hotel.Text = If(IsDBNull(row.Item("cod_hotel")), "", row.Item("cod_hotel"))
+            tb_id_hotel.Text = If(IsDBNull(row.Item("id_hotel")), "", row.Item("id_hotel"))
+            tb_direccion.Text = If(IsDBNull(row.Item("direccion")), "", row.Item("direccion"))
+            tb_poblacion.Text = If(IsDBNull(row.Item("poblacion")), "", row.Item("poblacion"))
+            tb_cod_postal.Text = If(IsDBNull(row.Item("codigo_postal")), "", row.Item("codigo_postal"))
+            tb_com_autonoma.Text = If(IsDBNull(row.Item("comunidad_autonoma")), "", row.Item("comunidad_autonoma"))
+            cb_provincia.Text = If(IsDBNull(row.Item("provincia")), "", row.Item("provincia"))
+            tb_pais.Text = If(IsDBNull(row.Item("pais")), "", row.Item("pais"))
+            tb_destino.Text = If(IsDBNull(row.Item("destino")), "", row.Item("destino"))
+            tb_telefono.Text = If(IsDBNull(row.Item("telefono")), "", row.Item("telefono"))
+            tb_email.Text = If(IsDBNull(row.Item("e_mail")), "", row.Item("e_mail"))
+            tb_contacto.Text = If(IsDBNull(row.Item("contacto")), "", row.Item("contacto"))
+            tb_coordenadas.Text = If(IsDBNull(row.Item("coordenadas")), "", row.Item("coordenadas"))
+            tb_observaciones.Text = If(IsDBNull(row.Item("observaciones")), "", row.Item("observaciones"))
         Next
         ' Every type is cleared first, so only the types returned by the query below end up
         ' checked and priced.
