@@ -128,10 +128,12 @@ Public Class Empleado
             Next
 
             If collection.Count = 1 Then
-                lbx.Items.AddRange(collection)
-                lbx.SetSelected(0, True)
-                elegirEmpleado(lbx, tb)
-
+                'El único elemento pasa directo a la caja: Mono falla al seleccionar en una lista
+                'oculta sin alto (ArgumentOutOfRange en ListBox.GetItemRectangle)
+                RemoveHandler tb.TextChanged, AddressOf tb_TextChanged
+                tb.Text = collection(0)
+                AddHandler tb.TextChanged, AddressOf tb_TextChanged
+                lbx.Items.Clear()
                 lbx.Hide()
 
             ElseIf collection.Count = 0 Then

@@ -155,7 +155,7 @@ Partial Public Class Nuevo_Alojamiento
         ' "nombre" and "codigo" must match the column aliases returned by cargar_asuntos.
         cb_asunto = cCaptador.cargar_combobox(cb_asunto, dtAsuntos, "nombre", "codigo")
 
-        AddHandler dtp_f_solicitud.Click, AddressOf dtp_MouseDown
+        AddHandler dtp_f_solicitud.MouseDown, AddressOf dtp_MouseDown
 
     End Sub
 

@@ -333,13 +333,13 @@ FROM cptcn_viajes_agencias WHERE f_eliminar IS NULL ORDER BY cod_agencia ASC"
         Dim dtp_chekin As New DateTimePicker
         lb_chekin = f.nuevo_objeto(4, "lb_chekin", "Chek In", "")
         dtp_chekin = f.nuevo_objeto(3, "dtp_chekin", "", "")
-        AddHandler dtp_chekin.Click, AddressOf dtp_MouseDown
+        AddHandler dtp_chekin.MouseDown, AddressOf dtp_MouseDown
 
         Dim lb_chekout As New Label
         Dim dtp_chekout As New DateTimePicker
         lb_chekout = f.nuevo_objeto(4, "lb_chekout", "Chek Out", "")
         dtp_chekout = f.nuevo_objeto(3, "dtp_chekout", "", "")
-        AddHandler dtp_chekout.Click, AddressOf dtp_MouseDown
+        AddHandler dtp_chekout.MouseDown, AddressOf dtp_MouseDown
 
         Dim bt_generar_alojamiento As New Button
         bt_generar_alojamiento = f.nuevo_objeto(5, "bt_generar_alojamiento", "", "Crea nuevo alojamiento en la bbdd")

@@ -155,14 +155,14 @@ Partial Public Class Nuevo_Alojamiento
 
         lb_ida = c.nuevo_objeto(4, "lb_ida", "Ida", "")
         dtp_ida = c.nuevo_objeto(3, "dtp_ida", "", "")
-        AddHandler dtp_ida.Click, AddressOf dtp_MouseDown
+        AddHandler dtp_ida.MouseDown, AddressOf dtp_MouseDown
 
         Dim dtp_vuelta As New DateTimePicker
         Dim lb_vuelta As New Label
 
         lb_vuelta = c.nuevo_objeto(4, "lb_vuelta", "Vuelta", "")
         dtp_vuelta = c.nuevo_objeto(3, "dtp_vuelta", "", "")
-        AddHandler dtp_vuelta.Click, AddressOf dtp_MouseDown
+        AddHandler dtp_vuelta.MouseDown, AddressOf dtp_MouseDown
         lb_vuelta.Visible = False
         dtp_vuelta.Visible = False
 
