@@ -427,8 +427,9 @@ INSERT INTO cptcn_causas_check_out (id_causa, cod_causa) VALUES (1, 'FIN DE OBRA
 INSERT INTO cptcn_viajes_medios_transporte (id_medio_transporte, cod_medio_transporte, e_crear, f_crear) VALUES
  (1, 'AVION', 1, NOW()), (2, 'TREN', 1, NOW()), (3, 'AUTOBUS', 1, NOW());
 INSERT INTO cptcn_viajes_agencias (id_agencia, cod_agencia, e_crear, f_crear) VALUES (1, 'VIAJES DEMO', 1, NOW());
+-- origen/destino hold id_delegacion: Opciones_cierre_desplazamientos looks them up by the ids of its combos.
 INSERT INTO cptcn_desplazamientos (origen, destino, estimado_trayecto, estimado_ida_vuelta) VALUES
- ('BARCELONA', 'MADRID', 120.00, 240.00), ('SEVILLA', 'MADRID', 100.00, 200.00);
+ ('2', '1', 120.00, 240.00), ('3', '1', 100.00, 200.00);
 
 INSERT INTO cptcn_hotel_reservas (id_hotel_reserva, cod_empleado, id_hotel, id_asunto, id_tipo_habitacion, id_regimen_alojamiento, id_canal_reserva,
   checkin, checkout, solicitante, f_solicitud, observaciones, importe, destino, descuento_empleado, compartida, e_crear, f_crear) VALUES

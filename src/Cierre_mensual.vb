@@ -77,8 +77,8 @@ Public Class Cierre_mensual
         ' Type 3 returns a DateTimePicker, which replaces the one created on the line above.
         dtp_filtro_mensual = nuevo_objeto(3, "dtp_filtro_mensual", "", 5)
         ' The listing is built only from this handler. Load does not call it, so no grid shows
-        ' until the date text changes.
-        AddHandler dtp_filtro_mensual.TextChanged, AddressOf filtro_mensual_listado_reservas
+        ' until the date changes (ValueChanged: Mono's picker raises no TextChanged).
+        AddHandler dtp_filtro_mensual.ValueChanged, AddressOf filtro_mensual_listado_reservas
         tlp_crear_dtp_firmantes.Controls.Add(dtp_filtro_mensual, 0, 0)
 
         Return tlp_crear_dtp_firmantes
@@ -554,11 +554,11 @@ Public Class Cierre_mensual
 
             consultas.update_insert_select_tabla(dt, "cptcn_hotel_reservas", "id_hotel_reserva", id_controlador)
             MsgBox("Se han modificado los datos indicados")
-
-            'Limpio la fecha y ao que acabo de subir a la BD. Asi solo puedo ir uno por uno
-            ' Combina el año y el mes actuales del DTP con el día 1
-            dtp.Value = DateSerial(Year(dtp.Value), Month(dtp.Value), 1)
         Next
+
+        'Limpio la fecha y ao que acabo de subir a la BD, tras la última fila: el cambio recarga la rejilla
+        ' Combina el año y el mes actuales del DTP con el día 1
+        dtp.Value = DateSerial(Year(dtp.Value), Month(dtp.Value), 1)
 
     End Sub
 

@@ -343,15 +343,15 @@ Public Class Opciones_cierre_desplazamientos
                     lb_importe = ctrl
 
                     If lb_importe.Name = "lb_importe" Then
-                        ' The label text is converted to Double, so it must hold a number in the
-                        ' current culture's format.
-                        al_importe = lb_importe.Text
+                        ' The label holds the amount in the current culture's format; while it
+                        ' still reads "Importe" (no list changed) or is empty (no route), 0.
+                        Double.TryParse(lb_importe.Text, al_importe)
                     End If
                 Next
                 'CREAMOS ARRAY PARA EL UPDATE EN cptcn_hotel_reservas
                 dt.Columns.Add("compensacion_por_desplazamiento")
-                dt.Columns.Add("origen")
-                dt.Columns.Add("destino")
+                dt.Columns.Add("origen_despl")
+                dt.Columns.Add("destino_despl")
                 dt.Columns.Add("importe_compensacion")
                 dt.Columns.Add("e_crear")
                 dt.Columns.Add("f_crear")
@@ -397,13 +397,13 @@ Public Class Opciones_cierre_desplazamientos
             ss.update_insert_select_tabla(dt, "cptcn_hotel_reservas", "id_hotel_reserva", id_tabla_cancelado)
 
             MsgBox("Se han modificado los datos indicados")
-            Me.Close()
-            ' The caller's date picker is moved to day 1 of its current month, for example 17/05
-            ' becomes 01/05.
-            dtp.Value = DateSerial(Year(dtp.Value), Month(dtp.Value), 1)
-            ' The F4 keystroke goes to whichever window is active. It is sent after Close so that
-            ' it reaches the calling screen.
-            SendKeys.Send("{F4}")
         Next
+        Me.Close()
+        ' After the last row, the caller's date picker is moved to day 1 of its current month, for
+        ' example 17/05 becomes 01/05; that change (only if the day was not already 1) reloads its grid.
+        dtp.Value = DateSerial(Year(dtp.Value), Month(dtp.Value), 1)
+        ' The F4 keystroke goes to whichever window is active. It is sent after Close so that
+        ' it reaches the calling screen.
+        SendKeys.Send("{F4}")
     End Sub
 End Class
