@@ -129,6 +129,8 @@ Public Class Empleado
 
             If collection.Count = 1 Then
                 lbx.Items.AddRange(collection)
+                'Con la lista a alto 0 (tras vaciarla) Mono no deja seleccionar: se le da alto antes
+                lbx.Height = lbx.ItemHeight * (lbx.Items.Count + 1)
                 lbx.SetSelected(0, True)
                 elegirEmpleado(lbx, tb)
 
