@@ -258,7 +258,7 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id_solicitud, "revision
             For Each r As Object In dtg_empleados.Rows
                 Dim tem_cod_empleado As String = IIf(IsDBNull(dtg_empleados.Rows(r.Index).Cells("cod_empleado").Value), "-1", dtg_empleados.Rows(r.Index).Cells("cod_empleado").Value)
                 If IsNumeric(cod_empleado) Then
-                    If cod_empleado = tem_cod_empleado Then
+                    If CInt(cod_empleado) = CInt(tem_cod_empleado) Then
                         estado_en_listado = True
                     End If
 
@@ -289,9 +289,6 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id_solicitud, "revision
         End If
 
         If puesto = "" Then
-            estado_admitido = False
-        End If
-        If gc = "" Then
             estado_admitido = False
         End If
 
