@@ -43,13 +43,13 @@ LEFT JOIN tipos_ficheros as f on f.id_tipo_fichero=u.id_tipo_fichero
 WHERE a.id_solicitud_altabaja = " & id_solicitud_altabaja & " AND a.f_eliminar IS NULL HAVING id_upload IS NOT NULL", "")
 
                     Dim uploads_string As String = ""
-                    Dim Observaciones As String = Me.dtg_empleados.Rows(r.Index).Cells("Observaciones").Value
+                    Dim Observaciones As String = Me.dtg_empleados.Rows(r.Index).Cells("Observaciones").Value.ToString
                     ' The audit note is appended to the existing observations, so the earlier text
                     ' is kept in the cancelled row.
                     Dim mensaje_anulado = Observaciones & " ANULACION por Empleado con cod_empleado: " & _auth_id & " en fecha y hora " & Now()
                     ' Backslashes are doubled as well as quotes because MySQL treats backslash as
                     ' an escape inside string literals by default.
-                    id_dato_solicitud_altabaja = c.ejecutar_update("UPDATE cptcn_altasbajas_solicitud_datos SET e_anular = " & _auth_id & ", f_eliminar = Now(), observaciones = '" & mensaje_anulado.Replace("\", "\\").Replace("'", "''") & "' 
+                    Dim anulacion As Integer = c.ejecutar_update("UPDATE cptcn_altasbajas_solicitud_datos SET e_anular = " & _auth_id & ", f_eliminar = Now(), observaciones = '" & mensaje_anulado.Replace("\", "\\").Replace("'", "''") & "' 
 WHERE id_dato_solicitud_altabaja = " & id_dato_solicitud_altabaja)
 
                     'comunicamos la anulacion por email

@@ -129,8 +129,7 @@ Public Class Empleado
 
             If collection.Count = 1 Then
                 lbx.Items.AddRange(collection)
-                'Con la lista a alto 0 (tras vaciarla) Mono no deja seleccionar: se le da alto antes
-                lbx.Height = lbx.ItemHeight * (lbx.Items.Count + 1)
+                lbx.Height = lbx.ItemHeight * (lbx.Items.Count + 1) 'con menos de un elemento de alto, Mono falla al seleccionar
                 lbx.SetSelected(0, True)
                 elegirEmpleado(lbx, tb)
 

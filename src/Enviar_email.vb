@@ -129,8 +129,11 @@ LEFT JOIN lineas_telefonicas AS lt ON lt.id_linea = hle.id_linea LEFT JOIN email
                 'añadimos el adjunto a mail
                 texto_email = texto_email.Replace("@codigo", codigo).Replace("@nombre", circuitos_notificacion).Replace("@saludo", "Hola")
 
-                Dim adjuntojuntoprueba As New Attachment(adjunto)
-                mensaje.Attachments.Add(adjuntojuntoprueba)
+                Dim adjuntojuntoprueba As Attachment = Nothing
+                If adjunto <> "" Then 'la anulación no lleva fichero
+                    adjuntojuntoprueba = New Attachment(adjunto)
+                    mensaje.Attachments.Add(adjuntojuntoprueba)
+                End If
 
                 Dim lista_adjuntos_unir_pdfs As New List(Of String)
                 If anulado = 0 Then
@@ -154,7 +157,7 @@ LEFT JOIN lineas_telefonicas AS lt ON lt.id_linea = hle.id_linea LEFT JOIN email
                 SmtpServer.Send(mensaje)
                 resultado = 1
 
-                adjuntojuntoprueba.Dispose()
+                If adjuntojuntoprueba IsNot Nothing Then adjuntojuntoprueba.Dispose()
                 For Each doc As String In lista_adjuntos_unir_pdfs
                     Dim attc As New Attachment(doc)
                     attc.Dispose()

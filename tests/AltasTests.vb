@@ -2,9 +2,12 @@
 Public Class AltasTests
 
 #Region "Ayudas de esta clase"
+    ''' <summary>Opción que se elige en el diálogo Autorizacion_direccion (0 = Cancelar).</summary>
+    Private autorizacion_elegida As Integer = 1
+
     ''' <summary>Abre la ventana principal del usuario demo y pulsa el botón de menú abrir_altas.</summary>
-    Private Function AbrirAltas() As Alta
-        Dim p As New SeleccionPersonal With {._auth_id = DEMO}
+    Private Function AbrirAltas(Optional usuario As Integer = DEMO) As Alta
+        Dim p As New SeleccionPersonal With {._auth_id = usuario}
         Contestando(Sub() p.Show())
         Dim pestaña = p.TCmenus.TabPages.Cast(Of TabPage).First(Function(t) ControlesDe(Of Button)(t).Any(Function(b) b.Name = "abrir_altas"))
         p.TCmenus.SelectedTab = pestaña
@@ -26,6 +29,14 @@ Public Class AltasTests
                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
                                        If Not f.Modal OrElse "contestado".Equals(f.Tag) Then Continue For
                                        f.Tag = "contestado"
+                                       If TypeOf f Is Autorizacion_direccion Then
+                                           Dim dialogo = CType(f, Autorizacion_direccion)
+                                           If autorizacion_elegida = 2 Then dialogo.rb_no_requiere_aut.Checked = True
+                                           If autorizacion_elegida = 3 Then dialogo.rb_aut_telefonica.Checked = True
+                                           textos.Add(f.Name & ": " & dialogo.lb_autorizacion.Text)
+                                           If autorizacion_elegida = 0 Then dialogo.bt_cancelar.PerformClick() Else dialogo.bt_solicitar.PerformClick()
+                                           Continue For
+                                       End If
                                        Dim texto = f.Text & ":"
                                        Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                                        If campo IsNot Nothing Then texto &= " " & CStr(campo.GetValue(f))
@@ -109,6 +120,83 @@ Public Class AltasTests
         Return (97000000 + New Random().Next(999999)).ToString
     End Function
 #End Region
+
+    Private Function Reabrir(alta As Alta, id As Integer) As List(Of String)
+        alta.bt_actualizar_solicitud.PerformClick()
+        Dim fila = alta.dtg_solicitudes.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("id").Value) = id).Index
+        Return Respondiendo(Sub() DobleClic(alta.dtg_solicitudes, fila))
+    End Function
+
+    <Fact>
+    Public Sub Exploracion4()
+        CerrarVentanas()
+        Dim puerto = 43306
+        Entorno_form.entorno = 1
+        Try
+            Dim alta = AbrirAltas(96003)
+            Dim id = NuevaSolicitud(alta)
+            AñadirConCodigo(alta, "096001", "soldador")
+            AñadirConCodigo(alta, "096002", "ayudante", DialogResult.Yes)
+            Ver(alta, "dos líneas")
+            Dim t = Respondiendo(Sub() alta.bt_solicitar_vb.PerformClick())
+            Ver(alta, "solicitar vb", t)
+            alta.tb_codigo_vb.Text = CStr(Escalar("SELECT codigo_vb FROM cptcn_altasbajas_solicitud_autorizacion WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id, puerto))
+            t = Respondiendo(Sub() alta.bt_codigo_vb.PerformClick())
+            Ver(alta, "codigo vb", t)
+            CerrarVentanas()
+            alta = AbrirAltas()
+            t = Reabrir(alta, id)
+            Ver(alta, "gestor reabre", t)
+            Console.WriteLine("autorizar en=" & alta.bt_solicitar_autorizacion.Enabled)
+            t = Respondiendo(Sub() alta.bt_solicitar_autorizacion.PerformClick())
+            Ver(alta, "solicitar autorizacion", t)
+            alta.tb_codigo_autorizacion.Text = CStr(Escalar("SELECT codigo_direccion FROM cptcn_altasbajas_solicitud_autorizacion WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id, puerto))
+            Console.WriteLine("codigo dir=" & alta.tb_codigo_autorizacion.Text)
+            t = Respondiendo(Sub() alta.bt_codigo_autorizacion.PerformClick())
+            Ver(alta, "codigo autorizacion", t)
+            t = Respondiendo(Sub() alta.bt_solicitud_tramitada.PerformClick(), DialogResult.Yes)
+            Ver(alta, "tramitada", t)
+            CerrarVentanas()
+            alta = AbrirAltas(96003)
+            t = Reabrir(alta, id)
+            Ver(alta, "administrativo reabre", t)
+            Dim f1 = alta.dtg_empleados.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("cod_empleado").Value) = "096002").Index
+            Dim dato = CInt(alta.dtg_empleados.Rows(f1).Cells("id_dato_solicitud_altabaja").Value)
+            alta.dtg_empleados.ClearSelection()
+            alta.dtg_empleados.Rows(f1).Selected = True
+            t = Respondiendo(Sub() alta.bt_anular_alta.PerformClick())
+            Ver(alta, "anular " & dato, t)
+            For Each r As DataRow In Consulta("SELECT id_dato_solicitud_altabaja, e_anular, f_anular, f_eliminar, observaciones FROM cptcn_altasbajas_solicitud_datos WHERE id_dato_solicitud_altabaja IN (1, " & dato & ")", puerto).Rows
+                Console.WriteLine(String.Join(" | ", r.ItemArray.Select(Function(x) CStr(If(IsDBNull(x), "NULL", x)))))
+            Next
+            For Each r As DataRow In Consulta("SELECT id_tipodeestado, f_eliminar FROM cptcn_altasbajas_solicitud_estados WHERE id_solicitud_altabaja = " & id, puerto).Rows
+                Console.WriteLine("estado " & String.Join(" | ", r.ItemArray.Select(Function(x) CStr(If(IsDBNull(x), "NULL", x)))))
+            Next
+        Finally
+            Entorno_form.entorno = 0
+            CerrarVentanas()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Exploracion3()
+        CerrarVentanas()
+        Dim alta = AbrirAltas()
+        Dim id = NuevaSolicitud(alta)
+        AñadirConCodigo(alta, "096001", "soldador")
+        AñadirConCodigo(alta, "096002", "ayudante", DialogResult.Yes)
+        Ver(alta, "dos líneas")
+        Dim t = Respondiendo(Sub() alta.bt_solicitar_vb.PerformClick())
+        Ver(alta, "solicitar vb", t)
+        Dim ruta = IO.Directory.GetFiles(".", "*_" & id & ".xlsx").Single
+        Using libro As New ClosedXML.Excel.XLWorkbook(ruta)
+            Dim hoja = libro.Worksheet("Altas")
+            For Each c In hoja.CellsUsed()
+                Console.WriteLine(c.Address.ColumnLetter & c.Address.RowNumber & " = " & c.GetString())
+            Next
+        End Using
+        CerrarVentanas()
+    End Sub
 
     <Fact>
     Public Sub Exploracion2()
