@@ -103,7 +103,7 @@ window w as (PARTITION BY e.cod_empleado ORDER BY hc.f_alta DESC)) SELECT d.* FR
         AddHandler tb_tc.LostFocus, AddressOf tb_tc_cambio_jornada
         AddHandler bt_urgente.Click,
             Sub(boton As Object, args As EventArgs)
-                seleccionar_boton(DirectCast(boton, Button), DirectCast(args, MouseEventArgs))
+                seleccionar_boton(DirectCast(boton, Button), If(TryCast(args, MouseEventArgs), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
             End Sub
     End Sub
     Private Function crear_directorio(ByVal ruta As String) As String

@@ -127,8 +127,8 @@ Partial Public Class Alta
 
             Dim res As Integer
 
-            ' This is an exact string comparison, so leading zeros count: "0042" does not match
-            ' "42".
+            ' This is an exact string comparison; the code is stored with its leading zeros, as the
+            ' mails carry it ("0042").
             If codigo_pedido = codigo_autorizacion Then 'SI autorizado
 
                 'Actualizamos el estado de la delegacion, porque esta atorizado
@@ -384,7 +384,7 @@ Partial Public Class Alta
                 ' code.
                 If id_autorizacion_solicitud <> "" Then
 
-                    Dim res As Integer = consultas.ejecutar_update("UPDATE cptcn_altasbajas_solicitud_autorizacion SET f_modificar = Now(), gestor_central = " & _auth_id & ", codigo_direccion = " & cod_autorizacion & " WHERE id_autorizacion_solicitud_altabaja = " & id_autorizacion_solicitud)
+                    Dim res As Integer = consultas.ejecutar_update("UPDATE cptcn_altasbajas_solicitud_autorizacion SET f_modificar = Now(), gestor_central = " & _auth_id & ", codigo_direccion = '" & cod_autorizacion & "' WHERE id_autorizacion_solicitud_altabaja = " & id_autorizacion_solicitud)
                 End If
 
             End If
