@@ -25,3 +25,4 @@ INSERT IGNORE INTO cptcn_permisos_empleado (id_permiso_empleado, id_permiso, cod
 INSERT INTO excel_empleados_categoria_superior (id_empleado, id_puesto, puesto_solvirel, categoria_n, oficio_n, profesion_n, especialidad_n)
  SELECT 96001, 1, 'OFICIAL 1ª SOLDADOR', 'OFICIAL 1ª', 'SOLDADOR', 'METAL', 'SOLDADURA' FROM DUAL
  WHERE NOT EXISTS (SELECT 1 FROM excel_empleados_categoria_superior WHERE id_empleado = 96001);
+

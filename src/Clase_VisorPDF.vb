@@ -228,8 +228,8 @@ Public Class Clase_VisorPDF
             sftpClient.CreateDirectory(ruta_destino)
         End If
         Dim fs As System.IO.FileStream
-        ' ruta_origen must be a folder without a trailing backslash, since one is added here.
-        Dim nombre As String = ruta_origen & "\" & nombre_sin_extension & "." & extension
+        ' ruta_origen is the folder of the file; Path.Combine adds the separator of the system.
+        Dim nombre As String = System.IO.Path.Combine(ruta_origen, nombre_sin_extension & "." & extension)
         sftpClient.ChangeDirectory(ruta_destino)
         fs = New System.IO.FileStream(nombre, IO.FileMode.Open)
         sftpClient.BufferSize = 4 * 1024

@@ -256,13 +256,13 @@ WHERE a.id_solicitud_altabaja = " & id_solicitud_altabaja & " AND a.f_eliminar I
                         If fichero_remoto.Name.Split(".")(0) = id_upload Then
                             ext = fichero_remoto.Name.ToString().Split(".")(1)
                             nombre_fichero = fichero_remoto.Name.ToString().Split(".")(0)
-                            Dim localFileName As String = dirLocal & fichero_remoto.Name
-                            Dim output As FileStream = System.IO.File.OpenWrite(System.IO.Path.Combine(dirLocal, fichero_remoto.Name))
+                            Dim localFileName As String = System.IO.Path.Combine(dirLocal, fichero_remoto.Name)
+                            Dim output As FileStream = System.IO.File.OpenWrite(localFileName)
                             cliente_sftp.DownloadFile(fichero_remoto.FullName, output)
                             output.Close()
 
                             'renombrar el objeto una vez descargado
-                            Dim Destino As String = dirLocal & tipo_fichero & "_" & nombre_completo & "." & ext
+                            Dim Destino As String = System.IO.Path.Combine(dirLocal, tipo_fichero & "_" & nombre_completo & "." & ext)
                             If My.Computer.FileSystem.FileExists(Destino) Then
                                 My.Computer.FileSystem.DeleteFile(Destino)
                             End If
@@ -469,10 +469,10 @@ WHERE s.f_eliminar IS NULL " & sentencia_solicitud & sentencia, "color")
                 directorio = System.IO.Path.GetDirectoryName(fileNameToAttach)
                 nombre_fichero = OpenFileDialog1.SafeFileName
 
-                tamanyo_fichero = FileLen(directorio & "\" & nombre_fichero)
+                tamanyo_fichero = FileLen(System.IO.Path.Combine(directorio, nombre_fichero))
 
                 ' compute the hash of the file.
-                md5sum = clase_pdf.CreateMD5Sum(directorio & "\" & nombre_fichero)
+                md5sum = clase_pdf.CreateMD5Sum(System.IO.Path.Combine(directorio, nombre_fichero))
                 id_upload_documento_uploads = clase_pdf.registro_tabla_uploads(nombre_fichero, id_tipo_fichero, tamanyo_fichero, md5sum)
                 If (id_upload_documento_uploads <> -1) Then
                     'Subir el archivo con el sftp

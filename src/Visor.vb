@@ -66,7 +66,8 @@ Public Class Visor
         Dim sftpClient = New Renci.SshNet.SftpClient(My.Settings.ServidorSFTP, 222, "usuario_sftp", "<SFTP_PASSWORD>")
         sftpClient.Connect()
         ' The first file whose name before the first dot equals id_upload is used. For
-        ' "125.tar.gz" the extension taken is "tar".
+        ' "125.tar.gz" the extension taken is "tar". It is saved with Path.Combine inside
+        ' ruta_destino and opened below through the same Path.Combine.
         Dim Items As IEnumerable(Of Renci.SshNet.Sftp.ISftpFile) = sftpClient.ListDirectory(directory_tipo)
         For Each item As Renci.SshNet.Sftp.ISftpFile In Items
             If (item.Name.Split(".")(0).Length > 0) Then
@@ -86,7 +87,13 @@ Public Class Visor
             Case "pdf"
 
                 ' PDFs open in the system's default program, not inside this form.
-                System.Diagnostics.Process.Start(ruta_destino + nombre + "." + extension)
+                If Environment.OSVersion.Platform = PlatformID.Unix Then
+                    ' Mono 6.8 no pasa a xdg-open un fichero que no es ejecutable: se le llama
+                    ' directamente, con la ruta completa del fichero descargado.
+                    System.Diagnostics.Process.Start("xdg-open", """" & System.IO.Path.GetFullPath(System.IO.Path.Combine(ruta_destino, nombre + "." + extension)) & """")
+                Else
+                    System.Diagnostics.Process.Start(System.IO.Path.Combine(ruta_destino, nombre + "." + extension))
+                End If
             Case "xls", "xlsx", "xlsm", "xml"
 
             Case "jpg", "png", "jpeg", "bmp"
@@ -94,14 +101,14 @@ Public Class Visor
                 newPictureBox.Dock = DockStyle.Fill
                 newPictureBox.SizeMode = PictureBoxSizeMode.Zoom
                 Me.Controls.Add(newPictureBox)
-                newPictureBox.Image = Image.FromFile(ruta_destino + nombre + "." + extension)
+                newPictureBox.Image = Image.FromFile(System.IO.Path.Combine(ruta_destino, nombre + "." + extension))
                 Me.Text = " Documento pdf"
             Case "docx", "docm", "doc", "txt"
                 Dim richtextBox1 As RichTextBox = New RichTextBox()
                 richtextBox1.Dock = DockStyle.Fill
                 richtextBox1.Text = ""
                 Me.Controls.Add(richtextBox1)
-                Dim loadedFile As String = ruta_destino + nombre + "." + extension
+                Dim loadedFile As String = System.IO.Path.Combine(ruta_destino, nombre + "." + extension)
                 Dim wordDocument As New Microsoft.Office.Interop.Word.Document
                 Dim application As New Microsoft.Office.Interop.Word.Application()
                 Dim missing As Object = System.Reflection.Missing.Value

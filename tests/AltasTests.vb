@@ -712,6 +712,126 @@ Public Class AltasTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Ejecuta la acción contestando el OpenFileDialog de Mono (un Form modal con la caja del
+    ''' nombre y Abrir como AcceptButton) con el fichero dado, y los mensajes con Aceptar.
+    ''' </summary>
+    Private Function EligiendoFichero(accion As Action, fichero As String) As List(Of String)
+        Dim textos As New List(Of String)
+        Dim reloj As New Timer With {.Interval = 200}
+        AddHandler reloj.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                       If Not f.Modal Then Continue For
+                                       Dim caja = ControlesDe(Of ComboBox)(f).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox))
+                                       If caja IsNot Nothing AndAlso f.AcceptButton IsNot Nothing Then
+                                           caja.Text = fichero
+                                           CType(f.AcceptButton, Button).PerformClick()
+                                       Else
+                                           Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                           textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
+                                           f.DialogResult = DialogResult.OK
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        Try
+            accion()
+            Application.DoEvents()
+        Finally
+            reloj.Stop()
+        End Try
+        Return textos
+    End Function
+
+    ''' <summary>Opción del menú de documentos del botón de un tipo de fichero, como la crea rightbutton_menu_documentos.</summary>
+    Private Function Opcion(alta As Alta, texto As String, manejador As String, id_tipo_fichero As Integer, Optional fichero As String = "") As List(Of String)
+        Dim menu As New ContextMenuStrip()
+        Dim item As New ToolStripMenuItem With {.Text = texto, .Tag = id_tipo_fichero}
+        menu.Items.Add(item)
+        menu.Show(alta, New Point(0, 0))
+        Dim metodo = GetType(Alta).GetMethod(manejador, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Try
+            Return EligiendoFichero(Sub() metodo.Invoke(alta, {item, EventArgs.Empty}), fichero)
+        Finally
+            menu.Close()
+        End Try
+    End Function
+
+    <Fact>
+    Public Sub Documentos_de_una_linea_se_suben_por_SFTP_se_adjuntan_viajan_en_el_correo_y_se_ven()
+        Cerrar()
+        Dim alta = AbrirAltas()
+        Dim botones = ControlesDe(Of Button)(alta.Controls.Find("gb_documentos_adjuntos", True).Single())
+        Assert.Equal({90, 91, 97}, botones.Select(Function(b) CInt(b.Tag)).OrderBy(Function(x) x).ToArray)
+        Dim id = NuevaSolicitud(alta)
+        AñadirConCodigo(alta, 96001, "soldador")
+
+        ' Extranjero sin código: NIE con la letra de extranjero
+        Dim cifras = (1000000 + New Random().Next(8999999)).ToString
+        alta.bt_empleado_sin_codigo.PerformClick()
+        alta.ck_extranjero.Checked = True
+        alta.tb_letra_ext.Text = "X"
+        alta.tb_nif.Text = cifras
+        alta.tb_condiciones.Focus()
+        Dim nie = "X" & cifras.PadLeft(8, "0"c) & "TRWAGMYFPDXBNJZSQVHLCKE"(CInt(cifras) Mod 23)
+        Assert.Equal(nie, alta.tb_nif.Text)
+        alta.tb_naf.Text = "28" & cifras & "777"
+        alta.tb_condiciones.Focus()
+        alta.tb_nombre_empleado.Text = "EXTRANJERO ALTAS " & cifras & ", PERSONA"
+        alta.dtp_f_nacimiento.Value = New Date(1990, 1, 2)
+        DatosAlta(alta, "ayudante", "402", "")
+        Respondiendo(Sub() alta.bt_añadir_empleado.PerformClick())
+        Dim cod_ext = CInt(Escalar("SELECT cod_empleado FROM empleados WHERE dni_sf = '" & nie & "'"))
+        Assert.Equal(2, Lineas(id).Rows.Count)
+
+        ' Sin permiso de trabajo adjunto no se pide el VºBº
+        Respondiendo(Sub() alta.bt_solicitar_vb.PerformClick())
+        Assert.Contains("Falta permiso de trabajo de algún trabajador extranjero", Log(alta))
+        Assert.Equal(1, Estado(id))
+
+        ' Doble clic en su línea, "Subir Documento" del permiso (97) y "Adjuntar Documento"
+        Dim carpeta = IO.Path.Combine(IO.Path.GetTempPath(), "altas_docs")
+        IO.Directory.CreateDirectory(carpeta)
+        Dim pdf = IO.Path.Combine(carpeta, "permiso_" & id & ".pdf")
+        Dim contenido = "%PDF-1.4" & vbLf & "1 0 obj<</Type/Catalog/Pages 2 0 R>>endobj 2 0 obj<</Type/Pages/Kids[]/Count 0>>endobj" & vbLf & "trailer<</Root 1 0 R>>" & vbLf & "%%EOF " & id
+        IO.File.WriteAllText(pdf, contenido)
+        Dim f = Fila(alta.dtg_empleados, "cod_empleado", cod_ext.ToString("000000"))
+        Dim id_dato = CInt(f.Cells("id_dato_solicitud_altabaja").Value)
+        DobleClic(alta.dtg_empleados, f.Index, 5)
+        Dim textos = Opcion(alta, "Subir Documento", "subir_documento", 97, pdf)
+        Assert.Contains(textos, Function(t) t.Contains("Documento subido al servidor"))
+        Dim subido = Consulta("SELECT id_upload_documento_altabaja, id_upload FROM documentos_altasbajas_uploads WHERE f_eliminar IS NULL AND id_tipo_fichero = 97 AND id_dato_solicitud_altabaja = " & id_dato).Rows(0)
+        Dim id_upload = CInt(subido("id_upload"))
+        Assert.Equal(contenido, IO.File.ReadAllText("/srv/documentos/documentos_altasbajas/" & id_upload & ".pdf"))
+        textos = Opcion(alta, "Adjuntar Documento", "adjuntar_documento", 97)
+        Assert.Contains(textos, Function(t) t.Contains("Documento listo para adjuntar"))
+        Assert.Equal(1L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_altasbajas_solicitud_documentos_adjuntos WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id & " AND id_upload_documento_altabaja = " & subido("id_upload_documento_altabaja"))))
+
+        ' La rejilla marca el documento adjunto de la línea
+        Reabrir(alta, id)
+        f = Fila(alta.dtg_empleados, "cod_empleado", cod_ext.ToString("000000"))
+        Assert.Equal("adjunto", CStr(f.Cells("Permiso de trabajo").Value))
+        Assert.Equal(Color.PaleGoldenrod, f.Cells("Permiso de trabajo").Style.BackColor)
+
+        ' Ahora sí: el correo 1 lleva el libro y el PDF bajado por SFTP
+        Dim previos = YaRecibidos()
+        Respondiendo(Sub() alta.bt_solicitar_vb.PerformClick())
+        Assert.Equal(2, Estado(id))
+        Dim correo = Correos(previos, id).Single()
+        Assert.Equal(2, correo.Adjuntos.Count)
+        Assert.Contains("Permiso de trabajo_EXTRANJERO ALTAS " & cifras & ", PERSONA.pdf", correo.Adjuntos)
+
+        ' "Ver Documento" abre el visor, que lo baja por SFTP
+        f = Fila(alta.dtg_empleados, "cod_empleado", cod_ext.ToString("000000"))
+        DobleClic(alta.dtg_empleados, f.Index, 5)
+        Dim descargado = IO.Path.Combine("C:\Gestor_Documental\Descargas\", id_upload & ".pdf")
+        If IO.File.Exists(descargado) Then IO.File.Delete(descargado)
+        Opcion(alta, "Ver Documento", "ver_documento", 97)
+        Assert.NotNull(Ventana(Of Visor)())
+        Assert.Equal(contenido, IO.File.ReadAllText(descargado))
+        Cerrar()
+    End Sub
+
     <Fact>
     Public Sub Destinatarios_en_copia_se_guardan_se_quitan_y_reciben_el_correo()
         Cerrar()
