@@ -277,8 +277,8 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id_solicitud, "revision
     Function datos_alta_empleado() As Boolean
         Dim estado_admitido As Boolean = True
 
-        Dim f_alta As String = dtp_f_alta.Value.ToString("yyyy-MM-dd")
-        Dim puesto As String = tb_puestos.Text.Substring(tb_puestos.Text.IndexOf(" ") + 1, tb_puestos.Text.IndexOf("{") - tb_puestos.Text.IndexOf(" ") - 1) + tb_puestos.Text.Substring(0, tb_puestos.Text.IndexOf(" "))
+        Dim f_alta As String = If(dtp_f_alta.Format = DateTimePickerFormat.Custom, "", dtp_f_alta.Value.ToString("yyyy-MM-dd"))
+        Dim puesto As String = If(Not tb_puestos.Text.Contains("{"), "", tb_puestos.Text.Substring(tb_puestos.Text.IndexOf(" ") + 1, tb_puestos.Text.IndexOf("{") - tb_puestos.Text.IndexOf(" ") - 1) + tb_puestos.Text.Substring(0, tb_puestos.Text.IndexOf(" ")))
         Dim gc As String = tb_gc.Text
         Dim duracion As String = tb_duracion.Text
         Dim condiciones As String = tb_condiciones.Text

@@ -130,6 +130,7 @@ Public Class AltasTests
 
     ''' <summary>Busca un empleado con código en el buscador, lo selecciona, rellena el alta y pulsa Añadir.</summary>
     Private Function AñadirConCodigo(alta As Alta, cod As Integer, puesto As String, Optional observaciones As String = "", Optional respuesta As DialogResult = DialogResult.Yes) As List(Of String)
+        alta.tb_buscar_empleado.Focus()
         alta.tb_buscar_empleado.Text = cod.ToString("000000")
         alta.bt_seleccionar_empleado.PerformClick()
         DatosAlta(alta, puesto, "401", observaciones)
@@ -352,7 +353,22 @@ Public Class AltasTests
         Assert.Contains(textos, Function(t) t.Contains("no coincide con la última categoria registrada"))
         Assert.Equal(0, Lineas(id).Rows.Count)
 
+        ' Sin fecha de alta elegida (la casilla en blanco) o sin puesto de la lista, no entra
+        alta.bt_empleado_sin_codigo.PerformClick()   ' limpia los datos del empleado y del alta
+        alta.tb_buscar_empleado.Text = "096002"
+        alta.bt_seleccionar_empleado.PerformClick()
+        alta.tb_puestos.Text = "ayudante"
+        Respondiendo(Sub() alta.bt_añadir_empleado.PerformClick())
+        Assert.Contains("Los datos del empleado relativos al alta no son correctos", Log(alta))
+        alta.flp_log.Controls.Clear()
+        alta.dtp_f_alta.Value = Today.AddDays(3)
+        alta.tb_puestos.Text = "zz"
+        Respondiendo(Sub() alta.bt_añadir_empleado.PerformClick())
+        Assert.Contains("Los datos del empleado relativos al alta no son correctos", Log(alta))
+        Assert.Equal(0, Lineas(id).Rows.Count)
+
         ' Con código, por el buscador: sin GC (casilla oculta) la línea entra
+        alta.tb_buscar_empleado.Focus()
         alta.tb_buscar_empleado.Text = "096001"
         Assert.Equal("(096001) ALTAS PRUEBA, PRIMERO", alta.tb_buscar_empleado.Text)
         alta.bt_seleccionar_empleado.PerformClick()
