@@ -447,7 +447,7 @@ INSERT INTO c_variables (variable, valor_pred) VALUES
 -- ===================================================================== altas y bajas
 INSERT INTO cptcn_altasbajas_tiposdeestados (id_tipodeestado, cod_tipodeestado) VALUES
  (1, 'En tramitación'), (2, 'VB tramitada'), (3, 'Autorización tramitada'), (4, 'En Autorización'),
- (5, 'Tramitada'), (6, 'Anulada'), (7, 'En revisión'), (8, 'ERES'), (9, 'Solicitud Anulada');
+ (5, 'Solicitud tramitada'), (6, 'Tramitada'), (7, 'Anulada'), (8, 'ERES'), (9, 'Solicitud Anulada');
 INSERT INTO cptcn_altasbajas_causas_baja_contrato (id_causa_baja_contrato, cod_causa_baja_contrato) VALUES
  (51, 'DIMISION DEL TRABAJADOR'), (54, 'DESPIDO DISCIPLINARIO'), (69, 'FIN DE CONTRATO TEMPORAL'),
  (93, 'FIN DE OBRA O SERVICIO'), (94, 'NO SUPERACION PERIODO DE PRUEBA');

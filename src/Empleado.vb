@@ -94,6 +94,7 @@ Public Class Empleado
             Dim empleado As String = lbx.SelectedItem.ToString
             RemoveHandler tb.TextChanged, AddressOf tb_TextChanged
             tb.Text = empleado
+            tb.Select(tb.Text.Length, 0) 'lo que se siga escribiendo va al final (y se descarta), no delante
             AddHandler tb.TextChanged, AddressOf tb_TextChanged
             lbx.Items.Clear()
             lbx.Hide()

@@ -570,6 +570,7 @@ Public Class AltasTests
         Assert.Contains(textos, Function(t) t.Contains("¿ha tramitado correctamente la solicitud?"))
         Assert.Equal(6, Estado(id))
         Assert.Equal(6, CInt(alta.tb_estado.Tag))
+        Assert.Equal("Tramitada", alta.tb_estado.Text)
         Cerrar()
     End Sub
 
@@ -671,6 +672,7 @@ Public Class AltasTests
         Assert.False(IsDBNull(anulada("f_eliminar")))
         Assert.Contains("ANULACION por Empleado con cod_empleado: " & ADMIN, CStr(anulada("observaciones")))
         Assert.Equal(7, Estado(id))
+        Assert.Equal("Anulada", alta.tb_estado.Text)
         Assert.Equal({96001}, Lineas(id).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("cod_empleado"))).ToArray)
         Dim aviso = Correos(previos, id).Single()
         Assert.Equal("Solicitud " & id & " tramitada", aviso.Asunto)
