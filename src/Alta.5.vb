@@ -258,7 +258,7 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id_solicitud, "revision
             For Each r As Object In dtg_empleados.Rows
                 Dim tem_cod_empleado As String = IIf(IsDBNull(dtg_empleados.Rows(r.Index).Cells("cod_empleado").Value), "-1", dtg_empleados.Rows(r.Index).Cells("cod_empleado").Value)
                 If IsNumeric(cod_empleado) Then
-                    If cod_empleado = tem_cod_empleado Then
+                    If CInt(cod_empleado) = CInt(tem_cod_empleado) Then
                         estado_en_listado = True
                     End If
 
@@ -277,8 +277,8 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id_solicitud, "revision
     Function datos_alta_empleado() As Boolean
         Dim estado_admitido As Boolean = True
 
-        Dim f_alta As String = dtp_f_alta.Value.ToString("yyyy-MM-dd")
-        Dim puesto As String = tb_puestos.Text.Substring(tb_puestos.Text.IndexOf(" ") + 1, tb_puestos.Text.IndexOf("{") - tb_puestos.Text.IndexOf(" ") - 1) + tb_puestos.Text.Substring(0, tb_puestos.Text.IndexOf(" "))
+        Dim f_alta As String = If(dtp_f_alta.Format = DateTimePickerFormat.Custom, "", dtp_f_alta.Value.ToString("yyyy-MM-dd"))
+        Dim puesto As String = If(Not tb_puestos.Text.Contains("{"), "", tb_puestos.Text.Substring(tb_puestos.Text.IndexOf(" ") + 1, tb_puestos.Text.IndexOf("{") - tb_puestos.Text.IndexOf(" ") - 1) + tb_puestos.Text.Substring(0, tb_puestos.Text.IndexOf(" ")))
         Dim gc As String = tb_gc.Text
         Dim duracion As String = tb_duracion.Text
         Dim condiciones As String = tb_condiciones.Text
@@ -289,9 +289,6 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id_solicitud, "revision
         End If
 
         If puesto = "" Then
-            estado_admitido = False
-        End If
-        If gc = "" Then
             estado_admitido = False
         End If
 
