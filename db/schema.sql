@@ -414,6 +414,7 @@ CREATE TABLE `cptcn_caracteristicas_secundarios` (
 
 CREATE TABLE `cptcn_button_secundarios` (
   `id_elemento_secundario` INT,
+  `name_button` VARCHAR(255),
   `cod_button_secundario` VARCHAR(255),
   `addhandler` VARCHAR(255),
   `fila` INT,
@@ -666,6 +667,26 @@ CREATE TABLE `cptcn_autorizacion_coincidir_periodo` (
   `respuesta` INT,
   `e_crear` INT,
   `f_crear` DATETIME DEFAULT CURRENT_TIMESTAMP
+);
+
+CREATE TABLE `cptcn_documentacion` (
+  `id_documentacion` INT AUTO_INCREMENT PRIMARY KEY,
+  `cod_documentacion` VARCHAR(255),
+  `e_crear` INT,
+  `f_crear` DATETIME DEFAULT CURRENT_TIMESTAMP,
+  `e_eliminar` INT,
+  `f_eliminar` DATETIME
+);
+
+CREATE TABLE `cptcn_datos_caracteristicas_categorias` (
+  `id_proceso_seleccion` INT,
+  `id_categoria` INT,
+  `requerido` INT,
+  `reservas` INT,
+  `e_crear` INT,
+  `f_crear` DATETIME DEFAULT CURRENT_TIMESTAMP,
+  `e_eliminar` INT,
+  `f_eliminar` DATETIME
 );
 
 CREATE TABLE `cptcn_datos_caracteristicas_documentacion` (

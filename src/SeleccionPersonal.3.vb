@@ -157,7 +157,7 @@ Partial Public Class SeleccionPersonal
             Dim bt_tlp As New Button
 
             bt_tlp = crear_cuadro_herramienta(5, "bt" & r("cod_caracteristica"), r("cod_caracteristica"), 0, IIf("1,5,6".Contains(r("id_tipo_caracteristica")), 1, 0)) 'tipo 5 caracteristica
-            AddHandler bt_tlp.Click, AddressOf seleccionar_boton
+            AddHandler bt_tlp.MouseClick, AddressOf seleccionar_boton
             tlp_crear.Controls.Add(bt_tlp, 0, n_inicio)
 
             'carga las celdas con textbox

@@ -119,7 +119,7 @@ Partial Public Class SeleccionPersonal
                     ' The fill step below finds these controls by name: "bt_<id_categoria>" and
                     ' "bt_<id_categoria>_requerido" / "_reserva".
                     btncategoria = crear_cuadro_herramienta(5, "bt_" & drcat("id_categoria"), drcat("cod_categoria"), 0, 1)
-                    AddHandler btncategoria.Click, AddressOf seleccionar_boton
+                    AddHandler btncategoria.MouseClick, AddressOf seleccionar_boton
                     tlp.Controls.Add(btncategoria, 0, col)
                     Dim txtrequerido As New TextBox
                     txtrequerido = crear_cuadro_herramienta(2, btncategoria.Name & "_requerido", "introduce cantidad requerida", 0, 1)

@@ -58,7 +58,7 @@ Partial Public Class SeleccionPersonal
         For Each row As Object In dt_campos.Rows
             Dim bt As New Button
             bt = crear_cuadro_herramienta(5, "bt" & row.Item("cod_caracteristica"), row.Item("cod_caracteristica"), 0, IIf("1,5,6".Contains(row.Item("id_tipo_caracteristica")), 1, 0))
-            AddHandler bt.Click, AddressOf seleccionar_boton
+            AddHandler bt.MouseClick, AddressOf seleccionar_boton
             tlp.Controls.Add(bt, 0, fila)
             Dim cb = New Object
             cb = crear_cuadro_herramienta(row.Item("id_cuadro_herramienta"), "cb" & row.Item("cod_caracteristica"), row.Item("cod_caracteristica"), IIf(IsDBNull(row.Item("addhandler")), "0", row.Item("addhandler")), IIf("1,5,6".Contains(row.Item("id_tipo_caracteristica")), 1, 0))

@@ -120,7 +120,7 @@ Partial Public Class SeleccionPersonal
             ' The enable flag also comes from a substring test on "1,5,6", so the single-digit
             ' types 1, 5 and 6 give an enabled control and a type such as 15 does not.
             bt_caracteristica = crear_cuadro_herramienta(5, "bt" & row("cod_caracteristica"), row("cod_caracteristica"), 0, IIf("1,5,6".Contains(row("id_tipo_caracteristica")), 1, 0))
-            AddHandler bt_caracteristica.Click, AddressOf seleccionar_boton
+            AddHandler bt_caracteristica.MouseClick, AddressOf seleccionar_boton
             tlp_crear_panel.Controls.Add(bt_caracteristica, 0, fila_control_primera_columna)
 
             '----------------------------------------------------------------

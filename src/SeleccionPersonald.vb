@@ -198,8 +198,10 @@ Partial Public Class SeleccionPersonal
 
         Dim Datagridview_principal As New DataGridView
 
-        ' The last DataGridView on the tab is used, and its Tag holds the id_elemento_general.
-        For Each control3 As Control In ObtenerControles(Of DataGridView)(Tabcontrol_principal.TabPages(Tabcontrol_principal.SelectedIndex))
+        ' The last DataGridView of the active tab's results panel (Panel2) is used, and its Tag
+        ' holds the id_elemento_general. Mono lists Panel2 before Panel1, so searching the whole tab
+        ' would end on the panel's own grid.
+        For Each control3 As Control In ObtenerControles(Of DataGridView)(seleccinar_splitcontainer_activo().Panel2)
             If TypeOf control3 Is DataGridView Then
                 Datagridview_principal = control3
             End If

@@ -1,0 +1,53 @@
+-- Filas de semilla del desarrollador "procesos" (procesos de selección de la ventana principal).
+-- Se carga después de db/seed.sql; idempotente. Ids propios en 92000-92999 salvo los que fija el código.
+
+SET NAMES utf8mb4;
+
+-- ===================================================================== elementos secundarios
+-- Botones del menú SELECCION para los elementos secundarios del proceso activo: su Name es el
+-- método (asignar_evento_dinamico_button_name) y su Tag el id_elemento_secundario. Actúan sobre la
+-- pestaña de un proceso (doble clic en la lista: configurar_proyecto, nombre "id#1", Tag 1).
+INSERT INTO cptcn_menu_submenu_form (id_menu, ordinal, addhandler_MouseClick, cod_submenu, tag, image_button)
+ SELECT 1, 5, 'Seleccionar_secundarios_sin_caracteristicas', 'Categorías', '2', 'multiple' FROM DUAL
+ WHERE NOT EXISTS (SELECT 1 FROM cptcn_menu_submenu_form WHERE id_menu = 1 AND ordinal = 5);
+INSERT INTO cptcn_menu_submenu_form (id_menu, ordinal, addhandler_MouseClick, cod_submenu, tag, image_button)
+ SELECT 1, 6, 'Seleccionar_secundarios_sin_caracteristicas', 'Documentación', '5', 'notas' FROM DUAL
+ WHERE NOT EXISTS (SELECT 1 FROM cptcn_menu_submenu_form WHERE id_menu = 1 AND ordinal = 6);
+INSERT INTO cptcn_menu_submenu_form (id_menu, ordinal, addhandler_MouseClick, cod_submenu, tag, image_button)
+ SELECT 1, 7, 'Seleccionar_secundario', 'Subperiodos', '92001', 'checkverde' FROM DUAL
+ WHERE NOT EXISTS (SELECT 1 FROM cptcn_menu_submenu_form WHERE id_menu = 1 AND ordinal = 7);
+
+-- 2 = categorías y 5 = documentación (ids fijos en Seleccionar_secundarios_sin_caracteristicas):
+-- tabla del catálogo, tabla de datos por proceso, campo id y columnas que muestra su consulta.
+-- 92001 = subperiodos, un secundario con características (Seleccionar_secundario).
+INSERT IGNORE INTO cptcn_elementos_secundarios (id_elemento_secundario, tabla_elemento_secundario, tabla_caracteristicas, campo_id, campos_caracteristicas_mostrar) VALUES
+ (2, 'cptcn_categorias', 'cptcn_datos_caracteristicas_categorias', 'id_categoria', 'c.requerido, c.reservas'),
+ (5, 'cptcn_documentacion', 'cptcn_datos_caracteristicas_documentacion', 'id_documentacion', 'c.requerido'),
+ (92001, 'cptcn_subperiodos', 'cptcn_subperiodos', 'id_subperiodo', 'c.f_inicio, c.f_fin');
+
+INSERT IGNORE INTO cptcn_caracteristicas_secundarios (id_caracteristica, id_elemento_secundario, id_tipo_caracteristica, cod_caracteristica, orden,
+  id_cuadro_herramienta, addhandler, tabla_caracteristica, campoid, campo_nombre, filtro_asunto) VALUES
+ (92001, 92001, 1, 'Inicio_subperiodo', 1, 3, NULL, NULL, NULL, NULL, 0),
+ (92002, 92001, 1, 'Fin_subperiodo', 2, 3, NULL, NULL, NULL, NULL, 0);
+
+-- Botones de los paneles secundarios: el Tag (addhandler) es el método de SeleccionPersonal.
+INSERT INTO cptcn_button_secundarios (id_elemento_secundario, name_button, cod_button_secundario, addhandler, fila, columna)
+ SELECT 5, 'bt_guardar_documentacion', 'Guardar documentación', 'Añadir_documentacion', 0, 0 FROM DUAL
+ WHERE NOT EXISTS (SELECT 1 FROM cptcn_button_secundarios WHERE id_elemento_secundario = 5 AND addhandler = 'Añadir_documentacion');
+INSERT INTO cptcn_button_secundarios (id_elemento_secundario, name_button, cod_button_secundario, addhandler, fila, columna)
+ SELECT 5, 'bt_refrescar_documentacion', 'Refrescar', 'refresh_proceso_Seleccion', 0, 1 FROM DUAL
+ WHERE NOT EXISTS (SELECT 1 FROM cptcn_button_secundarios WHERE id_elemento_secundario = 5 AND addhandler = 'refresh_proceso_Seleccion');
+
+INSERT IGNORE INTO cptcn_documentacion (id_documentacion, cod_documentacion, e_crear) VALUES
+ (92001, 'DNI', 1), (92002, 'CURSO PRL 20 HORAS', 1), (92003, 'RECONOCIMIENTO MEDICO', 1);
+
+-- Categorías pedidas y documentación requerida del proceso 1.
+INSERT INTO cptcn_datos_caracteristicas_categorias (id_proceso_seleccion, id_categoria, requerido, reservas, e_crear)
+ SELECT 1, 1, 4, 1, 1 FROM DUAL
+ WHERE NOT EXISTS (SELECT 1 FROM cptcn_datos_caracteristicas_categorias WHERE id_proceso_seleccion = 1 AND id_categoria = 1);
+INSERT INTO cptcn_datos_caracteristicas_categorias (id_proceso_seleccion, id_categoria, requerido, reservas, e_crear)
+ SELECT 1, 3, 2, 0, 1 FROM DUAL
+ WHERE NOT EXISTS (SELECT 1 FROM cptcn_datos_caracteristicas_categorias WHERE id_proceso_seleccion = 1 AND id_categoria = 3);
+INSERT INTO cptcn_datos_caracteristicas_documentacion (id_proceso_seleccion, id_documentacion, requerido, e_crear)
+ SELECT 1, 92001, 1, 1 FROM DUAL
+ WHERE NOT EXISTS (SELECT 1 FROM cptcn_datos_caracteristicas_documentacion WHERE id_proceso_seleccion = 1 AND id_documentacion = 92001);
