@@ -274,14 +274,16 @@ INSERT INTO cptcn_filtros_candidatos_botones (id_filtro_candidato, texto, addhan
 
 -- Structure configuration (configurar_proyecto): one group box of buttons per row. The id is
 -- the node tag (1 element, 2 subcapítulo, 3 categoría, 4 turno, 1001 empty slot) and
--- limitar_nodo lists the tags allowed under a node of that tag.
+-- limitar_nodo lists the tags blocked under a node of that tag (bloqueo_nodo: True = blocked).
+-- cod_configurar_estructura names the group box; Añadir_subcapitulo and Actualizar_categorias look
+-- for 'subcapitulo' and 'categoria'.
 INSERT INTO cptcn_2_configurar_estructura (id_configurar_estructura, cod_configurar_estructura, tag_texto, tabla_configurar_estructura,
   campo_id, campo_cod, ancho_groupbox, tipo_secundario, texto_filtro_proceso, orden, limitar_nodo) VALUES
- (1, 'gb_elementos', 'ELEMENTOS', 'cptcn_2_elementos_estructura_listado', 'id_elemento_estructura_listado', 'cod_elemento_estructura_listado', 15, 1, NULL, 1, '2,3,4,1000,1001'),
- (2, 'gb_subcapitulos', 'SUBCAPITULOS', 'cptcn_subcapitulos', 'id_subcapitulo', 'cod_subcapitulo', 25, 2, ' AND id_proceso_seleccion = ', 2, '3,4,1000,1001'),
- (3, 'gb_categorias', 'CATEGORIA', 'cptcn_categorias', 'id_categoria', 'cod_categoria', 25, 1, NULL, 3, '4,1000,1001'),
- (4, 'gb_turnos', 'TURNOS', 'cptcn_turnos', 'id_turno', 'cod_turno', 15, 1, NULL, 4, '3,1000,1001'),
- (1001, 'gb_empleado_vacio', 'EMPLEADO_VACIO', 'cptcn_empleado_vacio', 'id_empleado_vacio', 'cod_empleado_vacio', 20, 1, NULL, 5, '1000');
+ (1, 'gb_elementos', 'ELEMENTOS', 'cptcn_2_elementos_estructura_listado', 'id_elemento_estructura_listado', 'cod_elemento_estructura_listado', 15, 1, NULL, 1, '0,1'),
+ (2, 'subcapitulo', 'SUBCAPITULOS', 'cptcn_subcapitulos', 'id_subcapitulo', 'cod_subcapitulo', 25, 2, ' AND id_proceso_seleccion = ', 2, '0,1,2,1000,1001'),
+ (3, 'categoria', 'CATEGORIA', 'cptcn_categorias', 'id_categoria', 'cod_categoria', 25, 1, NULL, 3, '0,1,2,3'),
+ (4, 'gb_turnos', 'TURNOS', 'cptcn_turnos', 'id_turno', 'cod_turno', 15, 1, NULL, 4, '0,1,2,4'),
+ (1001, 'gb_empleado_vacio', 'EMPLEADO_VACIO', 'cptcn_empleado_vacio', 'id_empleado_vacio', 'cod_empleado_vacio', 20, 1, NULL, 5, '0,1,2,3,4,1000,1001');
 
 -- Ids 6 (reserva), 7 (bajas) and 9 (no disponible) are fixed in Listado.
 INSERT INTO cptcn_2_elementos_estructura_listado (id_elemento_estructura_listado, cod_elemento_estructura_listado) VALUES

@@ -3,19 +3,22 @@
 
 SET NAMES utf8mb4;
 
--- ===================================================================== elementos secundarios
--- Botones del menú SELECCION para los elementos secundarios del proceso activo: su Name es el
--- método (asignar_evento_dinamico_button_name) y su Tag el id_elemento_secundario. Actúan sobre la
--- pestaña de un proceso (doble clic en la lista: configurar_proyecto, nombre "id#1", Tag 1).
+-- ===================================================================== menú PROCESO
+-- Pestaña de menú con las acciones sobre la pestaña de un proceso abierto (doble clic en la lista:
+-- configurar_proyecto, nombre "id#1", Tag 1). Cada botón se llama como su método
+-- (asignar_evento_dinamico_button_name, MouseClick) y su Tag es el elemento secundario, si lo hay.
+INSERT IGNORE INTO cptcn_menu_principal_form (id_menu, cod_menu, ordinal, tag_visibles) VALUES (92001, 'PROCESO', 6, '0');
 INSERT INTO cptcn_menu_submenu_form (id_menu, ordinal, addhandler_MouseClick, cod_submenu, tag, image_button)
- SELECT 1, 5, 'Seleccionar_secundarios_sin_caracteristicas', 'Categorías', '2', 'multiple' FROM DUAL
- WHERE NOT EXISTS (SELECT 1 FROM cptcn_menu_submenu_form WHERE id_menu = 1 AND ordinal = 5);
-INSERT INTO cptcn_menu_submenu_form (id_menu, ordinal, addhandler_MouseClick, cod_submenu, tag, image_button)
- SELECT 1, 6, 'Seleccionar_secundarios_sin_caracteristicas', 'Documentación', '5', 'notas' FROM DUAL
- WHERE NOT EXISTS (SELECT 1 FROM cptcn_menu_submenu_form WHERE id_menu = 1 AND ordinal = 6);
-INSERT INTO cptcn_menu_submenu_form (id_menu, ordinal, addhandler_MouseClick, cod_submenu, tag, image_button)
- SELECT 1, 7, 'Seleccionar_secundario', 'Subperiodos', '92001', 'checkverde' FROM DUAL
- WHERE NOT EXISTS (SELECT 1 FROM cptcn_menu_submenu_form WHERE id_menu = 1 AND ordinal = 7);
+ SELECT m.* FROM (
+  SELECT 92001 AS id_menu, 0 AS ordinal, 'refrescar_arbol' AS addhandler_MouseClick, 'Refrescar árbol' AS cod_submenu, '0' AS tag, 'filtro' AS image_button
+  UNION ALL SELECT 92001, 1, 'Añadir_subcapitulo', 'Añadir subcapítulo', '0', 'mas1'
+  UNION ALL SELECT 92001, 2, 'Actualizar_categorias', 'Actualizar categorías', '0', 'multiple'
+  UNION ALL SELECT 92001, 3, 'bt_baja_Click', 'Baja', '0', 'baja_empleado'
+  UNION ALL SELECT 92001, 4, 'crear_listado_excel', 'Listado Excel', '0', 'excel'
+  UNION ALL SELECT 92001, 5, 'Seleccionar_secundarios_sin_caracteristicas', 'Categorías', '2', 'multiple'
+  UNION ALL SELECT 92001, 6, 'Seleccionar_secundarios_sin_caracteristicas', 'Documentación', '5', 'notas'
+  UNION ALL SELECT 92001, 7, 'Seleccionar_secundario', 'Subperiodos', '92001', 'checkverde') AS m
+ WHERE NOT EXISTS (SELECT 1 FROM cptcn_menu_submenu_form WHERE id_menu = 92001);
 
 -- 2 = categorías y 5 = documentación (ids fijos en Seleccionar_secundarios_sin_caracteristicas):
 -- tabla del catálogo, tabla de datos por proceso, campo id y columnas que muestra su consulta.
@@ -51,3 +54,13 @@ INSERT INTO cptcn_datos_caracteristicas_categorias (id_proceso_seleccion, id_cat
 INSERT INTO cptcn_datos_caracteristicas_documentacion (id_proceso_seleccion, id_documentacion, requerido, e_crear)
  SELECT 1, 92001, 1, 1 FROM DUAL
  WHERE NOT EXISTS (SELECT 1 FROM cptcn_datos_caracteristicas_documentacion WHERE id_proceso_seleccion = 1 AND id_documentacion = 92001);
+
+-- ===================================================================== candidatos de las pruebas
+-- Dos candidatos sin contrato para las pruebas de estructura y ficha (la baja definitiva de la
+-- ficha se prueba con 92002).
+INSERT IGNORE INTO empleados (cod_empleado, cod_RRHH, apellidos, nombre, dni, dni_num, dni_letra, num_seg_soc, f_nacimiento, sexo,
+  nacionalidad, tlf_personal_1, delegacion_domicilio, delegacion_por_defecto, oficio, categoria_tipo, id_origen, cod_empleado_creacion) VALUES
+ (92001, 'RH92001', 'PROCESOS PRUEBA', 'ALBERTO', '92001001A', '92001001', 'A', '289200100101', '1986-05-10', 'H',
+  'ESPAÑOLA', '692001001', 'MADRID', 'MADRID', 'SOLDADOR', 'OBRA', 1, 1),
+ (92002, 'RH92002', 'PROCESOS PRUEBA', 'BEATRIZ', '92002002B', '92002002', 'B', '289200200202', '1991-08-21', 'M',
+  'ESPAÑOLA', '692002002', 'MADRID', 'MADRID', 'TUBERO', 'OBRA', 1, 1);

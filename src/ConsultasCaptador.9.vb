@@ -230,6 +230,10 @@ Partial Public Class ConsultasCaptador
                                     End If
 
                                     Exit Do
+                                ElseIf convertido <> "Null" Then
+                                    ' An empty stored value filled with a new one is a change too.
+                                    hs_val.Add("cambio", "True")
+                                    Exit Do
                                 End If
                             End If
                         Loop

@@ -142,6 +142,10 @@ Partial Public Class SeleccionPersonal
             AddHandler tvw_asignacion.DragOver, AddressOf trw_DragOver
             AddHandler tvw_asignacion.DragDrop, AddressOf trw_DragDrop
             AddHandler tvw_asignacion.NodeMouseClick, AddressOf rightbutton_treeview
+            ' A click on an employee node fills the search box of the candidate panel below.
+            AddHandler tvw_asignacion.NodeMouseClick, AddressOf ver_datos_empleado
+            ' Ticked nodes are the ones the listing, leave and delete actions work on.
+            tvw_asignacion.CheckBoxes = True
             ' Spanning every row puts the tree down the whole right column, beside the stacked
             ' group boxes in column 0.
             tlp_gestion_1.SetRowSpan(tvw_asignacion, tlp_gestion_1.RowCount)
@@ -171,6 +175,23 @@ Partial Public Class SeleccionPersonal
 
 
             sc_tabpage.Panel2.Controls.Add(dtg_principal_paginado)
+
+            ' The candidate panel of the process sits under the candidate grid; ver_datos_empleado
+            ' looks for it in Panel2 and its Load reads the process from the active tab.
+            Dim frm_candidato As New empleados_para_proceso
+            frm_candidato.TopLevel = False
+            frm_candidato.FormBorderStyle = FormBorderStyle.None
+            frm_candidato._auth_id = _auth_id
+            frm_candidato._permisos = _permisos
+            frm_candidato._permisos_cptcn = _permisos_cptcn
+            frm_candidato.id_asunto_ = id_asunto_
+            frm_candidato.id_cliente_ = id_cliente_
+            frm_candidato.formllamador = Me
+            frm_candidato.Dock = DockStyle.Bottom
+            frm_candidato.Height = sc_tabpage.Panel2.Height / 2
+            sc_tabpage.Panel2.Controls.Add(frm_candidato)
+            frm_candidato.Show()
+            dtg_principal_paginado.BringToFront()
         Else
             For Each tp_tabcontrol As TabPage In tc_gestion_seleccionado.TabPages
                 If tp_tabcontrol.Text = proceso_seleccion + "#" + texto_tag Then

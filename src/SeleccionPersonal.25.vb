@@ -21,7 +21,7 @@ Partial Public Class SeleccionPersonal
 
     ''' <summary>
     ''' Rehace el árbol de estructura de la pestaña activa: el nodo raíz del proceso (id_padre nulo,
-    ''' Tag "0") y, colgando de él, sus nodos hijos.
+    ''' Tag "0") y, colgando de él, sus nodos hijos por orden.
     ''' </summary>
     Public Sub CrearNodoPadre()
         Dim tp As TabPage = seleccionar_tabpage_activo(seleccionar_tcinicio(spc_gestion_principal))
@@ -45,7 +45,8 @@ WHERE e.id_padre IS NULL AND e.f_eliminar IS NULL AND e.id_proceso_seleccion = @
             raiz.Name = dr("id_estructura").ToString
             raiz.Tag = "0"
             trw.Nodes.Add(raiz)
-            Crear_nodos_del_padre(trw, raiz.Name, raiz, trw.Name)
+            'llenartreeview cuelga los hijos en el orden de cptcn_nodo_estructura.orden
+            llenartreeview(trw, trw.Name)
             raiz.Expand()
         Next
     End Sub

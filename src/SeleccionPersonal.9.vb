@@ -209,7 +209,7 @@ Partial Public Class SeleccionPersonal
 
                 Dim tbtn_categoria As New Button
 
-                tbtn_categoria = crear_cuadro_herramienta(5, row("id_categoria"), row("descripcion"), 2, 1)
+                tbtn_categoria = crear_cuadro_herramienta(5, row("id_categoria"), row("descripcion"), 3, 1)
                 tbtn_categoria.Dock = DockStyle.Fill
                 AddHandler tbtn_categoria.MouseDown, AddressOf seleccionar_boton_estructura
 

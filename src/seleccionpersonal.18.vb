@@ -94,7 +94,8 @@ Partial Public Class SeleccionPersonal
                     End If
                 Next
 
-                trw.Nodes.Remove(trw.SelectedNode)
+                ' The node removes itself from its parent (Nodes.Remove only finds top-level nodes on Mono).
+                trw.SelectedNode.Remove()
             End If
         Next
     End Sub

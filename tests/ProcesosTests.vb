@@ -40,6 +40,29 @@ Public Class ProcesosTests
         Pulsar(p.TCmenus.TabPages.Cast(Of TabPage).SelectMany(Function(t) ControlesDe(Of Button)(t)).First(Function(b) b.Name = metodo AndAlso (tag Is Nothing OrElse CStr(b.Tag) = tag)))
     End Sub
 
+    'Como Contestando, pero responde "Sí" (MsgBoxStyle.YesNo) a cada ventana modal
+    Private Shared Function ContestandoSi(accion As Action) As List(Of String)
+        Dim textos As New List(Of String)
+        Dim reloj As New Timer With {.Interval = 150}
+        AddHandler reloj.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                       If f.Modal Then
+                                           Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                           textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
+                                           f.DialogResult = DialogResult.Yes
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        Try
+            accion()
+            Application.DoEvents()
+        Finally
+            reloj.Stop()
+        End Try
+        Return textos
+    End Function
+
     Private Shared Function Clic() As MouseEventArgs
         Return New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
     End Function
@@ -255,5 +278,290 @@ Public Class ProcesosTests
         PulsarMenu(p, "crear_panel_submenu_con_tabpage")
         Assert.Equal(pestañas, p.seleccionar_tcinicio(p.spc_gestion_principal).TabPages.Count)
         CerrarVentanas()
+    End Sub
+
+    '================================================================ estructura, candidatos y ficha
+
+    Private Const ESTRUCTURA As Integer = 92020
+
+    'Proceso con su nodo raíz y su subcapítulo "generico"; lo que colgaba de la raíz se da de baja
+    Private Shared Sub ProcesoConRaiz(id As Integer, nombre As String)
+        CrearProceso(id, nombre)
+        If CLng(Escalar($"SELECT COUNT(*) FROM cptcn_nodo_estructura WHERE id_padre IS NULL AND id_proceso_seleccion = {id}")) = 0 Then
+            Ejecutar($"INSERT INTO cptcn_nodos (tabla, campo_id, tag, nombre, id_proceso_seleccion, e_crear) VALUES ('cptcn_proceso_seleccion', 'id_proceso_seleccion', '0', '{nombre}', {id}, 1)")
+            Ejecutar($"INSERT INTO cptcn_nodo_estructura (id_proceso_seleccion, id_nodo, id_padre, orden, e_crear) SELECT {id}, MAX(id_nodo), NULL, 0, 1 FROM cptcn_nodos WHERE id_proceso_seleccion = {id} AND tag = '0'")
+            Ejecutar($"INSERT INTO cptcn_subcapitulos (cod_subcapitulo, id_proceso_seleccion, e_crear) VALUES ('generico {nombre}', {id}, 1)")
+        End If
+        Ejecutar($"UPDATE cptcn_nodo_estructura SET f_eliminar = NOW() WHERE f_eliminar IS NULL AND id_padre IS NOT NULL AND id_proceso_seleccion = {id}")
+        Ejecutar($"UPDATE cptcn_listados SET f_eliminar = NOW() WHERE f_eliminar IS NULL AND id_proceso_seleccion = {id}")
+    End Sub
+
+    Private Shared Function Arbol(p As SeleccionPersonal) As TreeView
+        Return ControlesDe(Of TreeView)(Panel(p).Panel1).Last
+    End Function
+
+    Private Shared Function Nodos(tree As TreeView) As List(Of TreeNode)
+        Dim lista As New List(Of TreeNode)
+        Dim pila As New Stack(Of TreeNode)(tree.Nodes.Cast(Of TreeNode))
+        While pila.Count > 0
+            Dim n = pila.Pop
+            lista.Add(n)
+            For Each h As TreeNode In n.Nodes
+                pila.Push(h)
+            Next
+        End While
+        Return lista
+    End Function
+
+    Private Shared Function Nodo(p As SeleccionPersonal, texto As String) As TreeNode
+        Return Nodos(Arbol(p)).First(Function(n) n.Text.StartsWith(texto))
+    End Function
+
+    'Botón de un grupo de la estructura, pulsado con MouseDown como lo une configurar_proyecto
+    Private Shared Sub PulsarEstructura(p As SeleccionPersonal, grupo As String, texto As String, Optional boton As MouseButtons = MouseButtons.Left)
+        Dim gb = ControlesDe(Of GroupBox)(Panel(p).Panel1).First(Function(g) g.Text = grupo)
+        Dim bt = ControlesDe(Of Button)(gb).First(Function(b) b.Text = texto)
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bt, {New MouseEventArgs(boton, 1, 5, 5, 0)})
+    End Sub
+
+    Private Shared Sub ClicNodo(p As SeleccionPersonal, n As TreeNode, Optional boton As MouseButtons = MouseButtons.Left)
+        Dim args As New TreeNodeMouseClickEventArgs(n, boton, 1, 5, 5)
+        p.rightbutton_treeview(n.TreeView, args)
+        p.ver_datos_empleado(n.TreeView, args)
+    End Sub
+
+    'Candidato de la rejilla de la pestaña del proceso, añadido con "Añadir a proceso" bajo el nodo elegido
+    Private Shared Sub AñadirCandidato(p As SeleccionPersonal, padre As TreeNode, cod As Integer)
+        ClicNodo(p, padre)
+        Dim dgv = ControlesDe(Of DataGridView)(Panel(p).Panel2).First(Function(g) g.Columns.Contains("codigo"))
+        Dim fila = dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("codigo").Value) = cod).Index
+        p.rightbutton_menu_candidatos(dgv, New DataGridViewCellMouseEventArgs(1, fila, 5, 5, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)))
+        Contestando(Sub() p.añadir_nodo_empleado())
+        For Each f In Application.OpenForms.OfType(Of Listado).ToList
+            f.Dispose()
+        Next
+    End Sub
+
+    Private Shared Function Listado(id_proceso As Integer, cod As Integer) As DataRow
+        Return Consulta($"SELECT * FROM cptcn_listados WHERE f_eliminar IS NULL AND id_proceso_seleccion = {id_proceso} AND cod_empleado = {cod}").Rows.Cast(Of DataRow).Single
+    End Function
+
+    <Fact>
+    Public Sub Estructura_del_proceso_con_candidatos_orden_y_hueco_vacio()
+        ProcesoConRaiz(ESTRUCTURA, "PRUEBA PROCESOS ESTRUCTURA")
+        Dim p = Principal()
+        AbrirProceso(p, ESTRUCTURA)
+        Dim raiz = Arbol(p).Nodes(0)
+        Assert.Equal("0", CStr(raiz.Tag))
+        Assert.Equal(0, raiz.Nodes.Count)
+
+        'Raíz > subcapítulo > turno > categoría
+        ClicNodo(p, raiz)
+        PulsarEstructura(p, "SUBCAPITULOS", "generico PRUEBA PROCESOS ESTRUCTURA")
+        ClicNodo(p, Nodo(p, "generico PRUEBA"))
+        PulsarEstructura(p, "TURNOS", "TARDE")
+        ClicNodo(p, Nodo(p, "TARDE"))
+        PulsarEstructura(p, "CATEGORIA", "TUBERO")
+        Dim arbol_bd = Consulta($"SELECT n.tag FROM cptcn_nodo_estructura AS e JOIN cptcn_nodos AS n ON n.id_nodo = e.id_nodo WHERE e.f_eliminar IS NULL AND e.id_proceso_seleccion = {ESTRUCTURA} ORDER BY e.id_estructura")
+        Assert.Equal({"0", "2", "4", "3"}, arbol_bd.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray)
+
+        'Una categoría no puede colgar de la raíz (bloqueo_nodo con la lista fija de la raíz)
+        ClicNodo(p, raiz)
+        Dim textos = Contestando(Sub() PulsarEstructura(p, "CATEGORIA", "AYUDANTE"))
+        Assert.Contains(textos, Function(t) t.Contains("no se puede insertar"))
+        Assert.Equal(4L, CLng(Escalar($"SELECT COUNT(*) FROM cptcn_nodo_estructura WHERE f_eliminar IS NULL AND id_proceso_seleccion = {ESTRUCTURA}")))
+
+        'Dos candidatos de la búsqueda bajo la categoría, con su listado
+        Dim categoria = Nodo(p, "TUBERO")
+        AñadirCandidato(p, categoria, 92001)
+        AñadirCandidato(p, categoria, 92002)
+        Assert.Equal(2, categoria.Nodes.Count)
+        Dim l1 = Listado(ESTRUCTURA, 92001)
+        Assert.Equal(3, CInt(l1("id_categoria")))
+        Assert.Equal(2, CInt(l1("id_turno")))
+
+        'Cambiar orden: la ventana Ordenar_Nodo_Arbol intercambia los dos y el árbol refrescado lo sigue
+        ClicNodo(p, categoria)
+        p.ordenar_nodo()
+        Dim orden = Ventana(Of Ordenar_Nodo_Arbol)()
+        For Each r As DataRow In orden.dt.Rows
+            r("nuevo_orden") = 3 - CInt(r("orden_actual"))
+        Next
+        Contestando(Sub() orden.bt_ordenar.PerformClick())
+        Assert.Equal(1, CInt(Escalar($"SELECT orden FROM cptcn_nodo_estructura WHERE f_eliminar IS NULL AND id_estructura = {CInt(l1("id_estructura"))}")) - 1)
+        PulsarMenu(p, "refrescar_arbol")
+        Assert.StartsWith("PROCESOS PRUEBA, BEATRIZ", Nodo(p, "TUBERO").Nodes(0).Text)
+
+        'Hueco vacío: botón derecho sobre PENDIENTE DEFINIR, uno; luego "Definir Empleado Vacio" con fecha
+        ClicNodo(p, Nodo(p, "TUBERO"))
+        Contestando(Sub() PulsarEstructura(p, "EMPLEADO_VACIO", "PENDIENTE DEFINIR", MouseButtons.Right), New Queue(Of String)({"1"}))
+        Dim hueco = Nodo(p, "PENDIENTE DEFINIR")
+        Assert.Equal("1001", CStr(hueco.Tag))
+        ClicNodo(p, hueco, MouseButtons.Right)
+        p.llamar_definir_empleado_vacio(Nothing, EventArgs.Empty)
+        Dim definir = Ventana(Of Form_empl_pte_definir)()
+        hueco.Checked = True
+        definir.dtp_fecha.Value = New Date(2027, 3, 1)
+        textos = Contestando(Sub() definir.Fecha_incorp.PerformClick())
+        Assert.Contains(textos, Function(t) t.Contains("1 empleados vacios"))
+        Dim vacio = Consulta($"SELECT inicio, cod_empleado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_estructura = {CInt(hueco.Name)}").Rows(0)
+        Assert.Equal(New Date(2027, 3, 1), CDate(vacio("inicio")))
+        Assert.True(IsDBNull(vacio("cod_empleado")))
+        Assert.StartsWith("PENDIENTE DEFINIR 01/03/2027", hueco.Text)
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Arrastrar_borrar_y_dar_de_baja_nodos_del_arbol()
+        ProcesoConRaiz(ESTRUCTURA, "PRUEBA PROCESOS ESTRUCTURA")
+        Dim p = Principal()
+        AbrirProceso(p, ESTRUCTURA)
+        ClicNodo(p, Arbol(p).Nodes(0))
+        PulsarEstructura(p, "SUBCAPITULOS", "generico PRUEBA PROCESOS ESTRUCTURA")
+        ClicNodo(p, Nodo(p, "generico PRUEBA"))
+        PulsarEstructura(p, "TURNOS", "TARDE")
+        ClicNodo(p, Nodo(p, "generico PRUEBA"))
+        PulsarEstructura(p, "TURNOS", "NOCHE")
+        ClicNodo(p, Nodo(p, "TARDE"))
+        PulsarEstructura(p, "CATEGORIA", "TUBERO")
+        ClicNodo(p, Nodo(p, "NOCHE"))
+        PulsarEstructura(p, "CATEGORIA", "AYUDANTE")
+        AñadirCandidato(p, Nodo(p, "TUBERO"), 92001)
+        AñadirCandidato(p, Nodo(p, "TUBERO"), 92002)
+
+        'Arrastrar el primer candidato a AYUDANTE de NOCHE: nueva estructura allí y su listado con ese turno y categoría
+        Dim tree = Arbol(p)
+        Dim candidato = Nodo(p, "PROCESOS PRUEBA, ALBERTO")
+        tree.SelectedNode = Nodo(p, "AYUDANTE")
+        p.trw_DragDrop(tree, New DragEventArgs(New DataObject(candidato), 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move))
+        Assert.Same(Nodo(p, "AYUDANTE"), candidato.Parent)
+        Assert.Equal(3, CInt(Listado(ESTRUCTURA, 92001)("id_turno")))
+        Assert.Equal(4, CInt(Listado(ESTRUCTURA, 92001)("id_categoria")))
+
+        'Soltar una categoría dentro de un candidato se rechaza
+        tree.SelectedNode = Nodo(p, "PROCESOS PRUEBA, BEATRIZ")
+        Dim textos = Contestando(Sub() p.trw_DragDrop(tree, New DragEventArgs(New DataObject(Nodo(p, "AYUDANTE")), 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move)))
+        Assert.Contains(textos, Function(t) t.Contains("no se puede insertar"))
+
+        'Baja (menú PROCESO): el candidato marcado pasa a BAJAS > categoría y su listado queda con baja = 1
+        'Los candidatos añadidos quedan marcados: se deja marcado solo el segundo
+        For Each n In Nodos(tree)
+            n.Checked = n.Text.StartsWith("PROCESOS PRUEBA, BEATRIZ")
+        Next
+        textos = Contestando(Sub() PulsarMenu(p, "bt_baja_Click"))
+        Assert.Contains(textos, Function(t) t.Contains("satisfactoriamente"))
+        Assert.Equal(1, CInt(Listado(ESTRUCTURA, 92002)("baja")))
+        Dim padres = Consulta($"SELECT n2.tag, n2.nombre FROM cptcn_listados AS l JOIN cptcn_nodo_estructura AS e ON e.id_estructura = l.id_estructura
+                               JOIN cptcn_nodo_estructura AS e2 ON e2.id_estructura = e.id_padre JOIN cptcn_nodos AS n2 ON n2.id_nodo = e2.id_nodo
+                               WHERE l.f_eliminar IS NULL AND l.cod_empleado = 92002 AND l.id_proceso_seleccion = {ESTRUCTURA}").Rows(0)
+        Assert.Equal("3", CStr(padres("tag")))
+        Assert.Equal(0, CInt(Listado(ESTRUCTURA, 92001)("baja")))
+
+        'Eliminar (menú del árbol): borra el nodo marcado, sus hijos y su listado
+        PulsarMenu(p, "refrescar_arbol")
+        Dim noche = Nodo(p, "NOCHE")
+        noche.Checked = True
+        ClicNodo(p, noche, MouseButtons.Right)
+        textos = ContestandoSi(Sub() GetType(SeleccionPersonal).GetMethod("eliminar_nodo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(p, Nothing))
+        Assert.Empty(Consulta($"SELECT id_listado FROM cptcn_listados WHERE f_eliminar IS NULL AND cod_empleado = 92001 AND id_proceso_seleccion = {ESTRUCTURA}").Rows)
+        Assert.DoesNotContain(Nodos(Arbol(p)), Function(n) n.Text.StartsWith("NOCHE"))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Panel_del_candidato_se_llena_al_pulsar_un_empleado_y_sus_botones_cambian_el_listado()
+        ProcesoConRaiz(ESTRUCTURA, "PRUEBA PROCESOS ESTRUCTURA")
+        Dim p = Principal()
+        AbrirProceso(p, ESTRUCTURA)
+        ClicNodo(p, Arbol(p).Nodes(0))
+        PulsarEstructura(p, "SUBCAPITULOS", "generico PRUEBA PROCESOS ESTRUCTURA")
+        ClicNodo(p, Nodo(p, "generico PRUEBA"))
+        PulsarEstructura(p, "TURNOS", "TARDE")
+        ClicNodo(p, Nodo(p, "TARDE"))
+        PulsarEstructura(p, "CATEGORIA", "TUBERO")
+        AñadirCandidato(p, Nodo(p, "TUBERO"), 92001)
+
+        Dim candidatos = ControlesDe(Of empleados_para_proceso)(Panel(p).Panel2).Single
+        Dim candidato = Nodo(p, "PROCESOS PRUEBA, ALBERTO")
+        ClicNodo(p, candidato)
+        Assert.StartsWith("(092001)", candidatos.tb_buscar_empleado.Text)
+
+        candidato.Checked = True
+        Contestando(Sub() candidatos.bt_confirmado.PerformClick())
+        Assert.Equal("Confirmado", CStr(Listado(ESTRUCTURA, 92001)("confirmado")))
+        candidatos.tb_observaciones.Text = "ZONA SUR"
+        Contestando(Sub() candidatos.bt_zona.PerformClick())
+        Assert.Equal("ZONA SUR", CStr(Listado(ESTRUCTURA, 92001)("zona")))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Candidatos_filtran_y_paginan_y_el_listado_muestra_los_empleados_del_proceso()
+        Dim p = Principal()
+        PulsarMenu(p, "submenu_candidato")
+        Dim spc = Panel(p)
+        Dim pag = ControlesDe(Of dgv_paginado)(spc.Panel2).Single
+        Assert.Contains(92002, pag.dgv_datos.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("codigo").Value)))
+        Assert.Contains("En Cartera", pag.dgv_datos.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("estado_empleado").Value)))
+
+        'CAND deja solo los candidatos sin histórico
+        Pulsar(ControlesDe(Of Button)(spc.Panel1).First(Function(b) b.Text = "CAND"))
+        pag = ControlesDe(Of dgv_paginado)(spc.Panel2).Single
+        Assert.Contains(92002, pag.dgv_datos.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("codigo").Value)))
+        Assert.All(pag.dgv_datos.Rows.Cast(Of DataGridViewRow), Sub(r) Assert.Equal("Sin Histórico", CStr(r.Cells("estado_empleado").Value)))
+
+        'Páginas de 2 registros: la segunda página empieza en el tercero
+        Dim total = pag.dt_copy.Rows.Count
+        pag.tb_registros_pg.Text = "2"
+        GetType(Control).GetMethod("OnLostFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pag.tb_registros_pg, {EventArgs.Empty})
+        Assert.Equal(2, pag.dgv_datos.Rows.Count)
+        Assert.Equal(CStr(Math.Ceiling(total / 2)), pag.lb_total.Text)
+        pag.bt_siguiente.PerformClick()
+        Assert.Equal("2", pag.lb_pagina.Text)
+        Assert.Equal(CStr(pag.dt_copy.Rows(2)("codigo")), CStr(pag.dgv_datos.Rows(0).Cells("codigo").Value))
+        CerrarVentanas()
+
+        'Listado: desde la pestaña de un proceso, sus empleados
+        p = Principal()
+        AbrirProceso(p, 1)
+        PulsarMenu(p, "submenu_listado")
+        Dim tp = p.seleccionar_tabpage_activo(p.seleccionar_tcinicio(p.spc_gestion_principal))
+        Assert.Equal("1#3", tp.Name)
+        Dim codigos = ControlesDe(Of dgv_paginado)(tp).Single.dgv_datos.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("codigo").Value)).ToList
+        Assert.Contains(1001, codigos)
+        Assert.Contains(1005, codigos)
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Ficha_del_candidato_guarda_conversacion_y_baja_definitiva()
+        ProcesoConRaiz(ESTRUCTURA, "PRUEBA PROCESOS ESTRUCTURA")
+        Ejecutar("UPDATE cptcn_bajasdefinitivas SET f_eliminar = NOW() WHERE f_eliminar IS NULL AND cod_empleado = 92002")
+        Dim p = Principal()
+        AbrirProceso(p, ESTRUCTURA)
+        Dim dgv = ControlesDe(Of DataGridView)(Panel(p).Panel2).First(Function(g) g.Columns.Contains("codigo"))
+        Dim fila = dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("codigo").Value) = 92002).Index
+        p.ficha_individual(dgv, New DataGridViewCellEventArgs(1, fila))
+        Dim ficha = p.seleccionar_tabpage_activo(p.seleccionar_tcinicio(p.spc_gestion_principal))
+        Assert.Equal("92002", ficha.Name)
+        Assert.Equal({"Llamadas", "Procesos", "Listados", "Incidencias"}, ControlesDe(Of TabControl)(ficha).Single.TabPages.Cast(Of TabPage).Select(Function(t) t.Text).ToArray)
+
+        Dim nueva = ControlesDe(Of Button)(ficha).First(Function(b) CStr(b.Tag) = "crear_conversacion")
+        Contestando(Sub() Pulsar(nueva))
+        Dim id = CInt(nueva.Text.Split("#"c)(0))
+        Assert.Equal(ESTRUCTURA, CInt(Escalar($"SELECT id_proceso_seleccion FROM cptcn_conversacion WHERE id_conversacion = {id} AND cod_empleado = 92002")))
+
+        Dim nota = ControlesDe(Of TextBox)(ficha).First
+        nota.Text = "Disponible en marzo"
+        GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(nota, {EventArgs.Empty})
+        Pulsar(ControlesDe(Of Button)(ficha).First(Function(b) b.Text = "no_contesta"))
+        Pulsar(ControlesDe(Of Button)(ficha).First(Function(b) b.Text = "JUBILADO"))
+        Dim datos = Consulta($"SELECT id_caracteristica, valor FROM cptcn_datos_caracteristicas_conversacion WHERE f_eliminar IS NULL AND id_conversacion = {id} ORDER BY id_caracteristica")
+        Assert.Equal({"8:Disponible en marzo", "9:no_contesta", "13:JUBILADO"}, datos.Rows.Cast(Of DataRow).Select(Function(r) $"{r(0)}:{r(1)}").ToArray)
+        Assert.Equal(2, CInt(Escalar("SELECT id_causa FROM cptcn_bajasdefinitivas WHERE f_eliminar IS NULL AND cod_empleado = 92002")))
+        'El histórico de llamadas de la ficha se refresca con la nueva
+        Assert.Contains(id, ControlesDe(Of DataGridView)(ficha).First(Function(g) g.Columns.Contains("id_conversacion")).Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("id_conversacion").Value)))
+        CerrarVentanas()
+        Ejecutar("UPDATE cptcn_bajasdefinitivas SET f_eliminar = NOW() WHERE f_eliminar IS NULL AND cod_empleado = 92002")
     End Sub
 End Class
