@@ -286,6 +286,9 @@ Partial Public Class SeleccionPersonal
         Dim id_nodo_maximo As Integer = insert_nodo(tabla, campo_id, id_nodo, trn_nuevo.Tag)
         Dim id_estructura As Integer = insert_estructura(tabla, id_proceso_seleccion, id_nodo_maximo, trw_activo.SelectedNode.Name)
         trn_nuevo.Name = id_estructura
+        ' The node shows the name stored for it (a category's descripcion, as after a refresh),
+        ' which is what the listing actions look categories up by.
+        trn_nuevo.Text = zdp.consulta_string("SELECT nombre FROM cptcn_nodos WHERE id_nodo = " & id_nodo_maximo, "nombre")
         ' The node must be in the tree before reordering, since ordenar_nodos follows the tree
         ' order.
         trw_activo.SelectedNode.Nodes.Add(trn_nuevo)

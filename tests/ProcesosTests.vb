@@ -3,16 +3,22 @@
 ''' cambio de nombre, elementos secundarios y paneles genéricos, llamados como los llaman sus botones.
 ''' </summary>
 Public Class ProcesosTests
+    Implements IDisposable
+
+    'Tras cada prueba sus procesos dejan de salir en la lista de procesos abiertos
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Ejecutar("UPDATE cptcn_proceso_seleccion SET visible = '0' WHERE id_proceso_seleccion IN (92010, 92011, 92020, 92030)")
+    End Sub
 
     'Procesos propios de las pruebas (rango 92000-92999): uno para cerrar y reabrir, otro para modificar
     Private Const LISTA As Integer = 92010
     Private Const MODIFICAR As Integer = 92011
 
-    Private Shared Sub Ejecutar(sql As String)
+    Friend Shared Sub Ejecutar(sql As String)
         Consulta(sql)
     End Sub
 
-    Private Shared Sub CrearProceso(id As Integer, nombre As String)
+    Friend Shared Sub CrearProceso(id As Integer, nombre As String)
         Ejecutar($"INSERT IGNORE INTO cptcn_proceso_seleccion (id_proceso_seleccion, cod_proceso_seleccion, id_asunto, visible, e_crear, f_crear) VALUES ({id}, '{nombre}', 1, '1', 1, NOW())")
         Ejecutar($"UPDATE cptcn_proceso_seleccion SET cod_proceso_seleccion = '{nombre}', visible = '1', id_asunto = 1 WHERE id_proceso_seleccion = {id}")
         Ejecutar($"INSERT INTO cptcn_datos_caracteristicas_proceso_seleccion (id_proceso_seleccion, id_caracteristica, id_valor, valor, e_crear, f_crear)
@@ -20,7 +26,7 @@ Public Class ProcesosTests
                    (SELECT 1 FROM cptcn_datos_caracteristicas_proceso_seleccion WHERE id_proceso_seleccion = {id} AND f_eliminar IS NULL)")
     End Sub
 
-    Private Function Principal() As SeleccionPersonal
+    Friend Shared Function Principal() As SeleccionPersonal
         CerrarVentanas()
         Dim p As New SeleccionPersonal With {._auth_id = DEMO}
         Contestando(Sub() p.Show())
@@ -28,7 +34,7 @@ Public Class ProcesosTests
     End Function
 
     'Un clic de ratón como lo da Mono: Click con EventArgs vacíos y después MouseClick
-    Private Shared Sub Pulsar(bt As Button)
+    Friend Shared Sub Pulsar(bt As Button)
         Dim tipo = GetType(Control)
         Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
         tipo.GetMethod("OnClick", flags).Invoke(bt, {EventArgs.Empty})
@@ -36,12 +42,12 @@ Public Class ProcesosTests
     End Sub
 
     'Botón del menú (su Name es el método, su Tag el elemento)
-    Private Shared Sub PulsarMenu(p As SeleccionPersonal, metodo As String, Optional tag As String = Nothing)
+    Friend Shared Sub PulsarMenu(p As SeleccionPersonal, metodo As String, Optional tag As String = Nothing)
         Pulsar(p.TCmenus.TabPages.Cast(Of TabPage).SelectMany(Function(t) ControlesDe(Of Button)(t)).First(Function(b) b.Name = metodo AndAlso (tag Is Nothing OrElse CStr(b.Tag) = tag)))
     End Sub
 
     'Como Contestando, pero responde "Sí" (MsgBoxStyle.YesNo) a cada ventana modal
-    Private Shared Function ContestandoSi(accion As Action) As List(Of String)
+    Friend Shared Function ContestandoSi(accion As Action) As List(Of String)
         Dim textos As New List(Of String)
         Dim reloj As New Timer With {.Interval = 150}
         AddHandler reloj.Tick, Sub()
@@ -63,20 +69,20 @@ Public Class ProcesosTests
         Return textos
     End Function
 
-    Private Shared Function Clic() As MouseEventArgs
+    Friend Shared Function Clic() As MouseEventArgs
         Return New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
     End Function
 
-    Private Shared Function Panel(p As SeleccionPersonal) As SplitContainer
+    Friend Shared Function Panel(p As SeleccionPersonal) As SplitContainer
         Return p.seleccinar_splitcontainer_activo()
     End Function
 
-    Private Shared Function BotonDe(c As Control, nombre As String) As Button
+    Friend Shared Function BotonDe(c As Control, nombre As String) As Button
         Return ControlesDe(Of Button)(c).First(Function(b) b.Name = nombre)
     End Function
 
     'Rejilla de resultados de la pestaña activa (Panel2) y su fila del proceso, seleccionada
-    Private Shared Function SeleccionarFila(p As SeleccionPersonal, id As Integer) As DataGridView
+    Friend Shared Function SeleccionarFila(p As SeleccionPersonal, id As Integer) As DataGridView
         Dim dgv = ControlesDe(Of DataGridView)(Panel(p).Panel2).Last
         dgv.ClearSelection()
         Dim fila = dgv.Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(r) CInt(r.Cells("id_proceso_seleccion").Value) = id)
@@ -84,7 +90,7 @@ Public Class ProcesosTests
         Return dgv
     End Function
 
-    Private Shared Function Ids(dgv As DataGridView) As List(Of Integer)
+    Friend Shared Function Ids(dgv As DataGridView) As List(Of Integer)
         Return dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("id_proceso_seleccion").Value)).ToList
     End Function
 
@@ -216,7 +222,7 @@ Public Class ProcesosTests
     End Sub
 
     'Abre la pestaña del proceso como el doble clic de la lista (configurar_proyecto)
-    Private Shared Sub AbrirProceso(p As SeleccionPersonal, id As Integer)
+    Friend Shared Sub AbrirProceso(p As SeleccionPersonal, id As Integer)
         Dim dgv = SeleccionarFila(p, id)
         Dim fila = dgv.SelectedRows(0).Index
         p.configurar_proyecto(dgv, New DataGridViewCellEventArgs(1, fila))
@@ -285,7 +291,7 @@ Public Class ProcesosTests
     Private Const ESTRUCTURA As Integer = 92020
 
     'Proceso con su nodo raíz y su subcapítulo "generico"; lo que colgaba de la raíz se da de baja
-    Private Shared Sub ProcesoConRaiz(id As Integer, nombre As String)
+    Friend Shared Sub ProcesoConRaiz(id As Integer, nombre As String)
         CrearProceso(id, nombre)
         If CLng(Escalar($"SELECT COUNT(*) FROM cptcn_nodo_estructura WHERE id_padre IS NULL AND id_proceso_seleccion = {id}")) = 0 Then
             Ejecutar($"INSERT INTO cptcn_nodos (tabla, campo_id, tag, nombre, id_proceso_seleccion, e_crear) VALUES ('cptcn_proceso_seleccion', 'id_proceso_seleccion', '0', '{nombre}', {id}, 1)")
@@ -296,11 +302,11 @@ Public Class ProcesosTests
         Ejecutar($"UPDATE cptcn_listados SET f_eliminar = NOW() WHERE f_eliminar IS NULL AND id_proceso_seleccion = {id}")
     End Sub
 
-    Private Shared Function Arbol(p As SeleccionPersonal) As TreeView
+    Friend Shared Function Arbol(p As SeleccionPersonal) As TreeView
         Return ControlesDe(Of TreeView)(Panel(p).Panel1).Last
     End Function
 
-    Private Shared Function Nodos(tree As TreeView) As List(Of TreeNode)
+    Friend Shared Function Nodos(tree As TreeView) As List(Of TreeNode)
         Dim lista As New List(Of TreeNode)
         Dim pila As New Stack(Of TreeNode)(tree.Nodes.Cast(Of TreeNode))
         While pila.Count > 0
@@ -313,25 +319,25 @@ Public Class ProcesosTests
         Return lista
     End Function
 
-    Private Shared Function Nodo(p As SeleccionPersonal, texto As String) As TreeNode
+    Friend Shared Function Nodo(p As SeleccionPersonal, texto As String) As TreeNode
         Return Nodos(Arbol(p)).First(Function(n) n.Text.StartsWith(texto))
     End Function
 
     'Botón de un grupo de la estructura, pulsado con MouseDown como lo une configurar_proyecto
-    Private Shared Sub PulsarEstructura(p As SeleccionPersonal, grupo As String, texto As String, Optional boton As MouseButtons = MouseButtons.Left)
+    Friend Shared Sub PulsarEstructura(p As SeleccionPersonal, grupo As String, texto As String, Optional boton As MouseButtons = MouseButtons.Left)
         Dim gb = ControlesDe(Of GroupBox)(Panel(p).Panel1).First(Function(g) g.Text = grupo)
         Dim bt = ControlesDe(Of Button)(gb).First(Function(b) b.Text = texto)
         GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bt, {New MouseEventArgs(boton, 1, 5, 5, 0)})
     End Sub
 
-    Private Shared Sub ClicNodo(p As SeleccionPersonal, n As TreeNode, Optional boton As MouseButtons = MouseButtons.Left)
+    Friend Shared Sub ClicNodo(p As SeleccionPersonal, n As TreeNode, Optional boton As MouseButtons = MouseButtons.Left)
         Dim args As New TreeNodeMouseClickEventArgs(n, boton, 1, 5, 5)
         p.rightbutton_treeview(n.TreeView, args)
         p.ver_datos_empleado(n.TreeView, args)
     End Sub
 
     'Candidato de la rejilla de la pestaña del proceso, añadido con "Añadir a proceso" bajo el nodo elegido
-    Private Shared Sub AñadirCandidato(p As SeleccionPersonal, padre As TreeNode, cod As Integer)
+    Friend Shared Sub AñadirCandidato(p As SeleccionPersonal, padre As TreeNode, cod As Integer)
         ClicNodo(p, padre)
         Dim dgv = ControlesDe(Of DataGridView)(Panel(p).Panel2).First(Function(g) g.Columns.Contains("codigo"))
         Dim fila = dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("codigo").Value) = cod).Index
@@ -342,7 +348,7 @@ Public Class ProcesosTests
         Next
     End Sub
 
-    Private Shared Function Listado(id_proceso As Integer, cod As Integer) As DataRow
+    Friend Shared Function FilaListado(id_proceso As Integer, cod As Integer) As DataRow
         Return Consulta($"SELECT * FROM cptcn_listados WHERE f_eliminar IS NULL AND id_proceso_seleccion = {id_proceso} AND cod_empleado = {cod}").Rows.Cast(Of DataRow).Single
     End Function
 
@@ -376,7 +382,7 @@ Public Class ProcesosTests
         AñadirCandidato(p, categoria, 92001)
         AñadirCandidato(p, categoria, 92002)
         Assert.Equal(2, categoria.Nodes.Count)
-        Dim l1 = Listado(ESTRUCTURA, 92001)
+        Dim l1 = FilaListado(ESTRUCTURA, 92001)
         Assert.Equal(3, CInt(l1("id_categoria")))
         Assert.Equal(2, CInt(l1("id_turno")))
 
@@ -435,8 +441,8 @@ Public Class ProcesosTests
         tree.SelectedNode = Nodo(p, "AYUDANTE")
         p.trw_DragDrop(tree, New DragEventArgs(New DataObject(candidato), 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move))
         Assert.Same(Nodo(p, "AYUDANTE"), candidato.Parent)
-        Assert.Equal(3, CInt(Listado(ESTRUCTURA, 92001)("id_turno")))
-        Assert.Equal(4, CInt(Listado(ESTRUCTURA, 92001)("id_categoria")))
+        Assert.Equal(3, CInt(FilaListado(ESTRUCTURA, 92001)("id_turno")))
+        Assert.Equal(4, CInt(FilaListado(ESTRUCTURA, 92001)("id_categoria")))
 
         'Soltar una categoría dentro de un candidato se rechaza
         tree.SelectedNode = Nodo(p, "PROCESOS PRUEBA, BEATRIZ")
@@ -450,12 +456,12 @@ Public Class ProcesosTests
         Next
         textos = Contestando(Sub() PulsarMenu(p, "bt_baja_Click"))
         Assert.Contains(textos, Function(t) t.Contains("satisfactoriamente"))
-        Assert.Equal(1, CInt(Listado(ESTRUCTURA, 92002)("baja")))
+        Assert.Equal(1, CInt(FilaListado(ESTRUCTURA, 92002)("baja")))
         Dim padres = Consulta($"SELECT n2.tag, n2.nombre FROM cptcn_listados AS l JOIN cptcn_nodo_estructura AS e ON e.id_estructura = l.id_estructura
                                JOIN cptcn_nodo_estructura AS e2 ON e2.id_estructura = e.id_padre JOIN cptcn_nodos AS n2 ON n2.id_nodo = e2.id_nodo
                                WHERE l.f_eliminar IS NULL AND l.cod_empleado = 92002 AND l.id_proceso_seleccion = {ESTRUCTURA}").Rows(0)
         Assert.Equal("3", CStr(padres("tag")))
-        Assert.Equal(0, CInt(Listado(ESTRUCTURA, 92001)("baja")))
+        Assert.Equal(0, CInt(FilaListado(ESTRUCTURA, 92001)("baja")))
 
         'Eliminar (menú del árbol): borra el nodo marcado, sus hijos y su listado
         PulsarMenu(p, "refrescar_arbol")
@@ -488,10 +494,10 @@ Public Class ProcesosTests
 
         candidato.Checked = True
         Contestando(Sub() candidatos.bt_confirmado.PerformClick())
-        Assert.Equal("Confirmado", CStr(Listado(ESTRUCTURA, 92001)("confirmado")))
+        Assert.Equal("Confirmado", CStr(FilaListado(ESTRUCTURA, 92001)("confirmado")))
         candidatos.tb_observaciones.Text = "ZONA SUR"
         Contestando(Sub() candidatos.bt_zona.PerformClick())
-        Assert.Equal("ZONA SUR", CStr(Listado(ESTRUCTURA, 92001)("zona")))
+        Assert.Equal("ZONA SUR", CStr(FilaListado(ESTRUCTURA, 92001)("zona")))
         CerrarVentanas()
     End Sub
 
