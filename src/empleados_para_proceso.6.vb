@@ -38,7 +38,7 @@ Partial Public Class empleados_para_proceso
             Case 6
                 Dim consulta_incorporado As String = "SELECT incorporado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_listado = " & id_listado
                 Dim cod_incorporado As String = _consultasBasicas.consulta_string(consulta_incorporado, "incorporado")
-                If cod_incorporado = 1 Then
+                If cod_incorporado = "1" Then
                     cod_incorporado = ""
                 Else
                     cod_incorporado = 1

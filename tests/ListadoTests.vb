@@ -14,7 +14,7 @@ Public Class ListadoTests
     Private Const PROCESO As Integer = 92030
     Private Const NOMBRE As String = "PRUEBA PROCESOS LISTADO"
 
-    'Proceso con subcapítulo > TARDE > TUBERO y dos candidatos de la búsqueda colgando de la categoría
+    'Proceso con subcapítulo > TARDE > TUBERO y tres candidatos de la búsqueda colgando de la categoría
     Private Shared Function ProcesoConCandidatos() As SeleccionPersonal
         ProcesosTests.ProcesoConRaiz(PROCESO, NOMBRE)
         Dim p = ProcesosTests.Principal()
@@ -27,6 +27,7 @@ Public Class ListadoTests
         ProcesosTests.PulsarEstructura(p, "CATEGORIA", "TUBERO")
         ProcesosTests.AñadirCandidato(p, ProcesosTests.Nodo(p, "TUBERO"), 92001)
         ProcesosTests.AñadirCandidato(p, ProcesosTests.Nodo(p, "TUBERO"), 92002)
+        ProcesosTests.AñadirCandidato(p, ProcesosTests.Nodo(p, "TUBERO"), 1003)
         Return p
     End Function
 
@@ -34,7 +35,7 @@ Public Class ListadoTests
         Return ProcesosTests.FilaListado(PROCESO, cod)
     End Function
 
-    'Botón derecho sobre el empleado y "Ficha listado", con los dos candidatos marcados
+    'Botón derecho sobre el empleado y "Ficha listado", con los candidatos marcados
     Private Shared Function FichaListado(p As SeleccionPersonal) As Listado
         Dim alberto = ProcesosTests.Nodo(p, "PROCESOS PRUEBA, ALBERTO")
         ProcesosTests.ClicNodo(p, alberto, MouseButtons.Right)
@@ -56,17 +57,26 @@ Public Class ListadoTests
         f.dtp_inicio.Format = DateTimePickerFormat.Short
         f.dtp_inicio.Value = New Date(2027, 2, 1)
         Dim textos = Contestando(Sub() f.bt_inicio.PerformClick())
-        Assert.Contains(textos, Function(t) t.Contains("2 empleados"))
+        Assert.Contains(textos, Function(t) t.Contains("3 empleados"))
         Contestando(Sub() f.bt_pendiente.PerformClick())
         f.tb_zona.Text = "ZONA ESTE"
         Contestando(Sub() f.bt_zona.PerformClick())
         Contestando(Sub() f.bt_visible_excel.PerformClick())
+        f.dtp_fin.Format = DateTimePickerFormat.Short
+        f.dtp_fin.Value = New Date(2027, 5, 31)
+        Contestando(Sub() f.bt_fin.PerformClick())
+        f.tb_observaciones_listado.Text = "Trae EPIs"
+        Contestando(Sub() f.bt_observaciones_listado.PerformClick())
+        Contestando(Sub() f.bt_incorporado.PerformClick())
         For Each cod In {92001, 92002}
             Dim l = Fila(cod)
             Assert.Equal(New Date(2027, 2, 1), CDate(l("inicio")))
             Assert.Equal("Pendiente", CStr(l("confirmado")))
             Assert.Equal("ZONA ESTE", CStr(l("zona")))
             Assert.Equal(1, CInt(l("visible_excel")))
+            Assert.Equal(New Date(2027, 5, 31), CDate(l("fin")))
+            Assert.Equal("Trae EPIs", CStr(l("observaciones_listado")))
+            Assert.Equal(1, CInt(l("incorporado")))
         Next
 
         'Puesto (rama > especialidad > puesto) y delegación del empleado de la ficha
@@ -82,19 +92,24 @@ Public Class ListadoTests
         Assert.Equal(2, CInt(jr("id_puesto")))
         Assert.Equal(3, CInt(jr("id_delegacion")))
 
-        'Reserva: los marcados pasan a RESERVAS > su categoría, con reserva = 1
-        textos = Contestando(Sub() f.bt_reserva.PerformClick())
-        Assert.Contains(textos, Function(t) t.Contains("2 empleados"))
-        Dim reserva = Consulta($"SELECT l.reserva, n3.nombre AS abuelo, n3.id_tabla FROM cptcn_listados AS l
+        'Baja, No disponible y Reserva: el marcado pasa al elemento 7, 9 o 6 > su categoría
+        For Each caso In {(92001, f.bt_baja, 7), (92002, f.bt_no_disponible, 9), (1003, f.bt_reserva, 6)}
+            For Each n In ProcesosTests.Nodos(ProcesosTests.Arbol(p))
+                n.Checked = CStr(n.Tag) = "1000" AndAlso CInt(Escalar($"SELECT cod_empleado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_estructura = {CInt(n.Name)}")) = caso.Item1
+            Next
+            textos = Contestando(Sub() caso.Item2.PerformClick())
+            Assert.Contains(textos, Function(t) t.Contains(" 1 empleados"))
+            Dim elemento = Consulta($"SELECT n3.id_tabla, n3.tabla FROM cptcn_listados AS l
                                 JOIN cptcn_nodo_estructura AS e ON e.id_estructura = l.id_estructura
                                 JOIN cptcn_nodo_estructura AS e2 ON e2.id_estructura = e.id_padre
                                 JOIN cptcn_nodo_estructura AS e3 ON e3.id_estructura = e2.id_padre JOIN cptcn_nodos AS n3 ON n3.id_nodo = e3.id_nodo
-                                WHERE l.f_eliminar IS NULL AND l.id_proceso_seleccion = {PROCESO} AND l.cod_empleado IN (92001, 92002)")
-        Assert.Equal(2, reserva.Rows.Count)
-        Assert.All(reserva.Rows.Cast(Of DataRow), Sub(r)
-                                                        Assert.Equal(1, CInt(r("reserva")))
-                                                        Assert.Equal(6, CInt(r("id_tabla")))
-                                                    End Sub)
+                                WHERE l.f_eliminar IS NULL AND l.id_proceso_seleccion = {PROCESO} AND l.cod_empleado = {caso.Item1}").Rows(0)
+            Assert.Equal("cptcn_2_elementos_estructura_listado", CStr(elemento("tabla")))
+            Assert.Equal(caso.Item3, CInt(elemento("id_tabla")))
+        Next
+        Assert.Equal(1, CInt(Fila(92001)("baja")))
+        Assert.Equal("No disponible", CStr(Fila(92002)("confirmado")))
+        Assert.Equal(1, CInt(Fila(1003)("reserva")))
         Ejecutar("UPDATE cptcn_categorias_jr SET f_eliminar = NOW() WHERE f_eliminar IS NULL AND cod_empleado = 92001")
         CerrarVentanas()
     End Sub
@@ -120,7 +135,7 @@ Public Class ListadoTests
             Dim hoja = libro.Worksheet(1)
             Assert.Equal("CODIGO RRHH", hoja.Cell(1, 2).GetString)
             Dim filas = hoja.RowsUsed.Where(Function(r) r.RowNumber > 1 AndAlso r.Cell(2).GetString <> "").ToList
-            Assert.Equal({"92001", "92002"}, filas.Select(Function(r) r.Cell(2).GetString).OrderBy(Function(c) c).ToArray)
+            Assert.Equal({"1003", "92001", "92002"}, filas.Select(Function(r) r.Cell(2).GetString).OrderBy(Function(c) c).ToArray)
             Assert.All(filas, Sub(r)
                                   Assert.Equal("CONFIRMADO", r.Cell(17).GetString)
                                   Assert.Equal("TUBERO 1ª", r.Cell(5).GetString)
@@ -128,12 +143,12 @@ Public Class ListadoTests
                               End Sub)
             Assert.Equal("PROCESOS PRUEBA, ALBERTO", filas.First(Function(r) r.Cell(2).GetString = "92001").Cell(8).GetString)
 
-            'Resumen por turno: TARDE con dos TUBERO 1ª
+            'Resumen por turno: TARDE con tres TUBERO 1ª
             Dim resumen = libro.Worksheet("RESUMEN")
             Assert.Equal("RESUMEN PERSONAL POR ÁREA Y POR TURNO", resumen.Cell("B5").GetString)
             Dim tarde = resumen.RowsUsed.First(Function(r) r.Cell(2).GetString = "TARDE")
             Assert.Equal("TUBERO 1ª", resumen.Cell(7, 4).GetString)
-            Assert.Equal(2, tarde.Cell(4).GetDouble)
+            Assert.Equal(3, tarde.Cell(4).GetDouble)
         End Using
         CerrarVentanas()
     End Sub

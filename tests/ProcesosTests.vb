@@ -498,6 +498,8 @@ Public Class ProcesosTests
         candidatos.tb_observaciones.Text = "ZONA SUR"
         Contestando(Sub() candidatos.bt_zona.PerformClick())
         Assert.Equal("ZONA SUR", CStr(FilaListado(ESTRUCTURA, 92001)("zona")))
+        Contestando(Sub() candidatos.bt_incorporado.PerformClick())
+        Assert.Equal(1, CInt(FilaListado(ESTRUCTURA, 92001)("incorporado")))
         CerrarVentanas()
     End Sub
 
