@@ -329,9 +329,9 @@ INSERT INTO cptcn_button_ficha_individual (id_elemento_ficha_individual, cod_but
 INSERT INTO cptcn_caracteristicas_ficha_individual (id_caracteristica, id_elemento_ficha_individual, id_tipo_caracteristica, cod_caracteristica,
   orden, addhandler, tabla_caracteristica, campoid, campo_nombre, consulta_dt, fila, columna) VALUES
  (8, 10, 1, 'detalle_llamada', 1, NULL, NULL, NULL, NULL, NULL, 1, 0),
- (9, 10, 4, 'no_contesta', 2, 'guardar_caracteristica_conversacion', NULL, NULL, NULL, NULL, 0, 1),
- (10, 10, 4, 'devuelve_llamada', 3, 'guardar_caracteristica_conversacion', NULL, NULL, NULL, NULL, 0, 2),
- (11, 10, 3, 'disponibilidad', 4, 'guardar_caracteristica_conversacion', NULL, NULL, NULL, NULL, 1, 1),
+ (11, 10, 4, 'no_contesta', 2, 'guardar_caracteristica_conversacion', NULL, NULL, NULL, NULL, 0, 1),
+ (12, 10, 4, 'devuelve_llamada', 3, 'guardar_caracteristica_conversacion', NULL, NULL, NULL, NULL, 0, 2),
+ (10, 10, 3, 'disponibilidad', 4, 'guardar_caracteristica_conversacion', NULL, NULL, NULL, NULL, 1, 1),
  (13, 10, 2, 'baja_definitiva', 5, 'guardar_caracteristica_conversacion', 'cptcn_causas_bajadefinitiva', 'id_causa_bajadefinitiva', 'cod_causa_bajadefinitiva', NULL, 3, 1),
  (14, 10, 3, 'volver_a_llamar', 6, 'guardar_caracteristica_conversacion', NULL, NULL, NULL, NULL, 2, 1);
 

@@ -565,7 +565,7 @@ Public Class ProcesosTests
         Pulsar(ControlesDe(Of Button)(ficha).First(Function(b) b.Text = "no_contesta"))
         Pulsar(ControlesDe(Of Button)(ficha).First(Function(b) b.Text = "JUBILADO"))
         Dim datos = Consulta($"SELECT id_caracteristica, valor FROM cptcn_datos_caracteristicas_conversacion WHERE f_eliminar IS NULL AND id_conversacion = {id} ORDER BY id_caracteristica")
-        Assert.Equal({"8:Disponible en marzo", "9:no_contesta", "13:JUBILADO"}, datos.Rows.Cast(Of DataRow).Select(Function(r) $"{r(0)}:{r(1)}").ToArray)
+        Assert.Equal({"8:Disponible en marzo", "11:no_contesta", "13:JUBILADO"}, datos.Rows.Cast(Of DataRow).Select(Function(r) $"{r(0)}:{r(1)}").ToArray)
         Assert.Equal(2, CInt(Escalar("SELECT id_causa FROM cptcn_bajasdefinitivas WHERE f_eliminar IS NULL AND cod_empleado = 92002")))
         'El histórico de llamadas de la ficha se refresca con la nueva
         Assert.Contains(id, ControlesDe(Of DataGridView)(ficha).First(Function(g) g.Columns.Contains("id_conversacion")).Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("id_conversacion").Value)))
