@@ -204,6 +204,23 @@ Public Class DocumentosTests
         CerrarVentanas()
     End Sub
 
+    <Fact>
+    Public Sub Un_documento_de_texto_subido_se_ve_en_el_visor_por_Word()
+        CerrarVentanas()
+        Dim marca = Guid.NewGuid().ToString("N")
+        Dim ruta = Path.Combine(Path.GetTempPath(), "nota_" & marca & ".txt")
+        File.WriteAllText(ruta, "Nota de prueba " & marca)
+        Dim id_upload As Integer
+        Contestando(Sub() id_upload = New GestorDocumental("1", "1", "1", 8).subir_documento_solo_uploads(ruta))
+        Assert.True(id_upload > 0)
+
+        Dim visor As New Visor With {._id_upload = id_upload, ._directory_tipo = "documentos_empleados"}
+        Contestando(Sub() visor.Show())
+        Dim texto = ControlesDe(Of RichTextBox)(visor).Single().Text
+        Assert.Contains("Nota de prueba " & marca, texto)
+        CerrarVentanas()
+    End Sub
+
     ''' <summary>Partes MIME de un mensaje: (cabeceras, contenido decodificado).</summary>
     Private Function PartesMime(mensaje As String) As List(Of Tuple(Of String, Byte()))
         Dim lista As New List(Of Tuple(Of String, Byte()))
