@@ -317,36 +317,6 @@ Public Class BajasTests
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Ejecuta la acción contestando el OpenFileDialog de Mono (un Form modal con la caja del
-    ''' nombre y Abrir como AcceptButton) con el fichero dado, y los mensajes con Aceptar.
-    ''' </summary>
-    Private Function EligiendoFichero(accion As Action, fichero As String) As List(Of String)
-        Dim textos As New List(Of String)
-        Dim reloj As New Timer With {.Interval = 200}
-        AddHandler reloj.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If Not f.Modal Then Continue For
-                                       Dim caja = ControlesDe(Of ComboBox)(f).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox))
-                                       If caja IsNot Nothing AndAlso f.AcceptButton IsNot Nothing Then
-                                           caja.Text = fichero
-                                           CType(f.AcceptButton, Button).PerformClick()
-                                       Else
-                                           Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                           textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
-                                           f.DialogResult = DialogResult.OK
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        Try
-            accion()
-            Application.DoEvents()
-        Finally
-            reloj.Stop()
-        End Try
-        Return textos
-    End Function
 
     ''' <summary>Opción del menú de documentos (Subir/Adjuntar) del botón del tipo de fichero, como la crea rightbutton_menu_documentos.</summary>
     Private Function Opcion(b As Baja, texto As String, manejador As String, id_tipo_fichero As Integer, fichero As String) As List(Of String)

@@ -42,37 +42,6 @@ Public Class DocumentosTests
         Return ruta
     End Function
 
-    ''' <summary>
-    ''' Como Contestando, pero el OpenFileDialog (en Mono, un formulario modal con la caja del nombre
-    ''' en un ComboBox) se contesta escribiendo la ruta y pulsando su botón Abrir.
-    ''' </summary>
-    Private Function ContestandoConFichero(accion As Action, ruta As String) As List(Of String)
-        Dim textos As New List(Of String)
-        Dim reloj As New Timer With {.Interval = 150}
-        AddHandler reloj.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If Not f.Modal Then Continue For
-                                       Dim nombre = ControlesDe(Of ComboBox)(f).FirstOrDefault(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
-                                       Dim abrir = ControlesDe(Of Button)(f).FirstOrDefault(Function(b) b Is f.AcceptButton OrElse b.Text.Replace("&", "") = "Open" OrElse b.Text.Replace("&", "") = "Abrir")
-                                       If nombre IsNot Nothing AndAlso abrir IsNot Nothing Then
-                                           nombre.Text = ruta
-                                           abrir.PerformClick()
-                                       Else
-                                           Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                           textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
-                                           f.DialogResult = DialogResult.OK
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        Try
-            accion()
-            Application.DoEvents()
-        Finally
-            reloj.Stop()
-        End Try
-        Return textos
-    End Function
 
     ''' <summary>
     ''' La pantalla de la solicitud tal como la leen los métodos de Enviar_email: empleado, NIF,
@@ -141,7 +110,7 @@ Public Class DocumentosTests
         Dim frm = PantallaSolicitud(menu)
         Dim enviar As New Enviar_email(1, "1", 1, New ArrayList)
         Dim subido As Boolean
-        Dim textos = ContestandoConFichero(Sub() subido = enviar.subir_documento(frm, Opcion(menu, "Subir Documento")), ruta)
+        Dim textos = EligiendoFichero(Sub() subido = enviar.subir_documento(frm, Opcion(menu, "Subir Documento")), ruta)
         Assert.True(subido, String.Join(" | ", textos))
         Assert.Contains(textos, Function(t) t.Contains("Documento subido al servidor"))
 
@@ -245,7 +214,7 @@ Public Class DocumentosTests
         Dim menu As ContextMenuStrip = Nothing
         Dim frm = PantallaSolicitud(menu)
         Dim enviar As New Enviar_email(1, "1", 1, New ArrayList)
-        ContestandoConFichero(Sub() enviar.subir_documento(frm, Opcion(menu, "Subir Documento")), ruta)
+        EligiendoFichero(Sub() enviar.subir_documento(frm, Opcion(menu, "Subir Documento")), ruta)
         Dim textos = Contestando(Sub() enviar.adjuntar_documento(frm, Opcion(menu, "Adjuntar Documento")))
         Assert.Contains(textos, Function(t) t.Contains("listo para adjuntar"))
         Assert.True(enviar.color_documentos_adjuntos(frm))
