@@ -198,6 +198,7 @@ Partial Public Class SeleccionPersonal
 
         sb.Dispose()
         tb.Dispose()
+        sf.Dispose()
 
         Dim img As Image = My.Resources.x_cerrar
 
