@@ -30,7 +30,7 @@ Partial Public Class ConsultasCaptador
     End Sub
 
     'Ajusta columnas y filas al contenido
-    Public Sub redimensionar_grid(dgv As DataGridView)
+    Public Shared Sub redimensionar_grid(dgv As DataGridView)
         dgv.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
         dgv.AutoResizeRows(DataGridViewAutoSizeRowsMode.DisplayedCells)
     End Sub

@@ -39,7 +39,7 @@ Public Class Empleado
     'La pareja de un control: tb_X <-> lbx_X (el nombre de la lista puede llevar algo más, lbx_empleados)
     Private Function pareja(Of T As Control)(ctrl As Control) As T
         Dim nombre = ctrl.Name.Substring(ctrl.Name.IndexOf("_") + 1)
-        Dim candidatos = ObtenerControles(Of T)(ctrl.Parent)
+        Dim candidatos = ctrl.Parent.Controls.OfType(Of T)().ToList
         For Each c In candidatos
             Dim otro = c.Name.Substring(c.Name.IndexOf("_") + 1)
             If otro = nombre Then Return c
@@ -167,12 +167,5 @@ Public Class Empleado
         Next
 
         Return stringBuilder.ToString()
-    End Function
-    Private Function ObtenerControles(Of T As Control)(contenedor As Control) As List(Of T)
-        Dim resultado As New List(Of T)
-        For Each ctrl As Control In contenedor.Controls
-            If TypeOf ctrl Is T Then resultado.Add(ctrl)
-        Next
-        Return resultado
     End Function
 End Class

@@ -438,8 +438,7 @@ Public Class Formatos_dtg
 
     'Ajusta columnas y filas al contenido tras cada enlace de datos
     Public Sub dgv_autosize(sender As DataGridView, e As DataGridViewBindingCompleteEventArgs)
-        sender.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
-        sender.AutoResizeRows(DataGridViewAutoSizeRowsMode.DisplayedCells)
+        ConsultasCaptador.redimensionar_grid(sender)
     End Sub
 
     'Filas alternas de la rejilla de procesos (formato 8)

@@ -343,7 +343,7 @@ Partial Public Class Nuevo_Alojamiento
                 tb_observaciones_internas = ctrl
                 ' An empty box gives "", so this column, texto_viaje, origen and destino are left
                 ' out when nothing was typed.
-                observaciones = IIf(tb_observaciones_internas.Text = "", "", tb_observaciones_internas.Text)
+                observaciones = tb_observaciones_internas.Text
                 Exit For
             End If
         Next
@@ -352,7 +352,7 @@ Partial Public Class Nuevo_Alojamiento
             Dim tb_observaciones_transporte = New TextBox
             If ctrl.Name = "tb_observaciones_transporte" Then
                 tb_observaciones_transporte = ctrl
-                observaciones_ = IIf(tb_observaciones_transporte.Text = "", "", tb_observaciones_transporte.Text)
+                observaciones_ = tb_observaciones_transporte.Text
                 Exit For
             End If
         Next
@@ -400,7 +400,7 @@ Partial Public Class Nuevo_Alojamiento
             Dim tb_origen_ida = New TextBox
             If ctrl.Name = "tb_origen_ida" Then
                 tb_origen_ida = ctrl
-                origen = IIf(tb_origen_ida.Text = "", "", tb_origen_ida.Text)
+                origen = tb_origen_ida.Text
                 Exit For
             End If
         Next
@@ -409,7 +409,7 @@ Partial Public Class Nuevo_Alojamiento
             Dim tb_destino_ida = New TextBox
             If ctrl.Name = "tb_destino_ida" Then
                 tb_destino_ida = ctrl
-                destino = IIf(tb_destino_ida.Text = "", "", tb_destino_ida.Text)
+                destino = tb_destino_ida.Text
                 Exit For
             End If
         Next

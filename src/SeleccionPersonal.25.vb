@@ -45,10 +45,11 @@ WHERE e.id_padre IS NULL AND e.f_eliminar IS NULL AND e.id_proceso_seleccion = @
             raiz.Name = dr("id_estructura").ToString
             raiz.Tag = "0"
             trw.Nodes.Add(raiz)
-            'llenartreeview cuelga los hijos en el orden de cptcn_nodo_estructura.orden
-            llenartreeview(trw, trw.Name)
-            raiz.Expand()
         Next
+        If trw.Nodes.Count = 0 Then Exit Sub
+        'llenartreeview cuelga los hijos de la raíz en el orden de cptcn_nodo_estructura.orden
+        llenartreeview(trw, trw.Name)
+        trw.Nodes(trw.Nodes.Count - 1).Expand()
     End Sub
 
     'Conversación del histórico (formato 6): pasa a ser la conversación activa de la ficha
