@@ -50,6 +50,35 @@ Public Module Ayudas
     End Function
 
     ''' <summary>
+    ''' Como Contestando, pero a las preguntas Sí/No(/Cancelar) del MsgBox responde Sí; devuelve los
+    ''' textos mostrados.
+    ''' </summary>
+    Public Function ContestandoSi(accion As Action) As List(Of String)
+        Dim textos As New List(Of String)
+        Dim banderas = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim reloj As New Timer With {.Interval = 150}
+        AddHandler reloj.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                       If f.Modal Then
+                                           Dim texto = f.GetType().GetField("msgbox_text", banderas)
+                                           Dim botones = f.GetType().GetField("msgbox_buttons", banderas)
+                                           textos.Add(f.Text & ": " & If(texto Is Nothing, "", CStr(texto.GetValue(f))))
+                                           Dim pregunta = botones IsNot Nothing AndAlso {MessageBoxButtons.YesNo, MessageBoxButtons.YesNoCancel}.Contains(CType(botones.GetValue(f), MessageBoxButtons))
+                                           f.DialogResult = If(pregunta, DialogResult.Yes, DialogResult.OK)
+                                       End If
+                                   Next
+                               End Sub
+        reloj.Start()
+        Try
+            accion()
+            Application.DoEvents()
+        Finally
+            reloj.Stop()
+        End Try
+        Return textos
+    End Function
+
+    ''' <summary>
     ''' Ejecuta la acción contestando el OpenFileDialog de Mono (un Form modal con la caja del
     ''' nombre y Abrir como AcceptButton) con el fichero dado, y los mensajes con Aceptar.
     ''' </summary>

@@ -23,29 +23,6 @@ Public Class BajasTests
         Return CInt(b.tb_codigo.Tag)
     End Function
 
-    ''' <summary>Como Contestando, pero responde "Sí" a las preguntas Sí/No.</summary>
-    Private Function ContestandoSi(accion As Action) As List(Of String)
-        Dim textos As New List(Of String)
-        Dim reloj As New Timer With {.Interval = 150}
-        AddHandler reloj.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If f.Modal Then
-                                           Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                           textos.Add(f.Text & ": " & If(campo IsNot Nothing, CStr(campo.GetValue(f)), ""))
-                                           f.DialogResult = DialogResult.Yes
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        Try
-            accion()
-            Application.DoEvents()
-        Finally
-            reloj.Stop()
-        End Try
-        Return textos
-    End Function
-
     Private Function Log(b As Baja) As String
         Return String.Join(" | ", b.flp_log.Controls.Cast(Of Control).Select(Function(c) c.Text))
     End Function

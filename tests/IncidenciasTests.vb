@@ -27,35 +27,6 @@ Public Class IncidenciasTests
         GetType(Control).GetMethod(metodo, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {e})
     End Sub
 
-    ''' <summary>
-    ''' Como Contestando, pero a las preguntas Sí/No(/Cancelar) del MsgBox responde Sí; devuelve los
-    ''' textos mostrados.
-    ''' </summary>
-    Friend Shared Function ContestandoSi(accion As Action) As List(Of String)
-        Dim textos As New List(Of String)
-        Dim banderas = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        Dim reloj As New Timer With {.Interval = 150}
-        AddHandler reloj.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If f.Modal Then
-                                           Dim texto = f.GetType().GetField("msgbox_text", banderas)
-                                           Dim botones = f.GetType().GetField("msgbox_buttons", banderas)
-                                           textos.Add(f.Text & ": " & If(texto Is Nothing, "", CStr(texto.GetValue(f))))
-                                           Dim pregunta = botones IsNot Nothing AndAlso {MessageBoxButtons.YesNo, MessageBoxButtons.YesNoCancel}.Contains(CType(botones.GetValue(f), MessageBoxButtons))
-                                           f.DialogResult = If(pregunta, DialogResult.Yes, DialogResult.OK)
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        Try
-            accion()
-            Application.DoEvents()
-        Finally
-            reloj.Stop()
-        End Try
-        Return textos
-    End Function
-
     Private Sub BorrarMisFilas()
         Consulta("DELETE FROM cptcn_incidencias WHERE cod_empleado = " & EMPLEADA)
         Consulta("DELETE FROM cptcn_incidencias_triple_AAA WHERE cod_empleado = " & EMPLEADA)

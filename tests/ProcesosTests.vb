@@ -46,29 +46,6 @@ Public Class ProcesosTests
         Pulsar(p.TCmenus.TabPages.Cast(Of TabPage).SelectMany(Function(t) ControlesDe(Of Button)(t)).First(Function(b) b.Name = metodo AndAlso (tag Is Nothing OrElse CStr(b.Tag) = tag)))
     End Sub
 
-    'Como Contestando, pero responde "Sí" (MsgBoxStyle.YesNo) a cada ventana modal
-    Friend Shared Function ContestandoSi(accion As Action) As List(Of String)
-        Dim textos As New List(Of String)
-        Dim reloj As New Timer With {.Interval = 150}
-        AddHandler reloj.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If f.Modal Then
-                                           Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                           textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
-                                           f.DialogResult = DialogResult.Yes
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        Try
-            accion()
-            Application.DoEvents()
-        Finally
-            reloj.Stop()
-        End Try
-        Return textos
-    End Function
-
     Friend Shared Function Clic() As MouseEventArgs
         Return New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
     End Function
