@@ -41,30 +41,20 @@ Public Class AlojamientosTests
     ''' </summary>
     Private Function Responder(accion As Action, Optional causa As Integer = 2, Optional cancelar As Boolean = False) As List(Of String)
         Dim textos As New List(Of String)
-        Dim reloj As New Timer With {.Interval = 150}
-        AddHandler reloj.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If Not f.Modal OrElse f.IsDisposed Then Continue For
-                                       If TypeOf f Is Causas_checkout Then
-                                           textos.Add("Causas_checkout")
-                                           Dim rb = ControlesDe(Of RadioButton)(f).FirstOrDefault(Function(r) CStr(r.Tag) = CStr(causa))
-                                           If rb IsNot Nothing Then rb.Checked = True
-                                           Buscar(Of Button)(f, If(cancelar, "bt_cancel", "bt_Ok")).PerformClick()
-                                       Else
-                                           Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                           textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
-                                           f.DialogResult = If(f.AcceptButton IsNot Nothing, f.AcceptButton.DialogResult, DialogResult.OK)
-                                           If f.DialogResult = DialogResult.None Then f.DialogResult = DialogResult.OK
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        Try
-            accion()
-            Application.DoEvents()
-        Finally
-            reloj.Stop()
-        End Try
+        Atendiendo(accion, Sub(f As Form)
+            If f.IsDisposed Then Exit Sub
+            If TypeOf f Is Causas_checkout Then
+                textos.Add("Causas_checkout")
+                Dim rb = ControlesDe(Of RadioButton)(f).FirstOrDefault(Function(r) CStr(r.Tag) = CStr(causa))
+                If rb IsNot Nothing Then rb.Checked = True
+                Buscar(Of Button)(f, If(cancelar, "bt_cancel", "bt_Ok")).PerformClick()
+            Else
+                Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
+                f.DialogResult = If(f.AcceptButton IsNot Nothing, f.AcceptButton.DialogResult, DialogResult.OK)
+                If f.DialogResult = DialogResult.None Then f.DialogResult = DialogResult.OK
+            End If
+        End Sub)
         Return textos
     End Function
 

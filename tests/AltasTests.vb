@@ -52,38 +52,28 @@ Public Class AltasTests
         Liberar()
         Dim cola As New Queue(Of DialogResult)(respuestas)
         Dim textos As New List(Of String)
-        Dim reloj As New Timer With {.Interval = 150}
-        AddHandler reloj.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If Not f.Modal OrElse "contestado".Equals(f.Tag) Then Continue For
-                                       f.Tag = "contestado"
-                                       If TypeOf f Is Autorizacion_direccion Then
-                                           Dim dialogo = CType(f, Autorizacion_direccion)
-                                           If autorizacion_elegida = 2 Then dialogo.rb_no_requiere_aut.Checked = True
-                                           If autorizacion_elegida = 3 Then dialogo.rb_aut_telefonica.Checked = True
-                                           textos.Add(f.Name & ": " & dialogo.lb_autorizacion.Text)
-                                           If autorizacion_elegida = 0 Then dialogo.bt_cancelar.PerformClick() Else dialogo.bt_solicitar.PerformClick()
-                                           Continue For
-                                       End If
-                                       Dim texto = f.Text & ":"
-                                       Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                       If campo IsNot Nothing Then texto &= " " & CStr(campo.GetValue(f))
-                                       For Each c As Control In ControlesDe(Of Label)(f) : texto &= " " & c.Text : Next
-                                       textos.Add(texto)
-                                       ' Las respuestas son para las preguntas (más de un botón); los avisos se aceptan.
-                                       ' Sin respuesta pendiente: Sí si la ventana lo ofrece, si no Aceptar
-                                       Dim botones = ControlesDe(Of Button)(f)
-                                       Dim hay_si = botones.Any(Function(b) b.Text.Replace("&", "") = "Yes")
-                                       f.DialogResult = If(botones.Count > 1 AndAlso cola.Count > 0, cola.Dequeue(), If(hay_si, DialogResult.Yes, DialogResult.OK))
-                                   Next
-                               End Sub
-        reloj.Start()
-        Try
-            accion()
-            Application.DoEvents()
-        Finally
-            reloj.Stop()
-        End Try
+        Atendiendo(accion, Sub(f As Form)
+            If "contestado".Equals(f.Tag) Then Exit Sub
+            f.Tag = "contestado"
+            If TypeOf f Is Autorizacion_direccion Then
+                Dim dialogo = CType(f, Autorizacion_direccion)
+                If autorizacion_elegida = 2 Then dialogo.rb_no_requiere_aut.Checked = True
+                If autorizacion_elegida = 3 Then dialogo.rb_aut_telefonica.Checked = True
+                textos.Add(f.Name & ": " & dialogo.lb_autorizacion.Text)
+                If autorizacion_elegida = 0 Then dialogo.bt_cancelar.PerformClick() Else dialogo.bt_solicitar.PerformClick()
+                Exit Sub
+            End If
+            Dim texto = f.Text & ":"
+            Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            If campo IsNot Nothing Then texto &= " " & CStr(campo.GetValue(f))
+            For Each c As Control In ControlesDe(Of Label)(f) : texto &= " " & c.Text : Next
+            textos.Add(texto)
+            ' Las respuestas son para las preguntas (más de un botón); los avisos se aceptan.
+            ' Sin respuesta pendiente: Sí si la ventana lo ofrece, si no Aceptar
+            Dim botones = ControlesDe(Of Button)(f)
+            Dim hay_si = botones.Any(Function(b) b.Text.Replace("&", "") = "Yes")
+            f.DialogResult = If(botones.Count > 1 AndAlso cola.Count > 0, cola.Dequeue(), If(hay_si, DialogResult.Yes, DialogResult.OK))
+        End Sub)
         Return textos
     End Function
 

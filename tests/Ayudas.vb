@@ -22,21 +22,14 @@ Public Module Ayudas
     End Function
 
     ''' <summary>
-    ''' Ejecuta la acción contestando cada ventana modal que abra (MsgBox, MessageBox, InputBox)
-    ''' con Aceptar o, si se da, con la respuesta indicada; devuelve los textos que mostraron.
+    ''' Ejecuta la acción mientras un temporizador entrega a atender cada ventana modal abierta
+    ''' (cada modal tiene su propio bucle de mensajes, en el que el temporizador sigue).
     ''' </summary>
-    Public Function Contestando(accion As Action, Optional respuestas As Queue(Of String) = Nothing) As List(Of String)
-        Dim textos As New List(Of String)
+    Public Sub Atendiendo(accion As Action, atender As Action(Of Form))
         Dim reloj As New Timer With {.Interval = 150}
         AddHandler reloj.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If f.Modal Then
-                                           textos.Add(TextoDe(f))
-                                           Dim caja = f.Controls.OfType(Of TextBox).FirstOrDefault
-                                           If caja IsNot Nothing AndAlso respuestas IsNot Nothing AndAlso respuestas.Count > 0 Then caja.Text = respuestas.Dequeue()
-                                           f.DialogResult = If(f.AcceptButton IsNot Nothing, f.AcceptButton.DialogResult, DialogResult.OK)
-                                           If f.DialogResult = DialogResult.None Then f.DialogResult = DialogResult.OK
-                                       End If
+                                       If f.Modal Then atender(f)
                                    Next
                                End Sub
         reloj.Start()
@@ -46,6 +39,21 @@ Public Module Ayudas
         Finally
             reloj.Stop()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Ejecuta la acción contestando cada ventana modal que abra (MsgBox, MessageBox, InputBox)
+    ''' con Aceptar o, si se da, con la respuesta indicada; devuelve los textos que mostraron.
+    ''' </summary>
+    Public Function Contestando(accion As Action, Optional respuestas As Queue(Of String) = Nothing) As List(Of String)
+        Dim textos As New List(Of String)
+        Atendiendo(accion, Sub(f As Form)
+            textos.Add(TextoDe(f))
+            Dim caja = f.Controls.OfType(Of TextBox).FirstOrDefault
+            If caja IsNot Nothing AndAlso respuestas IsNot Nothing AndAlso respuestas.Count > 0 Then caja.Text = respuestas.Dequeue()
+            f.DialogResult = If(f.AcceptButton IsNot Nothing, f.AcceptButton.DialogResult, DialogResult.OK)
+            If f.DialogResult = DialogResult.None Then f.DialogResult = DialogResult.OK
+        End Sub)
         Return textos
     End Function
 
@@ -56,25 +64,13 @@ Public Module Ayudas
     Public Function ContestandoSi(accion As Action) As List(Of String)
         Dim textos As New List(Of String)
         Dim banderas = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        Dim reloj As New Timer With {.Interval = 150}
-        AddHandler reloj.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If f.Modal Then
-                                           Dim texto = f.GetType().GetField("msgbox_text", banderas)
-                                           Dim botones = f.GetType().GetField("msgbox_buttons", banderas)
-                                           textos.Add(f.Text & ": " & If(texto Is Nothing, "", CStr(texto.GetValue(f))))
-                                           Dim pregunta = botones IsNot Nothing AndAlso {MessageBoxButtons.YesNo, MessageBoxButtons.YesNoCancel}.Contains(CType(botones.GetValue(f), MessageBoxButtons))
-                                           f.DialogResult = If(pregunta, DialogResult.Yes, DialogResult.OK)
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        Try
-            accion()
-            Application.DoEvents()
-        Finally
-            reloj.Stop()
-        End Try
+        Atendiendo(accion, Sub(f As Form)
+            Dim texto = f.GetType().GetField("msgbox_text", banderas)
+            Dim botones = f.GetType().GetField("msgbox_buttons", banderas)
+            textos.Add(f.Text & ": " & If(texto Is Nothing, "", CStr(texto.GetValue(f))))
+            Dim pregunta = botones IsNot Nothing AndAlso {MessageBoxButtons.YesNo, MessageBoxButtons.YesNoCancel}.Contains(CType(botones.GetValue(f), MessageBoxButtons))
+            f.DialogResult = If(pregunta, DialogResult.Yes, DialogResult.OK)
+        End Sub)
         Return textos
     End Function
 
@@ -84,28 +80,17 @@ Public Module Ayudas
     ''' </summary>
     Public Function EligiendoFichero(accion As Action, fichero As String) As List(Of String)
         Dim textos As New List(Of String)
-        Dim reloj As New Timer With {.Interval = 200}
-        AddHandler reloj.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If Not f.Modal Then Continue For
-                                       Dim caja = ControlesDe(Of ComboBox)(f).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox))
-                                       If caja IsNot Nothing AndAlso f.AcceptButton IsNot Nothing Then
-                                           caja.Text = fichero
-                                           CType(f.AcceptButton, Button).PerformClick()
-                                       Else
-                                           Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                           textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
-                                           f.DialogResult = DialogResult.OK
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        Try
-            accion()
-            Application.DoEvents()
-        Finally
-            reloj.Stop()
-        End Try
+        Atendiendo(accion, Sub(f As Form)
+            Dim caja = ControlesDe(Of ComboBox)(f).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox))
+            If caja IsNot Nothing AndAlso f.AcceptButton IsNot Nothing Then
+                caja.Text = fichero
+                CType(f.AcceptButton, Button).PerformClick()
+            Else
+                Dim campo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                textos.Add(If(campo IsNot Nothing, CStr(campo.GetValue(f)), f.Text))
+                f.DialogResult = DialogResult.OK
+            End If
+        End Sub)
         Return textos
     End Function
 

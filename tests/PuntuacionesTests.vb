@@ -70,34 +70,23 @@ Public Class PuntuacionesTests
     Private Function ContestandoDialogo(accion As Action, ruta As String) As List(Of String)
         Dim textos As New List(Of String)
         Dim banderas = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        Dim reloj As New Timer With {.Interval = 200}
-        AddHandler reloj.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If Not f.Modal Then Continue For
-                                       Dim owner = f.GetType().GetField("owner", banderas)
-                                       Dim dialogo = If(owner Is Nothing, Nothing, TryCast(owner.GetValue(f), FileDialog))
-                                       If dialogo IsNot Nothing Then
-                                           textos.Add("Diálogo: " & f.Text)
-                                           If ruta Is Nothing Then
-                                               CType(GetType(FileDialog).GetField("cancelButton", banderas).GetValue(dialogo), Button).PerformClick()
-                                           Else
-                                               CType(GetType(FileDialog).GetField("fileNameComboBox", banderas).GetValue(dialogo), ComboBox).Text = ruta
-                                               CType(GetType(FileDialog).GetField("openSaveButton", banderas).GetValue(dialogo), Button).PerformClick()
-                                           End If
-                                       Else
-                                           Dim texto = f.GetType().GetField("msgbox_text", banderas)
-                                           textos.Add(f.Text & ": " & If(texto Is Nothing, "", CStr(texto.GetValue(f))))
-                                           f.DialogResult = DialogResult.OK
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        Try
-            accion()
-            Application.DoEvents()
-        Finally
-            reloj.Stop()
-        End Try
+        Atendiendo(accion, Sub(f As Form)
+            Dim owner = f.GetType().GetField("owner", banderas)
+            Dim dialogo = If(owner Is Nothing, Nothing, TryCast(owner.GetValue(f), FileDialog))
+            If dialogo IsNot Nothing Then
+                textos.Add("Diálogo: " & f.Text)
+                If ruta Is Nothing Then
+                    CType(GetType(FileDialog).GetField("cancelButton", banderas).GetValue(dialogo), Button).PerformClick()
+                Else
+                    CType(GetType(FileDialog).GetField("fileNameComboBox", banderas).GetValue(dialogo), ComboBox).Text = ruta
+                    CType(GetType(FileDialog).GetField("openSaveButton", banderas).GetValue(dialogo), Button).PerformClick()
+                End If
+            Else
+                Dim texto = f.GetType().GetField("msgbox_text", banderas)
+                textos.Add(f.Text & ": " & If(texto Is Nothing, "", CStr(texto.GetValue(f))))
+                f.DialogResult = DialogResult.OK
+            End If
+        End Sub)
         Return textos
     End Function
 
