@@ -42,7 +42,7 @@ Partial Public Class Baja
         tb_f_fin_contrato.Text = f_fin_contrato
         ' The grid holds the cause as text, so it is converted to its id before it is selected in
         ' the combo.
-        cb_causas_baja.SelectedValue = consulta.id_dato(causa_baja)
+        cb_causas_baja.SelectedValue = CInt(consulta.id_dato(causa_baja))
         tb_observaciones.Text = observaciones
         Dim email As New Enviar_email(Me.id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
         Dim esta_formulario_ As New Form

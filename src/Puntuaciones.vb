@@ -584,6 +584,7 @@ ORDER BY nombre"
         cb.DisplayMember = "nombre"
         cb.ValueMember = "codigo"
         cb.ResetText()
+        cb.SelectedIndex = -1 'Mono deja elegido el primero tras ResetText
     End Function
     Public Function consulta_datatable(sql As String) As DataTable
         Dim dt As New DataTable

@@ -184,6 +184,27 @@ Public Class BajasTests
         CerrarVentanas()
     End Sub
 
+    <Fact>
+    Public Sub Linea_con_causa_93_la_muestra_al_reabrirla_y_Actualizar_la_mantiene()
+        CerrarVentanas()
+        Dim b = Abrir(ADMIN)
+        Dim id = NuevaSolicitud(b)
+        AñadirLinea(b, 97001)
+        Dim id_dato = CInt(Filas(id).Rows(0)("id_dato_solicitud_altabaja"))
+        Assert.Equal(93, CInt(Filas(id).Rows(0)("id_causa_baja_contrato")))
+
+        ' Otra causa en la caja; al abrir la línea (doble clic) vuelve la suya
+        b.cb_causas_baja.SelectedValue = 51
+        DobleClic(b.dtg_empleados, 0)
+        Assert.Equal(93, CInt(b.cb_causas_baja.SelectedValue))
+        b.dtg_empleados.ClearSelection()
+        b.dtg_empleados.Rows(0).Selected = True
+        Contestando(Sub() b.bt_actualizar_empleado.PerformClick())
+        Assert.Contains("Se ha modificado", Log(b))
+        Assert.Equal(93, CInt(Escalar("SELECT id_causa_baja_contrato FROM cptcn_altasbajas_solicitud_datos WHERE id_dato_solicitud_altabaja = " & id_dato)))
+        CerrarVentanas()
+    End Sub
+
     ''' <summary>Solicitud del administrativo con 97001 y 97002, lista para enviar.</summary>
     Private Function SolicitudConDos(b As Baja) As Integer
         Dim id = NuevaSolicitud(b)

@@ -249,6 +249,35 @@ DELETE FROM uploads WHERE id_upload = " & id_upload & " AND id_tipo_fichero = 8"
             CerrarVentanas()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Con el arranque del programa (My.Application) un error en un manejador, aquí el clic de ratón
+    ''' en guardar nota sin empleado, sale en un mensaje y la ventana principal sigue abierta.
+    ''' </summary>
+    <Fact>
+    Public Sub Sin_empleado_guardar_nota_muestra_el_error_y_el_programa_sigue()
+        Dim app As New Global.SeleccionPersonal.My.MyApplication
+        Dim evento = app.GetType().GetEvent("UnhandledException")
+        Dim bloc = AbrirBlocNotas()
+        Try
+            Control(Of TextBox)(bloc, "tb_empleado").Text = ""
+            Control(Of TextBox)(bloc, "tb_blocknotas").Text = "Nota sin empleado"
+            ' El clic como lo entrega el bucle de mensajes de Mono (NativeWindow.WndProc)
+            Dim boton = Control(Of Button)(bloc, "bt_guardar_notas")
+            Dim wndproc = GetType(NativeWindow).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Static)
+            Dim tipo = wndproc.GetParameters()(1).ParameterType
+            Dim textos = Contestando(Sub()
+                                         wndproc.Invoke(Nothing, {boton.Handle, [Enum].ToObject(tipo, &H201), New IntPtr(1), New IntPtr(5 << 16 Or 5)})
+                                         wndproc.Invoke(Nothing, {boton.Handle, [Enum].ToObject(tipo, &H202), IntPtr.Zero, New IntPtr(5 << 16 Or 5)})
+                                     End Sub)
+            Assert.Contains(textos, Function(t) t.Contains(Assert.Throws(Of FormatException)(Function() Integer.Parse("")).Message))
+            Assert.NotNull(Ventana(Of SeleccionPersonal)())
+            Assert.False(bloc.IsDisposed)
+        Finally
+            evento.RemoveEventHandler(app, [Delegate].CreateDelegate(evento.EventHandlerType, app, "MyApplication_UnhandledException"))
+            CerrarVentanas()
+        End Try
+    End Sub
 End Class
 
 ''' <summary>Consultas de llamadas: la tabla con sus filtros y los correos "volver a llamar".</summary>
@@ -316,6 +345,22 @@ DELETE FROM cptcn_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DIS
         Finally
             CerrarVentanas()
             BorrarLlamadas()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Asunto_Proceso_y_Cliente_cambian_de_color_con_un_clic()
+        Dim llamadas = AbrirLlamadas()
+        Try
+            For Each nombre In {"bt_asunto", "bt_proceso", "bt_cliente"}
+                Dim boton = Control(Of Button)(llamadas, nombre)
+                ProcesosTests.Pulsar(boton)
+                Assert.Equal(Color.PaleGreen, boton.BackColor)
+                ProcesosTests.Pulsar(boton)
+                Assert.Equal(SystemColors.Control, boton.BackColor)
+            Next
+        Finally
+            CerrarVentanas()
         End Try
     End Sub
 

@@ -40,13 +40,16 @@ Public Class PuntuacionesTests
     End Function
 
     ''' <summary>
-    ''' Elige el asunto en el panel de la derecha y escribe el mando, como hace el usuario (en Mono,
-    ''' elegir en la lista el primer mando, que ya está seleccionado aunque no se vea, deja el texto vacío).
+    ''' Elige el asunto en el panel de la derecha y en la lista de mandos, que empieza sin ninguno
+    ''' elegido, el único que tiene, como hace el usuario.
     ''' </summary>
     Private Sub ElegirAsuntoYMando(frm As Puntuaciones)
         Combo(PanelExcel(frm), "cb_asunto").SelectedValue = ASUNTO
-        Combo(PanelExcel(frm), "cb_mando").Text = "MANDO PUNTUACIONES, TOMAS"
-        Assert.Equal(MANDO, CInt(Combo(PanelExcel(frm), "cb_mando").SelectedValue))
+        Dim mandos = Combo(PanelExcel(frm), "cb_mando")
+        Assert.Equal(-1, mandos.SelectedIndex)
+        mandos.SelectedIndex = 0
+        Assert.Equal(MANDO, CInt(mandos.SelectedValue))
+        Assert.Equal("MANDO PUNTUACIONES, TOMAS", mandos.Text)
     End Sub
 
     Private Function Valor(cod_empleado As Integer, Optional id_puntuacion_mando As Integer = PUNTUACION_MANDO) As Object

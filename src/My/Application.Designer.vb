@@ -16,5 +16,11 @@ Namespace My
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.SeleccionPersonal.Panel_Inicio
         End Sub
+
+        'Como en Windows, un error no atendido en un manejador se muestra y el programa sigue abierto.
+        Private Sub MyApplication_UnhandledException(sender As Object, e As ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
+            MsgBox(e.Exception.Message)
+            e.ExitApplication = False
+        End Sub
     End Class
 End Namespace
