@@ -56,6 +56,8 @@ Partial Public Class SeleccionPersonal
             Next
             tlp_gestion_1.Dock = DockStyle.Fill
             sc_tabpage.Panel1.Controls.Add(tlp_gestion_1)
+            ' Kept so that restaurar_estructura can put the structure back after a secondary panel replaced it.
+            sc_tabpage.Panel1.Tag = tlp_gestion_1
             Dim contador_grupobox As Integer = 0
             For Each row_conf In dt_tabla_configurar_seleccion.Rows
                 Dim gbx_grupo As New GroupBox

@@ -1,3 +1,5 @@
+Imports MySqlConnector
+
 Partial Public Class SeleccionPersonal
     Inherits Form
 
@@ -247,9 +249,44 @@ Partial Public Class SeleccionPersonal
 
     End Sub
 
-    Public Sub Añadir_categorias(sender As Button, e As MouseEventArgs)
+    ''' <summary>
+    ''' Saves the Solicitado and Reserva boxes of every category. For each one, the active row for that
+    ''' category and process is closed by setting f_eliminar, then a new row is inserted when either
+    ''' box holds a value (an empty box is saved as 0).
+    ''' </summary>
+    Public Sub Añadir_categorias(sender As Button, e As EventArgs)
+        Dim tcinicio As New TabControl
+        tcinicio = seleccionar_tcinicio(spc_gestion_principal)
 
+        Dim id_proceso_seleccion As Integer
+        Dim splitprincipal As New SplitContainer
+        splitprincipal = seleccinar_splitcontainer_activo()
 
+        For Each tpnuevo As TabPage In tcinicio.TabPages
+            With tpnuevo
+                If .TabIndex = tcinicio.SelectedIndex Then
+                    id_proceso_seleccion = .Name.Split("#")(0)
+                End If
+            End With
+
+        Next
+        Dim conexion As New Conexion
+        Dim cajas As List(Of TextBox) = ObtenerControles(Of TextBox)(splitprincipal.Panel1)
+        ' The panel builder names the boxes "bt_<id_categoria>_requerido" and "bt_<id_categoria>_reserva".
+        For Each txtrequerido As TextBox In cajas.FindAll(Function(t) t.Name.EndsWith("_requerido"))
+            Dim txtreserva As TextBox = cajas.Find(Function(t) t.Name = txtrequerido.Name.Replace("_requerido", "_reserva"))
+            Dim sql As String = "UPDATE cptcn_datos_caracteristicas_categorias SET f_eliminar = Now(), e_eliminar = @e_crear WHERE id_categoria = @id_categoria AND id_proceso_seleccion = @id_proceso_seleccion AND f_eliminar IS NULL"
+            If txtrequerido.Text <> "" Or txtreserva.Text <> "" Then sql &= "; INSERT INTO cptcn_datos_caracteristicas_categorias (id_categoria, id_proceso_seleccion, requerido, reservas, e_crear, f_crear) VALUES (@id_categoria, @id_proceso_seleccion, @requerido, @reservas, @e_crear, Now())"
+            Using comando As New MySqlCommand(sql, conexion.conexion)
+                comando.Parameters.AddWithValue("@id_categoria", CInt(txtrequerido.Name.Split("_")(1)))
+                comando.Parameters.AddWithValue("@id_proceso_seleccion", id_proceso_seleccion)
+                comando.Parameters.AddWithValue("@requerido", CInt(Val(txtrequerido.Text)))
+                comando.Parameters.AddWithValue("@reservas", CInt(Val(txtreserva.Text)))
+                comando.Parameters.AddWithValue("@e_crear", _auth_id)
+                comando.ExecuteNonQuery()
+            End Using
+        Next
+        conexion.cerrarConexion()
     End Sub
 
     ''' <summary>

@@ -187,12 +187,12 @@ Partial Public Class SeleccionPersonal
         Next
 
     End Sub
-    Public Sub Añadir_subperiodos()
+    Public Sub Añadir_subperiodos(sender As Button, e As EventArgs)
 
         Dim id_subperiodo As Integer = CInt(ComboBox1.SelectedValue)
         Dim id_subperiodo_act As Integer
-        Dim f_ini As Integer
-        Dim f_fin As Integer
+        Dim f_ini As String
+        Dim f_fin As String
         Dim id_proceso As Integer
         Dim obj As ConsultasCaptador = New ConsultasCaptador(id_asunto_, _auth_id, id_cliente_)
         Dim pnl As New SplitContainer
@@ -222,7 +222,7 @@ Partial Public Class SeleccionPersonal
                     If TypeOf ctrl Is SplitContainer Then
                         Dim spc_horizontal As New SplitContainer
                         spc_horizontal = CType(ctrl, SplitContainer)
-                        For Each cnt As Control In ObtenerControles(Of ComboBox)(spc_horizontal)
+                        For Each cnt As Control In ObtenerControles(Of Control)(spc_horizontal)
                             'obtener el id del subperiodo
                             If TypeOf cnt Is ComboBox Then
                                 Dim cb As New ComboBox
@@ -241,10 +241,10 @@ Partial Public Class SeleccionPersonal
                                     f_fin = date_picker.Value.ToString("yyyy-MM-dd")
                                 End If
                             End If
-                            Dim id_inserted As Integer = obj.ejecutar_insert("UPDATE cptcn_subperiodos SET f_eliminar = Now(), e_eliminar = " & _auth_id & " WHERE id_subperiodo = " & id_subperiodo_act & " AND 
+                        Next
+                        Dim id_inserted As Integer = obj.ejecutar_insert("UPDATE cptcn_subperiodos SET f_eliminar = Now(), e_eliminar = " & _auth_id & " WHERE id_subperiodo = " & id_subperiodo_act & " AND 
 id_proceso_seleccion = " & id_proceso & " AND f_eliminar IS NULL; INSERT INTO cptcn_subperiodos (id_subperiodo, id_proceso_seleccion, f_inicio, f_fin, e_crear, f_crear) 
 VALUES (" & id_subperiodo_act & ", " & id_proceso & ", '" & f_ini & "', '" & f_fin & "', " & _auth_id & ", Now())")
-                        Next
                     End If
                 Next
             Next

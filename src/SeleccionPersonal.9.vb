@@ -49,6 +49,7 @@ Partial Public Class SeleccionPersonal
 ('" & _subcapitulo_name.Replace("\", "\\").Replace("'", "''") & "', " & id_proceso & ", " & _auth_id & ", Now())")
             Dim enl_update As Integer = cc.ejecutar_update("UPDATE cptcn_subcapitulos SET id_agrupacion = " & sc_id & " WHERE id_subcapitulo = " & sc_id)
             Dim subcapitulo As New GroupBox
+            restaurar_estructura()
 
             For Each ctrl As Control In ObtenerControles(Of GroupBox)(tp_principal)
 
@@ -127,7 +128,7 @@ Partial Public Class SeleccionPersonal
 
             For Each ctrl As Control In subcapitulo.Controls
 
-                ctrl.Font = New Drawing.Font(subcapitulo.Parent.Font, FontStyle.Regular)
+                ctrl.Font = New Drawing.Font(subcapitulo.Font, FontStyle.Regular)
 
             Next
 
@@ -158,6 +159,7 @@ Partial Public Class SeleccionPersonal
         If bool_proceso Then
 
             Dim categoria_group As New GroupBox
+            restaurar_estructura()
 
             For Each ctrl As Control In ObtenerControles(Of GroupBox)(tp_principal)
 
@@ -236,7 +238,7 @@ Partial Public Class SeleccionPersonal
 
             For Each ctrl As Control In categoria_group.Controls
 
-                ctrl.Font = New Drawing.Font(categoria_group.Parent.Font, FontStyle.Regular)
+                ctrl.Font = New Drawing.Font(categoria_group.Font, FontStyle.Regular)
 
             Next
 
@@ -244,6 +246,18 @@ Partial Public Class SeleccionPersonal
 
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' When Categorías, Documentación or Subperiodos replaced the left panel of a process tab, the
+    ''' structure panel that configurar_proyecto kept in Panel1.Tag is put back in its place.
+    ''' </summary>
+    Private Sub restaurar_estructura()
+        Dim spc_proceso As SplitContainer = seleccinar_splitcontainer_activo()
+        If TypeOf spc_proceso.Panel1.Tag Is TableLayoutPanel AndAlso Not spc_proceso.Panel1.Controls.Contains(spc_proceso.Panel1.Tag) Then
+            spc_proceso.Panel1.Controls.Clear()
+            spc_proceso.Panel1.Controls.Add(spc_proceso.Panel1.Tag)
+        End If
     End Sub
 
 End Class

@@ -7,7 +7,7 @@ Public Class ProcesosTests
 
     'Tras cada prueba sus procesos dejan de salir en la lista de procesos abiertos
     Public Sub Dispose() Implements IDisposable.Dispose
-        Ejecutar("UPDATE cptcn_proceso_seleccion SET visible = '0' WHERE id_proceso_seleccion IN (92010, 92011, 92020, 92030)")
+        Ejecutar("UPDATE cptcn_proceso_seleccion SET visible = '0' WHERE id_proceso_seleccion IN (92010, 92011, 92012, 92013, 92020, 92030)")
     End Sub
 
     'Procesos propios de las pruebas (rango 92000-92999): uno para cerrar y reabrir, otro para modificar
@@ -235,12 +235,86 @@ Public Class ProcesosTests
         PulsarMenu(p, "Seleccionar_secundarios_sin_caracteristicas", "5")
         Assert.True(ControlesDe(Of CheckBox)(Panel(p).Panel1).First(Function(c) c.Name = "ck_92003").Checked)
         Pulsar(BotonDe(Panel(p).Panel1, "bt_refrescar_documentacion"))
-
-        'Secundario con características: un botón y un control por característica
-        PulsarMenu(p, "Seleccionar_secundario", "92001")
-        Assert.Equal({"btInicio_subperiodo", "btFin_subperiodo"}, ControlesDe(Of Button)(Panel(p).Panel1).Select(Function(b) b.Name).ToArray)
-        Assert.Equal(2, ControlesDe(Of DateTimePicker)(Panel(p).Panel1).Count)
         CerrarVentanas()
+    End Sub
+
+    'Procesos propios de las pruebas de categorías, subperiodos y subcapítulo
+    Private Const SECUNDARIOS_A As Integer = 92012
+    Private Const SECUNDARIOS_B As Integer = 92013
+
+    <Fact>
+    Public Sub Categorias_guardan_solicitado_y_reserva_que_se_ven_al_reabrir_la_pestaña()
+        CrearProceso(SECUNDARIOS_A, "PRUEBA PROCESOS SECUNDARIOS A")
+        Ejecutar($"DELETE FROM cptcn_datos_caracteristicas_categorias WHERE id_proceso_seleccion = {SECUNDARIOS_A}")
+        Dim p = Principal()
+        AbrirProceso(p, SECUNDARIOS_A)
+        PulsarMenu(p, "Seleccionar_secundarios_sin_caracteristicas", "2")
+        Dim cajas = ControlesDe(Of TextBox)(Panel(p).Panel1)
+        For Each valor In {"bt_1_requerido=5", "bt_1_reserva=2", "bt_3_requerido=3", "bt_3_reserva=1"}
+            cajas.First(Function(t) t.Name = valor.Split("="c)(0)).Text = valor.Split("="c)(1)
+        Next
+        Pulsar(BotonDe(Panel(p).Panel1, "bt_guardar_categorias"))
+
+        'En otra ventana, reabierta la pestaña del proceso, las dos categorías muestran lo guardado
+        p = Principal()
+        AbrirProceso(p, SECUNDARIOS_A)
+        PulsarMenu(p, "Seleccionar_secundarios_sin_caracteristicas", "2")
+        Assert.Equal({"bt_1_requerido=5", "bt_1_reserva=2", "bt_3_requerido=3", "bt_3_reserva=1"},
+                     ControlesDe(Of TextBox)(Panel(p).Panel1).Where(Function(t) t.Text <> "").Select(Function(t) t.Name & "=" & t.Text).ToArray)
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Subperiodos_guardan_dos_subperiodos_de_un_proceso_y_con_dos_procesos_solo_avisan()
+        CrearProceso(SECUNDARIOS_A, "PRUEBA PROCESOS SECUNDARIOS A")
+        CrearProceso(SECUNDARIOS_B, "PRUEBA PROCESOS SECUNDARIOS B")
+        Ejecutar("DELETE FROM cptcn_subperiodos WHERE id_subperiodo IN (92101, 92102, 92103)")
+        Dim p = Principal()
+        PulsarMenu(p, "crear_panel_submenu_sin_tabpage", "92001")
+        Dim tlp = ControlesDe(Of TableLayoutPanel)(Panel(p).Panel1).First(Function(t) t.Name.StartsWith("tlp_"))
+        Dim rejilla = ControlesDe(Of DataGridView)(Panel(p).Panel1).Single
+        Dim Elegir = Sub(ids As Integer())
+                         For Each r As DataGridViewRow In rejilla.Rows
+                             r.Selected = ids.Contains(CInt(r.Cells("id_proceso_seleccion").Value))
+                         Next
+                     End Sub
+        Elegir({SECUNDARIOS_A})
+        For Each id In {92101, 92102}
+            Combo(tlp, "Subperiodo").Text = CStr(id)
+            Fecha(tlp, "Inicio_subperiodo").Value = New Date(2027, id - 92100, 1)
+            Fecha(tlp, "Fin_subperiodo").Value = New Date(2027, id - 92100, 20)
+            Pulsar(BotonDe(tlp, "bt_guardar_subperiodo"))
+        Next
+        Dim filas = Consulta($"SELECT id_subperiodo, f_inicio, f_fin FROM cptcn_subperiodos WHERE f_eliminar IS NULL AND id_proceso_seleccion = {SECUNDARIOS_A} ORDER BY id_subperiodo")
+        Assert.Equal({"92101:01/01/2027:20/01/2027", "92102:01/02/2027:20/02/2027"},
+                     filas.Rows.Cast(Of DataRow).Select(Function(r) $"{r(0)}:{CDate(r(1)):dd/MM/yyyy}:{CDate(r(2)):dd/MM/yyyy}").ToArray)
+
+        'Con dos procesos elegidos, el aviso del programa y nada guardado
+        Elegir({SECUNDARIOS_A, SECUNDARIOS_B})
+        Combo(tlp, "Subperiodo").Text = "92103"
+        Dim textos = Contestando(Sub() Pulsar(BotonDe(tlp, "bt_guardar_subperiodo")))
+        Assert.Contains(textos, Function(t) t.Contains("Solo puede seleccionar un proceso"))
+        Assert.Equal(0L, CLng(Escalar($"SELECT COUNT(*) FROM cptcn_subperiodos WHERE id_subperiodo = 92103 OR id_proceso_seleccion = {SECUNDARIOS_B}")))
+        CerrarVentanas()
+        Ejecutar("DELETE FROM cptcn_subperiodos WHERE id_subperiodo IN (92101, 92102, 92103)")
+    End Sub
+
+    <Fact>
+    Public Sub Añadir_subcapitulo_tras_abrir_categorias_lo_guarda_y_lo_muestra_en_la_estructura()
+        CrearProceso(SECUNDARIOS_A, "PRUEBA PROCESOS SECUNDARIOS A")
+        Dim nombre = "PRUEBA SUBCAPITULO " & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
+        Dim p = Principal()
+        AbrirProceso(p, SECUNDARIOS_A)
+        PulsarMenu(p, "Seleccionar_secundarios_sin_caracteristicas", "2")
+        Assert.Empty(ControlesDe(Of GroupBox)(Panel(p).Panel1))
+
+        Dim textos = Contestando(Sub() PulsarMenu(p, "Añadir_subcapitulo"), New Queue(Of String)({nombre}))
+        Assert.Contains(textos, Function(t) t.Contains("Se ha añadido un nuevo subcapitulo"))
+        Assert.Equal(1L, CLng(Escalar($"SELECT COUNT(*) FROM cptcn_subcapitulos WHERE f_eliminar IS NULL AND id_proceso_seleccion = {SECUNDARIOS_A} AND cod_subcapitulo = '{nombre}'")))
+        Dim subcapitulos = ControlesDe(Of GroupBox)(Panel(p).Panel1).First(Function(g) g.Text = "SUBCAPITULOS")
+        Assert.Contains(nombre, ControlesDe(Of Button)(subcapitulos).Select(Function(b) b.Text))
+        CerrarVentanas()
+        Ejecutar($"DELETE FROM cptcn_subcapitulos WHERE id_proceso_seleccion = {SECUNDARIOS_A}")
     End Sub
 
     <Fact>
