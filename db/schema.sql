@@ -583,7 +583,7 @@ CREATE TABLE `cptcn_empleado_vacio` (
 );
 
 CREATE TABLE `cptcn_subperiodos` (
-  `id_subperiodo` INT AUTO_INCREMENT PRIMARY KEY,
+  `id_subperiodo` INT,
   `id_proceso_seleccion` INT,
   `f_inicio` DATE,
   `f_fin` DATE,

@@ -279,10 +279,11 @@ Public Class ProcesosTests
                          Next
                      End Sub
         Elegir({SECUNDARIOS_A})
-        For Each id In {92101, 92102}
-            Combo(tlp, "Subperiodo").Text = CStr(id)
-            Fecha(tlp, "Inicio_subperiodo").Value = New Date(2027, id - 92100, 1)
-            Fecha(tlp, "Fin_subperiodo").Value = New Date(2027, id - 92100, 20)
+        'El 92102 se guarda dos veces: la segunda sustituye a la primera
+        For Each par In {(92101, 1), (92102, 3), (92102, 2)}
+            Combo(tlp, "Subperiodo").Text = CStr(par.Item1)
+            Fecha(tlp, "Inicio_subperiodo").Value = New Date(2027, par.Item2, 1)
+            Fecha(tlp, "Fin_subperiodo").Value = New Date(2027, par.Item2, 20)
             Pulsar(BotonDe(tlp, "bt_guardar_subperiodo"))
         Next
         Dim filas = Consulta($"SELECT id_subperiodo, f_inicio, f_fin FROM cptcn_subperiodos WHERE f_eliminar IS NULL AND id_proceso_seleccion = {SECUNDARIOS_A} ORDER BY id_subperiodo")
