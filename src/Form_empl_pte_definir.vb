@@ -293,6 +293,7 @@ Public Class Form_empl_pte_definir
                     Dim nodo As New TreeNode
                     nodo = d
                     nodo.Text = nombre_empleado
+                    nodo.Tag = "1000"
                     nodo.Checked = False
                 End If
             Next

@@ -263,7 +263,7 @@ Partial Public Class empleados_para_proceso
                 continuar = False
                 MsgBox("No se puede generar el cambio debido a que alguno de los item seleccionados es un nodo padre. Proceso cancelado", MsgBoxStyle.OkOnly)
             Else
-                If Not continuar Then
+                If continuar Then
                     ' Keyed by the configuration's orden, so the nodes are later walked in
                     ' ascending orden, from top level downwards. Two green groups with the same
                     ' orden make SortedList.Add throw ArgumentException.
@@ -328,11 +328,12 @@ Partial Public Class empleados_para_proceso
                         ' Looks for an existing child of the current id_padre that matches this
                         ' level's tag, tabla and id_tabla. After each pass id_padre points one
                         ' level deeper, so once the loop ends it is the deepest chosen node.
+                        Dim id_padre_anterior As String = id_padre
                         id_padre = consultas.consulta_string("SELECT e.id_estructura FROM cptcn_nodo_estructura as e LEFT JOIN cptcn_nodos as n on n.id_nodo=e.id_nodo WHERE e.f_eliminar IS NULL AND n.f_eliminar IS NULL " & vbCrLf &
                             "AND e.id_proceso_seleccion = " & CStr(id_proceso_seleccion) & " AND n.tag = " & tag_nodo & " AND n.tabla = '" & tabla & "' AND n.id_tabla = " & id_tabla & " AND e.id_padre = " & id_padre, "id_estructura")
                         If id_padre = "" Then
                             Dim id_nodo As Integer = seleccion.insert_nodo(tabla, campo_id, CInt(id_tabla), tag_nodo)
-                            Dim id_estructura As Integer = seleccion.insert_estructura(tabla, id_proceso_seleccion, id_nodo, CInt(id_padre))
+                            Dim id_estructura As Integer = seleccion.insert_estructura(tabla, id_proceso_seleccion, id_nodo, CInt(id_padre_anterior))
                             id_padre = CStr(id_estructura)
                         End If
                     Next
@@ -361,6 +362,7 @@ Partial Public Class empleados_para_proceso
                         Dim dt_listado As New DataTable
 
                         For Each listado As Hashtable In listados
+                            campo = CStr(listado("campo"))
                             For Each entrada As DictionaryEntry In listado
                                 If entrada.Key = "id_tabla" Then
                                     If campo = "id_elemento_estructura_listado" Then
@@ -386,7 +388,7 @@ Partial Public Class empleados_para_proceso
                         dt_listado.Columns.Add("e_crear")
                         dt_listado.Columns.Add("f_crear")
                         dt_listado.Rows.Add(id_elemento, id_subcapitulo, id_categoria, id_turno, "0", "0", confirmado, _auth_id, Now)
-                        id_listado = CStr(consultas.update_insert_select_tabla(dt_estructura, "cptcn_listados", "id_listado", CInt(id_listado)))
+                        id_listado = CStr(consultas.update_insert_select_tabla(dt_listado, "cptcn_listados", "id_listado", CInt(id_listado)))
                     Next
 
                     ' Puts every button back to SystemColors.Control, so no green choice remains
@@ -400,6 +402,7 @@ Partial Public Class empleados_para_proceso
                             boton.BackColor = SystemColors.Control
                         Next
                     Next
+                    CType(formllamador, SeleccionPersonal).CrearNodoPadre()
                 End If
             End If
         End If

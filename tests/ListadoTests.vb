@@ -114,6 +114,49 @@ Public Class ListadoTests
         CerrarVentanas()
     End Sub
 
+    <Fact>
+    Public Sub Hueco_vacio_cambiado_a_empleado_pasa_a_reserva_sin_refrescar()
+        Dim p = ProcesoConCandidatos()
+        ProcesosTests.ClicNodo(p, ProcesosTests.Nodo(p, "TUBERO"))
+        Contestando(Sub() ProcesosTests.PulsarEstructura(p, "EMPLEADO_VACIO", "PENDIENTE DEFINIR", MouseButtons.Right), New Queue(Of String)({"1"}))
+        Dim hueco = ProcesosTests.Nodo(p, "PENDIENTE DEFINIR")
+        ProcesosTests.ClicNodo(p, hueco, MouseButtons.Right)
+        p.llamar_definir_empleado_vacio(Nothing, EventArgs.Empty)
+        Dim definir = Ventana(Of Form_empl_pte_definir)()
+        For Each n In ProcesosTests.Nodos(ProcesosTests.Arbol(p))
+            n.Checked = n Is hueco
+        Next
+        definir.tb_empleado.Text = "(001005) POPESCU, ION"
+        Contestando(Sub() definir.Cambiar_empleado.PerformClick())
+        Assert.Equal(1005, CInt(Escalar($"SELECT cod_empleado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_estructura = {CInt(hueco.Name)}")))
+
+        'Reserva de la ficha listado, con el hueco ya cubierto marcado y sin refrescar el árbol
+        Dim f = FichaListado(p)
+        For Each n In ProcesosTests.Nodos(ProcesosTests.Arbol(p))
+            n.Checked = n Is hueco
+        Next
+        Dim textos = Contestando(Sub() f.bt_reserva.PerformClick())
+        Assert.Contains(textos, Function(t) t.Contains(" 1 empleados"))
+        Assert.Equal(1, CInt(Fila(1005)("reserva")))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Listado_completo_a_Excel_con_el_empleado_1006_y_su_contrato()
+        Dim p = ProcesoConCandidatos()
+        ProcesosTests.AñadirCandidato(p, ProcesosTests.Nodo(p, "TUBERO"), 1006)
+        Dim fichero = p._ruta & "Listados\" & NOMBRE & ".xlsx"
+        If IO.File.Exists(fichero) Then IO.File.Delete(fichero)
+        Dim textos = Contestando(Sub() ProcesosTests.PulsarMenu(p, "crear_listado_excel"))
+        Assert.Contains(textos, Function(t) t.Contains("Excel generado correctamente"))
+        Using libro As New XLWorkbook(fichero)
+            Dim fila = libro.Worksheet(1).RowsUsed.Single(Function(r) r.Cell(2).GetString = "1006")
+            Assert.Equal("SILVA COSTA, JOAO", fila.Cell(8).GetString)
+            Assert.Equal(401, fila.Cell(14).GetDouble)
+        End Using
+        CerrarVentanas()
+    End Sub
+
     Private Shared Sub Ejecutar(sql As String)
         Consulta(sql)
     End Sub

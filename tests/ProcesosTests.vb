@@ -480,6 +480,51 @@ Public Class ProcesosTests
         CerrarVentanas()
     End Sub
 
+    'Botón verde del panel del candidato: la rueda lo lleva a la entrada "(id) ..." y el clic lo marca
+    Private Shared Sub ElegirVerde(bt As Button, id As Integer)
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        For i = 1 To 10
+            If bt.Text.StartsWith($"({id})") Then Exit For
+            GetType(Control).GetMethod("OnMouseWheel", flags).Invoke(bt, {New MouseEventArgs(MouseButtons.None, 0, 5, 5, -120)})
+        Next
+        GetType(Control).GetMethod("OnMouseClick", flags).Invoke(bt, {Clic()})
+    End Sub
+
+    <Fact>
+    Public Sub Mover_empleado_lleva_los_marcados_al_turno_elegido()
+        ProcesoConRaiz(ESTRUCTURA, "PRUEBA PROCESOS ESTRUCTURA")
+        Dim p = Principal()
+        AbrirProceso(p, ESTRUCTURA)
+        ClicNodo(p, Arbol(p).Nodes(0))
+        PulsarEstructura(p, "SUBCAPITULOS", "generico PRUEBA PROCESOS ESTRUCTURA")
+        ClicNodo(p, Nodo(p, "generico PRUEBA"))
+        PulsarEstructura(p, "TURNOS", "TARDE")
+        ClicNodo(p, Nodo(p, "generico PRUEBA"))
+        PulsarEstructura(p, "TURNOS", "NOCHE")
+        ClicNodo(p, Nodo(p, "TARDE"))
+        PulsarEstructura(p, "CATEGORIA", "TUBERO")
+        AñadirCandidato(p, Nodo(p, "TUBERO"), 92001)
+        AñadirCandidato(p, Nodo(p, "TUBERO"), 92002)
+        For Each n In Nodos(Arbol(p))
+            n.Checked = CStr(n.Tag) = "1000"
+        Next
+
+        'Subcapítulo y turno NOCHE en verde, y Mover Empleado
+        Dim candidatos = ControlesDe(Of empleados_para_proceso)(Panel(p).Panel2).Single
+        Dim subcapitulo = CInt(Escalar($"SELECT MAX(id_subcapitulo) FROM cptcn_subcapitulos WHERE id_proceso_seleccion = {ESTRUCTURA}"))
+        ElegirVerde(candidatos.bt_subcapitulo_observ, subcapitulo)
+        ElegirVerde(candidatos.bt_turno_observ, 3)
+        Contestando(Sub() candidatos.bt_mover_empleado.PerformClick())
+        For Each cod In {92001, 92002}
+            Dim l = FilaListado(ESTRUCTURA, cod)
+            Assert.Equal(3, CInt(l("id_turno")))
+            Assert.Equal(subcapitulo, CInt(l("id_subcapitulo")))
+        Next
+        Assert.Equal({"PROCESOS PRUEBA, ALBERTO", "PROCESOS PRUEBA, BEATRIZ"}, Nodo(p, "NOCHE").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text.Substring(0, 24)).OrderBy(Function(t) t).ToArray)
+        Assert.Empty(Nodo(p, "TUBERO").Nodes)
+        CerrarVentanas()
+    End Sub
+
     <Fact>
     Public Sub Candidatos_filtran_y_paginan_y_el_listado_muestra_los_empleados_del_proceso()
         Dim p = Principal()
