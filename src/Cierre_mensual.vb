@@ -556,9 +556,8 @@ Public Class Cierre_mensual
             MsgBox("Se han modificado los datos indicados")
         Next
 
-        'Limpio la fecha y ao que acabo de subir a la BD, tras la última fila: el cambio recarga la rejilla
-        ' Combina el año y el mes actuales del DTP con el día 1
-        dtp.Value = DateSerial(Year(dtp.Value), Month(dtp.Value), 1)
+        'Recargo la lista del mes con lo que acabo de subir a la BD, tras la última fila
+        filtro_mensual_listado_reservas(dtp, e)
 
     End Sub
 

@@ -77,7 +77,7 @@ ORDER BY
         ' Feb 2024. The first "/"-separated part of its text is taken as the day number.
         Dim dia_ultimo As Integer = DateSerial(Year(f_base), Month(f_base) + 1, 0).ToString.Split("/")(0)
         ' This is appended right after "l.f_eliminar IS NULL", so it must start with AND.
-        Dim check = "AND (YEAR(l.checkin) <=" & ano & " and MONTH(l.checkin) <=" & mes & " ) and (YEAR(l.checkout) >= " & ano & " and MONTH(l.checkout) >= " & mes & " )"
+        Dim check = "AND l.checkin <= LAST_DAY(@f_base) and l.checkout >= @f_base"
         ' Inicio_periodo and Fin_periodo clip each stay to the requested month, while Inicio and
         ' Fin keep the whole stay. For mes 3 and ano 2024, a stay from 28-02-2024 to 05-04-2024
         ' gives 01-03-2024 to 31-03-2024. Branch falls back from the jr category to the home
@@ -153,6 +153,7 @@ FROM
 	LEFT JOIN asuntos AS s ON s.id_asunto = l.id_asunto 
 WHERE l.f_eliminar IS NULL " & check & " ORDER BY l.cod_empleado ASC, l.checkin ASC"
         Dim da As New MySqlDataAdapter(mySql, conn.conexion)
+        da.SelectCommand.Parameters.AddWithValue("@f_base", f_base)
         ' Fill appends rows, so the previous call's rows are cleared first. The same DataTable
         ' instance is returned every time, so a table a caller kept from an earlier call is
         ' overwritten.

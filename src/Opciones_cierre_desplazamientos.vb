@@ -399,9 +399,8 @@ Public Class Opciones_cierre_desplazamientos
             MsgBox("Se han modificado los datos indicados")
         Next
         Me.Close()
-        ' After the last row, the caller's date picker is moved to day 1 of its current month, for
-        ' example 17/05 becomes 01/05; that change (only if the day was not already 1) reloads its grid.
-        dtp.Value = DateSerial(Year(dtp.Value), Month(dtp.Value), 1)
+        ' After the last row, the caller's list of the picker's month is reloaded.
+        CType(dtp.FindForm, Cierre_mensual).filtro_mensual_listado_reservas(dtp, e)
         ' The F4 keystroke goes to whichever window is active. It is sent after Close so that
         ' it reaches the calling screen.
         SendKeys.Send("{F4}")

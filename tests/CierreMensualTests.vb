@@ -151,6 +151,52 @@ Public Class CierreMensualTests
         CerrarVentanas()
     End Sub
 
+    Private Function Numeros(cierre As Cierre_mensual, mes As Date) As List(Of Integer)
+        ControlesDe(Of DateTimePicker)(cierre).Single.Value = mes
+        Return Rejilla(cierre).Rows.Cast(Of DataGridViewRow).Select(Function(x) CInt(x.Cells("Numero").Value)).ToList
+    End Function
+
+    <Fact>
+    Public Sub Una_estancia_que_cruza_el_año_esta_en_el_cierre_de_sus_dos_meses_y_una_de_noviembre_en_ninguno()
+        Dim cruce = NuevaReserva(93001, "2033-12-10", "2034-01-09", "cruce")
+        Dim noviembre = NuevaReserva(93002, "2033-11-03", "2033-11-20", "noviembre")
+        Dim cierre = AbrirMayo()
+        Dim diciembre = Numeros(cierre, #12/15/2033#)
+        Assert.Contains(cruce, diciembre)
+        Assert.DoesNotContain(noviembre, diciembre)
+        Dim enero = Numeros(cierre, #1/20/2034#)
+        Assert.Contains(cruce, enero)
+        Assert.DoesNotContain(noviembre, enero)
+        CerrarVentanas()
+    End Sub
+
+    Private Function Celda(cierre As Cierre_mensual, id As Integer, columna As String) As String
+        Return CStr(Rejilla(cierre).Rows.Cast(Of DataGridViewRow).Single(Function(x) CInt(x.Cells("Numero").Value) = id).Cells(columna).Value)
+    End Function
+
+    <Fact>
+    Public Sub Dos_acciones_seguidas_en_el_mismo_mes_se_ven_cada_una_al_momento_en_la_lista()
+        Dim cierre = AbrirMayo()
+        Seleccionar(cierre, a)
+        Contestando(Sub() Boton(cierre, "0").PerformClick())
+        Assert.Equal("SI", Celda(cierre, a, "locomocion"))
+        Esperar()
+        Seleccionar(cierre, a)
+        Contestando(Sub() Boton(cierre, "4").PerformClick())
+        Assert.Equal("SI", Celda(cierre, a, "dieta"))
+
+        'Dos notas seguidas desde las opciones
+        For Each nota In {"Primera nota", "Segunda nota"}
+            Esperar()
+            Seleccionar(cierre, a)
+            Dim op = Opciones(cierre, "3")
+            ControlesDe(Of TextBox)(op).Single.Text = nota
+            Contestando(Sub() ControlesDe(Of Button)(op).Single.PerformClick())
+            Assert.Equal(nota.ToUpper, Celda(cierre, a, "observaciones_cierre"))
+        Next
+        CerrarVentanas()
+    End Sub
+
     <Fact>
     Public Sub Vehiculos_abre_con_asuntos_procesos_y_clientes_de_la_base()
         Principal().abrir_Vehiculos(Nothing, EventArgs.Empty)
