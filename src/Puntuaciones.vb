@@ -323,7 +323,7 @@ window w as (PARTITION BY c.cod_empleado ORDER BY c.f_crear DESC), w1 as (PARTIT
     End Sub
     Public Sub mando_puntuar()
         For Each control As Control In Me.tlp_puntuaciones.Controls
-            Dim Ubicacion_del_control As TableLayoutPanelCellPosition = Me.tlp_puntuaciones.GetPositionFromControl(control)
+            Dim Ubicacion_del_control As TableLayoutPanelCellPosition = Me.tlp_puntuaciones.GetCellPosition(control)
             If Ubicacion_del_control.Column = 1 And Ubicacion_del_control.Row = 2 Then
                 Me.tlp_puntuaciones.Controls.Remove(control) 'borrará el control
                 Exit For

@@ -211,6 +211,20 @@ Public Class PuntuacionesTests
     End Sub
 
     <Fact>
+    Public Sub La_barra_de_Excel_se_ve_con_sus_botones_al_abrir_desde_el_menu()
+        Dim frm = Abrir()
+        Try
+            ' Con el panel del mando repetido en (1, 2), Mono añade una cuarta fila que deja las dos primeras sin alto.
+            Dim generar = Boton(frm, "bt_generar_excel")
+            Dim importar = Boton(frm, "bt_importar_excel")
+            Assert.True(generar.Height >= 20, "Alto de Generar Excel: " & generar.Height)
+            Assert.True(importar.Top >= generar.Bottom, "Importar Excel encima de Generar Excel")
+        Finally
+            CerrarVentanas()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Generar_Excel_escribe_la_plantilla_con_el_asunto_el_mando_y_los_empleados()
         BorrarMisFilas()
         Puntuar(95003, "3.5")
