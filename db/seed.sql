@@ -1,6 +1,8 @@
 -- Demo data for SeleccionPersonal (database `intranet`), loaded after db/schema.sql by db/start.sh.
 -- Users: cod_empleado 1 demo@empresa.example holds every permission code; cod_empleado 2
--- sinacceso@empresa.example lacks "Acceso". Dates are relative to the load date.
+-- sinacceso@empresa.example lacks "Acceso"; cod_empleado 3 administrativo@empresa.example is an
+-- administrative user of the MADRID delegation ("Acceso" and "Altas y Bajas", no "Gestor Central").
+-- Dates are relative to the load date.
 
 SET NAMES utf8mb4;
 
@@ -52,7 +54,7 @@ INSERT INTO poblaciones2 (cod_prov, poblacion) VALUES
 
 -- ===================================================================== lookups for employees
 INSERT INTO emails_zimbra (id_email, email) VALUES
- (1, 'demo@empresa.example'), (2, 'sinacceso@empresa.example');
+ (1, 'demo@empresa.example'), (2, 'sinacceso@empresa.example'), (3, 'administrativo@empresa.example');
 INSERT INTO origenes_empleados (id_origen, origen) VALUES
  (1, 'Portal de empleo'), (2, 'Recomendación'), (6, 'Alta desde SeleccionPersonal');
 INSERT INTO estados_civiles (id_estado_civil, estado_civil) VALUES (1, 'Soltero/a'), (2, 'Casado/a');
@@ -76,7 +78,8 @@ INSERT INTO fr_puestos (id_puesto, puesto, id_empleado, f_inicio, id_empleado_cr
  (5, 'TECNICO RRHH', NULL, NULL, NULL, NULL, 1);
 
 -- ===================================================================== employees
--- 1 = demo user (all permissions), 2 = user without "Acceso", 1001.. = workers and candidates.
+-- 1 = demo user (all permissions), 2 = user without "Acceso", 3 = administrative user,
+-- 1001.. = workers and candidates.
 INSERT INTO empleados (cod_empleado, cod_RRHH, apellidos, nombre, dni, dni_x, dni_num, dni_letra, num_seg_soc, f_nacimiento, sexo,
   nacionalidad, email, email_personal, id_email, tlf_personal_1, tlf_personal_2, tlf_emergencia, delegacion_domicilio,
   delegacion_por_defecto, oficio, categoria_tipo, id_origen, observaciones, cod_empleado_creacion) VALUES
@@ -84,6 +87,8 @@ INSERT INTO empleados (cod_empleado, cod_RRHH, apellidos, nombre, dni, dni_x, dn
   'demo@empresa.example', 'ana.demo@correo.example', 1, '600000001', NULL, NULL, 'MADRID', 'MADRID', 'TECNICO RRHH', 'ESTRUCTURA', 1, NULL, 1),
  (2, 'RH0002', 'SIN ACCESO PRUEBA', 'LUIS', '23456789D', NULL, '23456789', 'D', '281234567802', '1990-07-02', 'H', 'ESPAÑOLA',
   'sinacceso@empresa.example', NULL, 2, '600000002', NULL, NULL, 'MADRID', 'MADRID', 'ADMINISTRATIVO', 'ESTRUCTURA', 1, NULL, 1),
+ (3, 'RH0003', 'ADMINISTRATIVO DELEGACION', 'EVA', '24681357B', NULL, '24681357', 'B', '281234567803', '1987-10-09', 'M', 'ESPAÑOLA',
+  'administrativo@empresa.example', NULL, 3, '600000003', NULL, NULL, 'MADRID', 'MADRID', 'ADMINISTRATIVO', 'ESTRUCTURA', 1, NULL, 1),
  (1001, 'RH1001', 'GARCIA LOPEZ', 'JUAN', '34567890V', NULL, '34567890', 'V', '281111111101', '1980-01-20', 'H', 'ESPAÑOLA',
   NULL, 'juan.garcia@correo.example', NULL, '611000001', '911000001', '622000001', 'MADRID', 'MADRID', 'SOLDADOR', 'OBRA', 1, 'Disponible todo el año', 1),
  (1002, 'RH1002', 'MARTINEZ RUIZ', 'PEDRO', '45678901G', NULL, '45678901', 'G', '281111111102', '1978-11-05', 'H', 'ESPAÑOLA',
@@ -101,6 +106,7 @@ INSERT INTO empleados (cod_empleado, cod_RRHH, apellidos, nombre, dni, dni_x, dn
 INSERT INTO historico_contratos (id_historico_contrato, cod_empleado, id_centro_cotizacion, f_alta, f_baja, f_alta_contrato, id_contrato, objeto_contrato, oficio_gestoria, categoria_gestoria) VALUES
  (1, 1, 1, '2015-01-07', NULL, '2015-01-07', '100', 'Indefinido estructura', 'TECNICO', 'RRHH'),
  (2, 2, 1, '2018-03-01', NULL, '2018-03-01', '100', 'Indefinido estructura', 'ADMINISTRATIVO', 'OFICINA'),
+ (8, 3, 1, '2019-09-02', NULL, '2019-09-02', '100', 'Indefinido estructura', 'ADMINISTRATIVO', 'OFICINA'),
  (3, 1001, 1, DATE_SUB(CURDATE(), INTERVAL 400 DAY), NULL, DATE_SUB(CURDATE(), INTERVAL 400 DAY), '401', 'Obra parada refineria', 'OFICIAL 1ª', 'SOLDADOR'),
  (4, 1002, 2, DATE_SUB(CURDATE(), INTERVAL 200 DAY), NULL, DATE_SUB(CURDATE(), INTERVAL 200 DAY), '401', 'Mantenimiento puerto', 'OFICIAL 1ª', 'TUBERO'),
  (5, 1003, 3, DATE_SUB(CURDATE(), INTERVAL 100 DAY), DATE_ADD(CURDATE(), INTERVAL 60 DAY), DATE_SUB(CURDATE(), INTERVAL 100 DAY), '402', 'Obra Sevilla', 'AYUDANTE', 'GENERAL'),
@@ -111,7 +117,7 @@ INSERT INTO desglose_ficheros_excel (cod_empleado, f_alta, f_fin_contrato) VALUE
  (1003, DATE_SUB(CURDATE(), INTERVAL 100 DAY), DATE_ADD(CURDATE(), INTERVAL 60 DAY));
 
 INSERT INTO empleados_dlg_gestion (id_empleado_dlg_gestion, id_empleado, id_delegacion, f_fin) VALUES
- (1, 1, 1, NULL), (2, 2, 1, NULL), (3, 1001, 1, NULL), (4, 1002, 2, NULL);
+ (1, 1, 1, NULL), (2, 2, 1, NULL), (3, 1001, 1, NULL), (4, 1002, 2, NULL), (5, 3, 1, NULL);
 
 INSERT INTO fr_hist_puestos_empleado (id_empleado, id_puesto, f_fin) VALUES
  (1, 5, NULL), (1001, 1, NULL), (1002, 2, NULL), (1003, 3, NULL), (1004, 4, NULL);
@@ -180,10 +186,11 @@ INSERT INTO cptcn_permisos (id_permiso, cod_permiso, id_padre, visible, orden) V
  (40, 'BlockNotas', NULL, 1, 12),
  (41, 'Consultar Llamadas', NULL, 1, 13);
 
--- The demo user holds every code; the second user holds only "Procesos" (no "Acceso").
+-- The demo user holds every code; the second user holds only "Procesos" (no "Acceso"); the
+-- administrative user holds "Acceso" and "Altas y Bajas" but not "Gestor Central".
 INSERT INTO cptcn_permisos_empleado (id_permiso, cod_empleado, acceso, e_crear)
  SELECT id_permiso, 1, '1', 1 FROM cptcn_permisos ORDER BY id_permiso;
-INSERT INTO cptcn_permisos_empleado (id_permiso, cod_empleado, acceso, e_crear) VALUES (2, 2, '1', 1);
+INSERT INTO cptcn_permisos_empleado (id_permiso, cod_empleado, acceso, e_crear) VALUES (2, 2, '1', 1), (1, 3, '1', 1), (8, 3, '1', 1);
 
 -- ===================================================================== main window menus
 -- cargar_menu: one tab per cptcn_menu_principal_form row (ordinal order); each button of

@@ -11,6 +11,7 @@
 #   3. (re)loads ldap/people.ldif: ou=people with the demo users
 #        demo@empresa.example       uid=demo       password demo1234
 #        sinacceso@empresa.example  uid=sinacceso  password sinacceso1234
+#        administrativo@empresa.example  uid=administrativo  password administrativo1234
 #
 # Safe to run again: a configured server is left as it is and ou=people is replaced by the
 # contents of people.ldif.
@@ -97,4 +98,4 @@ fi
 ldapdelete -x -H "$URI" -D "$ADMIN_DN" -w "$ADMIN_PW" -r "ou=people,$BASE" >/dev/null 2>&1 || true
 ldapadd -x -H "$URI" -D "$ADMIN_DN" -w "$ADMIN_PW" -f "$DIR/people.ldif" >/dev/null
 
-echo "ldap/start.sh: slapd serves $BASE on $URI (users: demo/demo1234, sinacceso/sinacceso1234)"
+echo "ldap/start.sh: slapd serves $BASE on $URI (users: demo/demo1234, sinacceso/sinacceso1234, administrativo/administrativo1234)"

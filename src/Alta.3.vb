@@ -369,6 +369,8 @@ LEFT JOIN cuentas_cotizacion as ccc on ccc.id_cuenta_cotizacion=cc.id_cuenta_cot
 
             estado_solicitud_altabaja = crear_revision(id_solicitud_altabaja)
             logUI.Ok("Se ha creado la solicitud de alta correctamente")
+            list_cc.Clear()
+            pintar_concopia()
 
             tb_empleado.Text = cb.consulta_string("SELECT  UPPER(CONCAT(apellidos, ', ', nombre)) AS nombre_completo FROM empleados WHERE cod_empleado = " & _auth_id, "nombre_completo")
             tb_delegacion.Text = delegacion_empleado(_auth_id, "delegacion")

@@ -95,7 +95,7 @@ Partial Public Class Alta
             num_DNI = NIF.Substring(0, NIF.Length - 1)
         End If
 
-        Dim letra_DNI As String = UCase(con.CalculaLetraNIF(DNI_x & num_DNI.Trim.PadLeft(8, "0")))
+        Dim letra_DNI As String = UCase(con.CalculaLetraNIF(DNI_x & num_DNI.Trim.PadLeft(If(DNI_x.Trim = "", 8, 7), "0")))
 
         table.Columns.Add("nombre")
         table.Columns.Add("apellidos")

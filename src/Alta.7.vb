@@ -281,8 +281,8 @@ Partial Public Class Alta
     ''' </summary>
     Private Sub bt_eliminar_solicitud_Click(sender As Object, e As EventArgs) Handles bt_eliminar_solicitud.Click
         Dim consultas = New ConsultasCaptador(id_asunto_, _auth_id, id_cliente_)
-        Dim id_dato_solicitud_altabaja As Integer = -1
         For Each row In dtg_solicitudes.SelectedRows
+            Dim id_dato_solicitud_altabaja As Integer = -1
             Dim dr As MySqlDataReader
             Dim conMaster As New Conexion
             ' A fresh connection is opened for each selected row and closed on every path,
@@ -313,13 +313,9 @@ Partial Public Class Alta
                     ' CInt(_auth_id) needs a numeric user id; a non-numeric id throws and lands in
                     ' the Catch below, which logs it.
                     Dim result = consultas.ejecutar_update("UPDATE cptcn_altasbajas_solicitud SET f_eliminar = Now(), e_eliminar = " & CInt(_auth_id) & " WHERE id_solicitud_altabaja = " & id_solicitud_altabaja)
-                    ' The grid is refreshed and success logged only when exactly one request row
-                    ' was updated.
+                    ' Success is logged only when exactly one request row was updated.
                     If result = 1 Then
                         logUI.Ok("Se ha eliminado la solicitud " & codigo)
-                        Dim bs = New BindingSource
-                        bs.DataSource = actualizar_solicitud_alta(_auth_id)
-                        dtg_solicitudes.DataSource = bs
                     End If
                 End If
 
@@ -330,6 +326,10 @@ Partial Public Class Alta
 
 
         Next
+        ' The grid is refreshed once all selected requests have been handled.
+        Dim bs = New BindingSource
+        bs.DataSource = actualizar_solicitud_alta(_auth_id)
+        dtg_solicitudes.DataSource = bs
     End Sub
 
     Private Sub subir_documento(sender As ToolStripMenuItem, e As EventArgs)

@@ -408,9 +408,9 @@ WHERE id_dato_solicitud_altabaja = " & id_dato_solicitud_altabaja)
     End Sub
 
     ''' <summary>
-    ''' The generated note lives between "[" and "]" in the observations, and this swaps that span
-    ''' for a new one. For example, in "ab [X] cd", start is 3 and ends is 5, so "[X]" (length 3) is
-    ''' replaced.
+    ''' The generated note lives between "[" and "]" in the observations, and this takes that span
+    ''' out and puts the new one in front of the rest. For example, in "ab [X] cd", start is 3 and
+    ''' ends is 5, so "[X]" (length 3) is taken out.
     ''' </summary>
     Public Function texto_subrogado_observaciones(texto_observaciones As String, empleado As String, antiguedad As String, origen As String, subrogado As Boolean) As String
         Dim c As New ConsultasCaptador(id_asunto_, _auth_id, id_cliente_)
@@ -427,16 +427,16 @@ WHERE id_dato_solicitud_altabaja = " & id_dato_solicitud_altabaja)
 
 
         Dim texto_a_eliminar As String = texto_observaciones.Substring(start, ends - start + 1)
-        ' Without any bracket nothing is replaced. The result is just the new block, which is
-        ' empty when subrogado is False.
+        ' Without any bracket nothing is removed. The new block (empty when subrogado is False)
+        ' goes in front of the rest of the text.
         If texto_observaciones.Contains("[") = False And texto_observaciones.Contains("]") = False Then texto_a_eliminar = ""
         Dim texto_subrogado As String = ""
-        If subrogado Then texto_subrogado = "[Trabajador Subrogado en " & origen & ", con fecha de antiguedad " & antiguedad & "] " & tb_observaciones.Text
+        If subrogado Then texto_subrogado = "[Trabajador Subrogado en " & origen & ", con fecha de antiguedad " & antiguedad & "] "
 
         If texto_a_eliminar.Length = 0 Then
-            observaciones = texto_subrogado
+            observaciones = texto_subrogado & texto_observaciones
         Else
-            observaciones = texto_observaciones.Replace(texto_a_eliminar, texto_subrogado)
+            observaciones = texto_subrogado & texto_observaciones.Replace(texto_a_eliminar, "").TrimStart()
         End If
 
 

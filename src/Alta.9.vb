@@ -43,7 +43,7 @@ Partial Public Class Alta
 
             If tb.TextLength > 0 Then
 
-                letra_nif_validada = CQ.CalculaLetraNIF(identificador_extranjero & letra_nif.Trim().PadLeft(8, "0"))
+                letra_nif_validada = CQ.CalculaLetraNIF(identificador_extranjero & letra_nif.Trim().PadLeft(If(identificador_extranjero = "", 8, 7), "0"))
 
             End If
 
@@ -56,7 +56,7 @@ Partial Public Class Alta
                 End If
             End If
 
-            tb.Text = identificador_extranjero.ToUpper() & letra_nif.Trim().PadLeft(8, "0") & letra_nif_validada
+            tb.Text = identificador_extranjero.ToUpper() & letra_nif.Trim().PadLeft(If(identificador_extranjero = "", 8, 7), "0") & letra_nif_validada
 
             tb_letra_ext.Enabled = False
             tb_naf.Enabled = True

@@ -37,6 +37,8 @@ Partial Public Class Baja
 
             id_revision = crear_revision(id_solicitud_alta)
             logUI.Ok("Se ha creado la solicitud de baja correctamente")
+            list_cc.Clear()
+            pintar_concopia()
             ' _auth_id must be numeric for CInt. The new request shows the logged-in user as its
             ' creator.
             tb_empleado.Text = consultas.consulta_string("SELECT " _

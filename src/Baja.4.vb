@@ -71,6 +71,7 @@ Partial Public Class Baja
             logUI.Aviso("Los datos del empleado no son correctos. Por favor revisalos. Proceso cancelado")
             Return
         End If
+        If datos_baja_empleado() = False Then logUI.Aviso("Los datos del empleado relativos a la baja no son correctos. Por favor revisalos. Proceso cancelado") : Return
 
         Dim dt As New DataTable
 
@@ -195,12 +196,12 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & Integer.Parse(cod_vb), 
 
     Function datos_baja_empleado() As Boolean
         Dim resultado As Boolean = False
-        Dim f_baja As String = dtp_f_baja.Value.ToShortDateString
+        Dim f_baja As String = If(dtp_f_baja.Format = DateTimePickerFormat.Custom, "", dtp_f_baja.Value.ToShortDateString)
         Dim causas_baja As String = cb_causas_baja.Text
         Dim observaciones As String = tb_observaciones.Text
 
-        ' ToShortDateString never returns an empty string, so the result depends only on whether a
-        ' cause is shown in the combo.
+        ' The blank-looking picker (custom format) counts as no date, so the line needs a chosen
+        ' date and a cause shown in the combo.
         If f_baja <> "" And causas_baja <> "" Then
             resultado = True
         End If

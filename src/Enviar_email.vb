@@ -101,7 +101,7 @@ LEFT JOIN lineas_telefonicas AS lt ON lt.id_linea = hle.id_linea LEFT JOIN email
                         End If
                     Next
                 End If
-                If id_tipodeautorizacion = 2 Then
+                If id_tipodeautorizacion = 2 And Not concopia.Contains("responsable.altas@empresa.example") Then
                     concopia.Add("responsable.altas@empresa.example")
                 End If
                 Dim copiados_protocolo = ""

@@ -751,7 +751,7 @@ Public Class AltasTests
         alta.tb_letra_ext.Text = "X"
         alta.tb_nif.Text = cifras
         alta.tb_condiciones.Focus()
-        Dim nie = "X" & cifras.PadLeft(8, "0"c) & "TRWAGMYFPDXBNJZSQVHLCKE"(CInt(cifras) Mod 23)
+        Dim nie = "X" & cifras.PadLeft(7, "0"c) & "TRWAGMYFPDXBNJZSQVHLCKE"(CInt(cifras) Mod 23)
         Assert.Equal(nie, alta.tb_nif.Text)
         alta.tb_naf.Text = "28" & cifras & "777"
         alta.tb_condiciones.Focus()
@@ -838,6 +838,139 @@ Public Class AltasTests
         Dim correo = Correos(previos, id).Single()
         Assert.Contains("uno@empresa.example", correo.Cc)
         Assert.DoesNotContain("dos@empresa.example", correo.Cc)
+        Cerrar()
+    End Sub
+
+    <Fact>
+    Public Sub La_fecha_de_subrogacion_cambiada_dos_veces_deja_un_solo_bloque()
+        Cerrar()
+        Dim alta = AbrirAltas()
+        Dim id = NuevaSolicitud(alta)
+        alta.tb_buscar_empleado.Focus()
+        alta.tb_buscar_empleado.Text = "096001"
+        alta.bt_seleccionar_empleado.PerformClick()
+        DatosAlta(alta, "soldador", "401", "Texto libre")
+        alta.ck_subrogado.Checked = True
+        alta.dtp_f_subrogacion.Value = New Date(2020, 3, 1)
+        alta.dtp_f_subrogacion.Value = New Date(2021, 4, 2)
+        Dim esperado = "[Trabajador Subrogado en , con fecha de antiguedad 02/04/2021] Texto libre"
+        Assert.Equal(esperado, alta.tb_observaciones.Text)
+        Respondiendo(Sub() alta.bt_añadir_empleado.PerformClick())
+        Assert.Equal(esperado, Lineas(id).Rows(0)("observaciones"))
+        Cerrar()
+    End Sub
+
+    <Fact>
+    Public Sub NIE_con_prefijo_Y_se_guarda_con_su_letra()
+        Cerrar()
+        Dim borrar = "DELETE FROM fr_puestos WHERE id_empleado IN (SELECT cod_empleado FROM empleados WHERE dni_x = 'Y' AND dni_num = '7654321'); DELETE FROM empleados WHERE dni_x = 'Y' AND dni_num = '7654321'; SELECT 1"
+        Consulta(borrar)
+        Dim alta = AbrirAltas()
+        NuevaSolicitud(alta)
+        alta.bt_empleado_sin_codigo.PerformClick()
+        alta.ck_extranjero.Checked = True
+        alta.tb_letra_ext.Text = "Y"
+        alta.tb_nif.Text = "7654321"
+        alta.tb_condiciones.Focus()   ' sale del NIE: calcula la letra y pasa al NAF
+        Assert.Equal("Y7654321G", alta.tb_nif.Text)
+        alta.tb_naf.Text = "287654321055"
+        alta.tb_condiciones.Focus()
+        alta.tb_nombre_empleado.Text = "PRUEBA NIE, YOLANDA"
+        alta.dtp_f_nacimiento.Value = New Date(1990, 1, 2)
+        DatosAlta(alta, "ayudante", "402", "")
+        Respondiendo(Sub() alta.bt_añadir_empleado.PerformClick(), DialogResult.Yes)
+        Dim nuevo = Consulta("SELECT dni_letra, dni_sf FROM empleados WHERE dni_x = 'Y' AND dni_num = '7654321'").Rows(0)
+        Assert.Equal("G", nuevo("dni_letra"))
+        Assert.Equal("Y7654321G", nuevo("dni_sf"))
+        Consulta(borrar)
+        Cerrar()
+    End Sub
+
+    <Fact>
+    Public Sub Dos_solicitudes_seleccionadas_se_eliminan_las_dos()
+        Cerrar()
+        Dim alta = AbrirAltas()
+        Dim ids = {NuevaSolicitud(alta), NuevaSolicitud(alta)}
+        alta.bt_actualizar_solicitud.PerformClick()
+        ' La de abajo y luego, con Ctrl, la de arriba: la de arriba se trata primero
+        alta.dtg_solicitudes.ClearSelection()
+        For Each f In alta.dtg_solicitudes.Rows.Cast(Of DataGridViewRow).Where(Function(r) ids.Contains(CInt(r.Cells("id").Value))).OrderByDescending(Function(r) r.Index).ToList
+            f.Selected = True
+        Next
+        Respondiendo(Sub() alta.bt_eliminar_solicitud.PerformClick())
+        Assert.DoesNotContain("Error numero", Log(alta))
+        Assert.Equal(0L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_altasbajas_solicitud WHERE f_eliminar IS NULL AND id_solicitud_altabaja IN (" & String.Join(",", ids) & ")")))
+        Cerrar()
+    End Sub
+
+    <Fact>
+    Public Sub Nueva_solicitud_empieza_sin_copias_y_el_responsable_va_en_copia_una_vez()
+        Cerrar()
+        Dim alta = AbrirAltas()
+        NuevaSolicitud(alta)
+        For Each direccion In {"uno@empresa.example", "dos@empresa.example"}
+            alta.tb_concopia.Text = direccion
+            alta.bt_anadir_concopia.PerformClick()
+        Next
+        Dim etiquetas = Function() alta.tlp_concopia.Controls.OfType(Of Label).Count(Function(e) e.Name <> "lb_concopia")
+        Assert.Equal(2, etiquetas())
+        ' La solicitud siguiente (VºBº pedido y confirmado) no lleva las copias de la anterior
+        Dim previos = YaRecibidos()
+        Dim id = SolicitudConVB(alta)
+        Assert.Equal(0, etiquetas())
+        Assert.All(Correos(previos, id, 2), Sub(c) Assert.DoesNotContain("uno@empresa.example", c.Cc))
+
+        ' Autorización pedida, código erróneo con "No" y pedida otra vez: el responsable va una vez
+        Respondiendo(Sub() alta.bt_solicitar_autorizacion.PerformClick())
+        alta.tb_codigo_autorizacion.Text = If(CStr(Autorizacion(id)("codigo_direccion")) = "1234", "4321", "1234")
+        Respondiendo(Sub() alta.bt_codigo_autorizacion.PerformClick(), DialogResult.No)
+        Assert.Equal(3, Estado(id))
+        previos = YaRecibidos()
+        Respondiendo(Sub() alta.bt_solicitar_autorizacion.PerformClick())
+        Assert.All(Correos(previos, id, 2), Sub(c) Assert.Equal(1, Text.RegularExpressions.Regex.Matches(c.Cc, "responsable\.altas@empresa\.example").Count))
+        Cerrar()
+    End Sub
+
+    ''' <summary>Pulsa en la ventana principal dada el botón de menú abrir_altas.</summary>
+    Private Function AltasDe(p As SeleccionPersonal) As Alta
+        Dim pestaña = p.TCmenus.TabPages.Cast(Of TabPage).First(Function(t) ControlesDe(Of Button)(t).Any(Function(b) b.Name = "abrir_altas"))
+        p.TCmenus.SelectedTab = pestaña
+        Respondiendo(Sub() p.asignar_evento_dinamico_button_name(ControlesDe(Of Button)(pestaña).First(Function(b) b.Name = "abrir_altas"), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
+        Return ControlesDe(Of Alta)(p).FirstOrDefault
+    End Function
+
+    <Fact>
+    Public Sub El_administrativo_de_la_semilla_entra_y_anula_una_linea_tramitada()
+        Cerrar()
+        Dim acceso As New Panel_Inicio
+        acceso.Show()
+        acceso.email.Text = "administrativo@empresa.example"
+        acceso.password.Text = "administrativo1234"
+        Respondiendo(Sub() acceso.btn_autenticar.PerformClick())
+        Dim p = Ventana(Of SeleccionPersonal)()
+        Assert.Equal(3, CInt(p._auth_id))
+        Assert.Contains("Altas y Bajas", p._permisos_cptcn.Cast(Of String))
+        Assert.DoesNotContain("Gestor Central", p._permisos_cptcn.Cast(Of String))
+        Dim alta = AltasDe(p)
+        Dim id = SolicitudConVB(alta)
+
+        ' El gestor central la autoriza, la manda a la gestoría y la tramita
+        Dim gestor = AbrirAltas()
+        Reabrir(gestor, id)
+        Respondiendo(Sub() gestor.bt_solicitar_autorizacion.PerformClick())
+        gestor.tb_codigo_autorizacion.Text = CStr(Autorizacion(id)("codigo_direccion"))
+        Respondiendo(Sub() gestor.bt_codigo_autorizacion.PerformClick())
+        Respondiendo(Sub() gestor.bt_solicitud_tramitada.PerformClick(), DialogResult.Yes)
+        Assert.Equal(6, Estado(id))
+
+        Reabrir(alta, id)
+        Seleccionar(alta.dtg_empleados, Fila(alta.dtg_empleados, "cod_empleado", "096002"))
+        Dim previos = YaRecibidos()
+        Respondiendo(Sub() alta.bt_anular_alta.PerformClick())
+        Assert.Contains("su solicitud de anulación se ha generado con éxito", Log(alta))
+        Assert.Equal(7, Estado(id))
+        Assert.Equal({96001}, Lineas(id).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("cod_empleado"))).ToArray)
+        Assert.Equal("Solicitud " & id & " tramitada", Correos(previos, id).Single().Asunto)
         Cerrar()
     End Sub
 End Class

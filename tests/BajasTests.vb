@@ -339,4 +339,50 @@ Public Class BajasTests
         CerrarVentanas()
     End Sub
 
+    <Fact>
+    Public Sub Linea_con_la_fecha_en_blanco_no_se_añade_ni_se_actualiza()
+        CerrarVentanas()
+        Dim b = Abrir(ADMIN)
+        Dim id = NuevaSolicitud(b)
+        Dim elegir = Sub()
+                         b.tb_buscar_empleado.Text = Consulta("SELECT CONCAT('(', LPAD(cod_empleado, 6, '0'), ') ', UPPER(CONCAT(apellidos, ', ', nombre))) FROM empleados WHERE cod_empleado = 97001").Rows(0)(0)
+                         b.bt_seleccionar_empleado.PerformClick()
+                     End Sub
+        elegir()
+        Contestando(Sub() b.bt_añadir_empleado.PerformClick())
+        Assert.Contains("relativos a la baja no son correctos", Log(b))
+        Assert.Equal(0, Filas(id).Rows.Count)
+
+        ' Con fecha entra; elegido otra vez sin fecha, Actualizar tampoco la cambia por la de hoy
+        AñadirLinea(b, 97001)
+        b.flp_log.Controls.Clear()
+        elegir()
+        b.dtg_empleados.ClearSelection()
+        b.dtg_empleados.Rows(0).Selected = True
+        Contestando(Sub() b.bt_actualizar_empleado.PerformClick())
+        Assert.Contains("relativos a la baja no son correctos", Log(b))
+        Assert.Equal(Today.AddDays(10), CDate(Filas(id).Rows(0)("f_alta_baja")))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Nueva_solicitud_empieza_sin_las_copias_de_la_anterior()
+        CerrarVentanas()
+        Dim b = Abrir(ADMIN)
+        NuevaSolicitud(b)
+        For Each correo In {"uno@empresa.example", "dos@empresa.example"}
+            b.tb_concopia.Text = correo
+            Contestando(Sub() b.bt_anadir_concopia.PerformClick())
+        Next
+        Dim etiquetas = Function() b.tlp_concopia.Controls.OfType(Of Label).Where(Function(l) l.Name <> "lb_concopia").Select(Function(l) l.Text).ToList
+        Assert.Equal(2, etiquetas().Count)
+        Dim id = NuevaSolicitud(b)
+        Assert.Empty(etiquetas())
+        b.tb_concopia.Text = "uno@empresa.example"
+        Contestando(Sub() b.bt_anadir_concopia.PerformClick())
+        Assert.Equal({"uno@empresa.example"}, etiquetas())
+        Assert.Equal(1L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_altasbajas_email_concopia WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id)))
+        CerrarVentanas()
+    End Sub
+
 End Class
