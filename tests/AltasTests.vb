@@ -3,12 +3,12 @@ Imports ClosedXML.Excel
 ''' <summary>
 ''' Altas (issue 10): solicitudes de alta de la creación a la tramitación, a través de los handlers
 ''' del propio formulario Alta abierto desde el menú (abrir_altas), contra MariaDB, el buzón del
-''' SMTP local y el SFTP. Empleados y usuario de db/seed_altas.sql: 96001 y 96002 con código,
-''' 96003 administrativo de delegación (sin "Gestor Central"); DEMO tiene "Gestor Central".
+''' SMTP local y el SFTP. Empleados de db/seed_altas.sql: 96001 y 96002 con código; el usuario 3
+''' de db/seed.sql es administrativo de delegación (sin "Gestor Central"); DEMO tiene "Gestor Central".
 ''' </summary>
 Public Class AltasTests
 
-    Private Const ADMIN As Integer = 96003
+    Private Const ADMIN As Integer = 3
     Private Const MAILDIR As String = "/var/mail/buzon"
 
 #Region "Ayudas de esta clase"
@@ -36,6 +36,11 @@ Public Class AltasTests
     Private Function AbrirAltas(Optional usuario As Integer = DEMO, Optional ByRef textos As List(Of String) = Nothing) As Alta
         Dim p As New SeleccionPersonal With {._auth_id = usuario}
         Contestando(Sub() p.Show())
+        Return AltasDe(p, textos)
+    End Function
+
+    ''' <summary>En la ventana principal ya abierta, pulsa el botón de menú abrir_altas.</summary>
+    Private Function AltasDe(p As SeleccionPersonal, Optional ByRef textos As List(Of String) = Nothing) As Alta
         Dim pestaña = p.TCmenus.TabPages.Cast(Of TabPage).First(Function(t) ControlesDe(Of Button)(t).Any(Function(b) b.Name = "abrir_altas"))
         p.TCmenus.SelectedTab = pestaña
         Dim boton = ControlesDe(Of Button)(pestaña).First(Function(b) b.Name = "abrir_altas")
@@ -634,7 +639,16 @@ Public Class AltasTests
     <Fact>
     Public Sub Administrativo_anula_una_linea_tramitada_y_lo_comunica()
         Cerrar()
-        Dim alta = AbrirAltas(ADMIN)
+        ' Entra por la ventana de acceso con su usuario de LDAP
+        Dim acceso As New Panel_Inicio
+        acceso.Show()
+        acceso.email.Text = "administrativo@empresa.example"
+        acceso.password.Text = "administrativo1234"
+        Respondiendo(Sub() acceso.btn_autenticar.PerformClick())
+        Dim p = Ventana(Of SeleccionPersonal)()
+        Assert.Equal(ADMIN, CInt(p._auth_id))
+        Assert.DoesNotContain("Gestor Central", p._permisos_cptcn.Cast(Of String))
+        Dim alta = AltasDe(p)
         Dim id = SolicitudConVB(alta)
         Cerrar()
         Dim gestor = AbrirAltas()
@@ -928,49 +942,6 @@ Public Class AltasTests
         previos = YaRecibidos()
         Respondiendo(Sub() alta.bt_solicitar_autorizacion.PerformClick())
         Assert.All(Correos(previos, id, 2), Sub(c) Assert.Equal(1, Text.RegularExpressions.Regex.Matches(c.Cc, "responsable\.altas@empresa\.example").Count))
-        Cerrar()
-    End Sub
-
-    ''' <summary>Pulsa en la ventana principal dada el botón de menú abrir_altas.</summary>
-    Private Function AltasDe(p As SeleccionPersonal) As Alta
-        Dim pestaña = p.TCmenus.TabPages.Cast(Of TabPage).First(Function(t) ControlesDe(Of Button)(t).Any(Function(b) b.Name = "abrir_altas"))
-        p.TCmenus.SelectedTab = pestaña
-        Respondiendo(Sub() p.asignar_evento_dinamico_button_name(ControlesDe(Of Button)(pestaña).First(Function(b) b.Name = "abrir_altas"), New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
-        Return ControlesDe(Of Alta)(p).FirstOrDefault
-    End Function
-
-    <Fact>
-    Public Sub El_administrativo_de_la_semilla_entra_y_anula_una_linea_tramitada()
-        Cerrar()
-        Dim acceso As New Panel_Inicio
-        acceso.Show()
-        acceso.email.Text = "administrativo@empresa.example"
-        acceso.password.Text = "administrativo1234"
-        Respondiendo(Sub() acceso.btn_autenticar.PerformClick())
-        Dim p = Ventana(Of SeleccionPersonal)()
-        Assert.Equal(3, CInt(p._auth_id))
-        Assert.Contains("Altas y Bajas", p._permisos_cptcn.Cast(Of String))
-        Assert.DoesNotContain("Gestor Central", p._permisos_cptcn.Cast(Of String))
-        Dim alta = AltasDe(p)
-        Dim id = SolicitudConVB(alta)
-
-        ' El gestor central la autoriza, la manda a la gestoría y la tramita
-        Dim gestor = AbrirAltas()
-        Reabrir(gestor, id)
-        Respondiendo(Sub() gestor.bt_solicitar_autorizacion.PerformClick())
-        gestor.tb_codigo_autorizacion.Text = CStr(Autorizacion(id)("codigo_direccion"))
-        Respondiendo(Sub() gestor.bt_codigo_autorizacion.PerformClick())
-        Respondiendo(Sub() gestor.bt_solicitud_tramitada.PerformClick(), DialogResult.Yes)
-        Assert.Equal(6, Estado(id))
-
-        Reabrir(alta, id)
-        Seleccionar(alta.dtg_empleados, Fila(alta.dtg_empleados, "cod_empleado", "096002"))
-        Dim previos = YaRecibidos()
-        Respondiendo(Sub() alta.bt_anular_alta.PerformClick())
-        Assert.Contains("su solicitud de anulación se ha generado con éxito", Log(alta))
-        Assert.Equal(7, Estado(id))
-        Assert.Equal({96001}, Lineas(id).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("cod_empleado"))).ToArray)
-        Assert.Equal("Solicitud " & id & " tramitada", Correos(previos, id).Single().Asunto)
         Cerrar()
     End Sub
 End Class
