@@ -469,8 +469,8 @@ Public Class ProcesosTests
         CerrarVentanas()
     End Sub
 
-    <Fact>
-    Public Sub Arrastrar_borrar_y_dar_de_baja_nodos_del_arbol()
+    ''' <summary>Proceso ESTRUCTURA con subcapítulo, turnos TARDE y NOCHE, TUBERO en TARDE y los candidatos 92001 y 92002 en él.</summary>
+    Private Function EstructuraConDosCandidatos() As SeleccionPersonal
         ProcesoConRaiz(ESTRUCTURA, "PRUEBA PROCESOS ESTRUCTURA")
         Dim p = Principal()
         AbrirProceso(p, ESTRUCTURA)
@@ -482,10 +482,16 @@ Public Class ProcesosTests
         PulsarEstructura(p, "TURNOS", "NOCHE")
         ClicNodo(p, Nodo(p, "TARDE"))
         PulsarEstructura(p, "CATEGORIA", "TUBERO")
-        ClicNodo(p, Nodo(p, "NOCHE"))
-        PulsarEstructura(p, "CATEGORIA", "AYUDANTE")
         AñadirCandidato(p, Nodo(p, "TUBERO"), 92001)
         AñadirCandidato(p, Nodo(p, "TUBERO"), 92002)
+        Return p
+    End Function
+
+    <Fact>
+    Public Sub Arrastrar_borrar_y_dar_de_baja_nodos_del_arbol()
+        Dim p = EstructuraConDosCandidatos()
+        ClicNodo(p, Nodo(p, "NOCHE"))
+        PulsarEstructura(p, "CATEGORIA", "AYUDANTE")
 
         'Arrastrar el primer candidato a AYUDANTE de NOCHE: nueva estructura allí y su listado con ese turno y categoría
         Dim tree = Arbol(p)
@@ -567,19 +573,7 @@ Public Class ProcesosTests
 
     <Fact>
     Public Sub Mover_empleado_lleva_los_marcados_al_turno_elegido()
-        ProcesoConRaiz(ESTRUCTURA, "PRUEBA PROCESOS ESTRUCTURA")
-        Dim p = Principal()
-        AbrirProceso(p, ESTRUCTURA)
-        ClicNodo(p, Arbol(p).Nodes(0))
-        PulsarEstructura(p, "SUBCAPITULOS", "generico PRUEBA PROCESOS ESTRUCTURA")
-        ClicNodo(p, Nodo(p, "generico PRUEBA"))
-        PulsarEstructura(p, "TURNOS", "TARDE")
-        ClicNodo(p, Nodo(p, "generico PRUEBA"))
-        PulsarEstructura(p, "TURNOS", "NOCHE")
-        ClicNodo(p, Nodo(p, "TARDE"))
-        PulsarEstructura(p, "CATEGORIA", "TUBERO")
-        AñadirCandidato(p, Nodo(p, "TUBERO"), 92001)
-        AñadirCandidato(p, Nodo(p, "TUBERO"), 92002)
+        Dim p = EstructuraConDosCandidatos()
         For Each n In Nodos(Arbol(p))
             n.Checked = CStr(n.Tag) = "1000"
         Next
