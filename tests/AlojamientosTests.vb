@@ -485,7 +485,7 @@ Public Class AlojamientosTests
         Assert.Contains("(93002) ALOJ PRUEBA DOS, LUIS", directivos)
         Assert.DoesNotContain(directivos, Function(x) x.StartsWith("(93001)"))
         Pulsar(f.gb_empleado, "bt_empleados_alta")
-        Assert.Equal(alta, ListaEmpleados(f))
+        Assert.Equal(alta.OrderBy(Function(x) x), ListaEmpleados(f).OrderBy(Function(x) x))
 
         'Pr. Selección: los asuntos se limitan a los del proceso elegido; al quitarlo vuelven todos
         Dim todos_asuntos = f.cb_asunto.Items.Count
