@@ -355,7 +355,6 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & Integer.Parse(cod_vb), 
         Dim email As New Enviar_email(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
 
         Dim id_solicitud_altabaja = Integer.Parse(tb_codigo.Tag)
-        Dim estado As String = c.consulta_string("SELECT id_tipodeestado FROM cptcn_altasbajas_solicitud_estados WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id_solicitud_altabaja, "id_tipodeestado")
 
         Dim id_dato_solicitud_altabaja As Integer
 
@@ -374,8 +373,12 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & Integer.Parse(cod_vb), 
                     Dim Observaciones As String = Me.dtg_empleados.Rows(r.Index).Cells("Observaciones").Value & ""
                     ' The audit note is appended to the existing observations.
                     Dim mensaje_anulado = Observaciones & " ANULACION por Empleado con cod_empleado: " & _auth_id & " en fecha y hora " & Now()
-                    Dim actualizado As Integer = c.ejecutar_update("UPDATE cptcn_altasbajas_solicitud_datos SET e_anular = " & _auth_id & ", f_eliminar = Now(), observaciones = '" & mensaje_anulado.Replace("\", "\\").Replace("'", "''") & "' 
-WHERE id_dato_solicitud_altabaja = " & id_dato_solicitud_altabaja)
+                    Dim cnx As New Conexion
+                    Dim anulacion As New MySqlCommand("UPDATE cptcn_altasbajas_solicitud_datos SET e_anular = @e_anular, f_eliminar = Now(), observaciones = @observaciones WHERE id_dato_solicitud_altabaja = @id_dato_solicitud_altabaja", cnx.conexion)
+                    anulacion.Parameters.AddWithValue("@e_anular", _auth_id)
+                    anulacion.Parameters.AddWithValue("@observaciones", mensaje_anulado)
+                    anulacion.Parameters.AddWithValue("@id_dato_solicitud_altabaja", id_dato_solicitud_altabaja)
+                    anulacion.ExecuteNonQuery()
 
                     'comunicamos la anulacion por email
                     Dim resultado_envio = email.enviar(4, 1, id_solicitud_altabaja, -1, uploads_string, 1, list_cc)
@@ -384,13 +387,16 @@ WHERE id_dato_solicitud_altabaja = " & id_dato_solicitud_altabaja)
                     ' request state is left untouched.
                     If resultado_envio = 0 Then
                         logUI.ErrorLog("No se ha podido enviar la comunicación por email, puede haber un problema de servidor de correo, pongase en contacto con el departamento de desarrollo. Proceso cancelado")
-                        actualizado = c.ejecutar_update("UPDATE cptcn_altasbajas_solicitud_datos SET e_anular = NULL, f_eliminar = NULL, observaciones = '" & Observaciones.Replace("\", "\\").Replace("'", "''") & "' 
-WHERE id_dato_solicitud_altabaja = " & id_dato_solicitud_altabaja)
+                        anulacion.CommandText = "UPDATE cptcn_altasbajas_solicitud_datos SET e_anular = NULL, f_eliminar = NULL, observaciones = @observaciones WHERE id_dato_solicitud_altabaja = @id_dato_solicitud_altabaja"
+                        anulacion.Parameters("@observaciones").Value = Observaciones
+                        anulacion.ExecuteNonQuery()
+                        cnx.cerrarConexion()
                         Exit Sub
                     End If
+                    cnx.cerrarConexion()
 
                     'Cambio el estado a Cancelado
-                    estado = "7"
+                    Dim estado As String = "7"
                     Dim resultado = cambiar_estado_solicitud(estado)
 
                     tb_estado.Tag = estado

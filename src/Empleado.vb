@@ -85,12 +85,7 @@ Public Class Empleado
     End Sub
 
     Sub elegirEmpleado(lbx As ListBox, tb As TextBox)
-        If lbx.SelectedIndex < 0 Then
-        Else
-            Dim fromPos As Integer = lbx.SelectedItem.ToString.IndexOf(" ") + 1
-            Dim toPos As Integer = lbx.SelectedItem.ToString.Length - fromPos
-            Dim num As String = lbx.SelectedItem.ToString.Substring(fromPos, toPos)
-
+        If lbx.SelectedIndex >= 0 Then
             Dim empleado As String = lbx.SelectedItem.ToString
             RemoveHandler tb.TextChanged, AddressOf tb_TextChanged
             tb.Text = empleado
@@ -149,7 +144,6 @@ Public Class Empleado
 
             lbx.Height = lbx.ItemHeight * (lbx.Items.Count + 1)
 
-        ElseIf sender.Text.ToString.Count = 0 Then
         End If
 
     End Sub

@@ -20,7 +20,13 @@ Public Class GestorDocumental
         Dim consultas As New ConsultasCaptador(asunto, auth, cliente)
         Dim datos = consultas.consulta_id_documento(id_tipo_fichero)
         If datos.ContainsKey("tabla_upload") Then tabla_upload = datos("tabla_upload").ToString
-        If datos.ContainsKey("id_ruta") Then ruta = consultas.consulta_string("SELECT ruta FROM rutas WHERE id_ruta = " & CInt(datos("id_ruta")), "ruta")
+        If datos.ContainsKey("id_ruta") Then
+            Dim cnx As New Conexion
+            Dim sentencia As New MySqlCommand("SELECT ruta FROM rutas WHERE id_ruta = @id_ruta", cnx.conexion)
+            sentencia.Parameters.AddWithValue("@id_ruta", datos("id_ruta"))
+            ruta = If(sentencia.ExecuteScalar(), "").ToString
+            cnx.cerrarConexion()
+        End If
         Me.id_tipo_fichero = id_tipo_fichero
     End Sub
 

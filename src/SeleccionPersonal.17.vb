@@ -288,7 +288,11 @@ Partial Public Class SeleccionPersonal
         trn_nuevo.Name = id_estructura
         ' The node shows the name stored for it (a category's descripcion, as after a refresh),
         ' which is what the listing actions look categories up by.
-        trn_nuevo.Text = zdp.consulta_string("SELECT nombre FROM cptcn_nodos WHERE id_nodo = " & id_nodo_maximo, "nombre")
+        Dim cnx As New Conexion
+        Dim sentencia As New MySqlConnector.MySqlCommand("SELECT nombre FROM cptcn_nodos WHERE id_nodo = @id_nodo", cnx.conexion)
+        sentencia.Parameters.AddWithValue("@id_nodo", id_nodo_maximo)
+        trn_nuevo.Text = If(sentencia.ExecuteScalar(), "").ToString
+        cnx.cerrarConexion()
         ' The node must be in the tree before reordering, since ordenar_nodos follows the tree
         ' order.
         trw_activo.SelectedNode.Nodes.Add(trn_nuevo)

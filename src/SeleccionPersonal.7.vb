@@ -255,21 +255,8 @@ Partial Public Class SeleccionPersonal
     ''' box holds a value (an empty box is saved as 0).
     ''' </summary>
     Public Sub Añadir_categorias(sender As Button, e As EventArgs)
-        Dim tcinicio As New TabControl
-        tcinicio = seleccionar_tcinicio(spc_gestion_principal)
-
-        Dim id_proceso_seleccion As Integer
-        Dim splitprincipal As New SplitContainer
-        splitprincipal = seleccinar_splitcontainer_activo()
-
-        For Each tpnuevo As TabPage In tcinicio.TabPages
-            With tpnuevo
-                If .TabIndex = tcinicio.SelectedIndex Then
-                    id_proceso_seleccion = .Name.Split("#")(0)
-                End If
-            End With
-
-        Next
+        Dim id_proceso_seleccion As Integer = seleccionar_tabpage_activo(seleccionar_tcinicio(spc_gestion_principal)).Name.Split("#")(0)
+        Dim splitprincipal As SplitContainer = seleccinar_splitcontainer_activo()
         Dim conexion As New Conexion
         Dim cajas As List(Of TextBox) = ObtenerControles(Of TextBox)(splitprincipal.Panel1)
         ' The panel builder names the boxes "bt_<id_categoria>_requerido" and "bt_<id_categoria>_reserva".
