@@ -734,21 +734,6 @@ Public Class AltasTests
         End Try
     End Sub
 
-
-    ''' <summary>Opción del menú de documentos del botón de un tipo de fichero, como la crea rightbutton_menu_documentos.</summary>
-    Private Function Opcion(alta As Alta, texto As String, manejador As String, id_tipo_fichero As Integer, Optional fichero As String = "") As List(Of String)
-        Dim menu As New ContextMenuStrip()
-        Dim item As New ToolStripMenuItem With {.Text = texto, .Tag = id_tipo_fichero}
-        menu.Items.Add(item)
-        menu.Show(alta, New Point(0, 0))
-        Dim metodo = GetType(Alta).GetMethod(manejador, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        Try
-            Return EligiendoFichero(Sub() metodo.Invoke(alta, {item, EventArgs.Empty}), fichero)
-        Finally
-            menu.Close()
-        End Try
-    End Function
-
     <Fact>
     Public Sub Documentos_de_una_linea_se_suben_por_SFTP_se_adjuntan_viajan_en_el_correo_y_se_ven()
         Cerrar()

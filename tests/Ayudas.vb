@@ -74,6 +74,20 @@ Public Module Ayudas
         Return textos
     End Function
 
+    ''' <summary>Opción del menú de documentos del botón de un tipo de fichero (Altas, Bajas), como la crea rightbutton_menu_documentos.</summary>
+    Public Function Opcion(f As Form, texto As String, manejador As String, id_tipo_fichero As Integer, Optional fichero As String = "") As List(Of String)
+        Dim menu As New ContextMenuStrip()
+        Dim item As New ToolStripMenuItem With {.Text = texto, .Tag = id_tipo_fichero}
+        menu.Items.Add(item)
+        menu.Show(f, New Point(0, 0))
+        Dim metodo = f.GetType().GetMethod(manejador, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Try
+            Return EligiendoFichero(Sub() metodo.Invoke(f, {item, EventArgs.Empty}), fichero)
+        Finally
+            menu.Close()
+        End Try
+    End Function
+
     ''' <summary>
     ''' Ejecuta la acción contestando el OpenFileDialog de Mono (un Form modal con la caja del
     ''' nombre y Abrir como AcceptButton) con el fichero dado, y los mensajes con Aceptar.

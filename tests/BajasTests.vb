@@ -315,21 +315,6 @@ Public Class BajasTests
         End Try
     End Sub
 
-
-    ''' <summary>Opción del menú de documentos (Subir/Adjuntar) del botón del tipo de fichero, como la crea rightbutton_menu_documentos.</summary>
-    Private Function Opcion(b As Baja, texto As String, manejador As String, id_tipo_fichero As Integer, fichero As String) As List(Of String)
-        Dim menu As New ContextMenuStrip()
-        Dim item As New ToolStripMenuItem With {.Text = texto, .Tag = id_tipo_fichero}
-        menu.Items.Add(item)
-        menu.Show(b, New Point(0, 0))
-        Dim metodo = GetType(Baja).GetMethod(manejador, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        Try
-            Return EligiendoFichero(Sub() metodo.Invoke(b, {item, EventArgs.Empty}), fichero)
-        Finally
-            menu.Close()
-        End Try
-    End Function
-
     <Fact>
     Public Sub Documento_por_tipo_se_sube_por_SFTP_y_se_adjunta_a_la_solicitud()
         CerrarVentanas()

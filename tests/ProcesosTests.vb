@@ -534,16 +534,7 @@ Public Class ProcesosTests
 
     <Fact>
     Public Sub Panel_del_candidato_se_llena_al_pulsar_un_empleado_y_sus_botones_cambian_el_listado()
-        ProcesoConRaiz(ESTRUCTURA, "PRUEBA PROCESOS ESTRUCTURA")
-        Dim p = Principal()
-        AbrirProceso(p, ESTRUCTURA)
-        ClicNodo(p, Arbol(p).Nodes(0))
-        PulsarEstructura(p, "SUBCAPITULOS", "generico PRUEBA PROCESOS ESTRUCTURA")
-        ClicNodo(p, Nodo(p, "generico PRUEBA"))
-        PulsarEstructura(p, "TURNOS", "TARDE")
-        ClicNodo(p, Nodo(p, "TARDE"))
-        PulsarEstructura(p, "CATEGORIA", "TUBERO")
-        AñadirCandidato(p, Nodo(p, "TUBERO"), 92001)
+        Dim p = EstructuraConDosCandidatos()
 
         Dim candidatos = ControlesDe(Of empleados_para_proceso)(Panel(p).Panel2).Single
         Dim candidato = Nodo(p, "PROCESOS PRUEBA, ALBERTO")
