@@ -86,20 +86,6 @@ Namespace DataGridViewAutoFilter
             Style.Padding = New Padding(0, 0, ButtonWidth + ButtonMargin, 0)
         End Sub
 
-        ''' <summary>The list entry the column is filtered by; TodosText when it is not filtered.</summary>
-        Public ReadOnly Property FilterValue As String
-            Get
-                Return _filterValue
-            End Get
-        End Property
-
-        ''' <summary>This column's part of BindingSource.Filter ("" when not filtered).</summary>
-        Public ReadOnly Property FilterExpression As String
-            Get
-                Return _filterExpression
-            End Get
-        End Property
-
         Private ReadOnly Property Column As DataGridViewColumn
             Get
                 Return OwningColumn

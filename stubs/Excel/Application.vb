@@ -12,7 +12,6 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class Application
         Private ReadOnly _workbooks As Workbooks
         Private ReadOnly _worksheetFunction As WorksheetFunction
-        Private _cutCopyMode As XlCutCopyMode
 
         ' The range last given to Range.Copy, for Range.PasteSpecial.
         Friend CopiedRange As Range
@@ -40,23 +39,12 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Public ReadOnly Property ActiveWorkbook As Workbook
-            Get
-                Return _workbooks.Active
-            End Get
-        End Property
-
-        ' Nothing is shown and nothing prompts, so these are only remembered.
-        Public Property Visible As Boolean
+        ' Nothing prompts, so this is only remembered.
         Public Property DisplayAlerts As Boolean = True
 
         ' Setting 0 or False ends copy mode, as in Excel (PasteSpecial then has nothing to paste).
-        Public Property CutCopyMode As XlCutCopyMode
-            Get
-                Return _cutCopyMode
-            End Get
+        Public WriteOnly Property CutCopyMode As XlCutCopyMode
             Set(value As XlCutCopyMode)
-                _cutCopyMode = value
                 If value = 0 Then CopiedRange = Nothing
             End Set
         End Property
@@ -74,18 +62,6 @@ Namespace Microsoft.Office.Interop.Excel
         Friend Sub New(app As Application)
             _app = app
         End Sub
-
-        Friend ReadOnly Property Active As Workbook
-            Get
-                Return If(_list.Count = 0, Nothing, _list(_list.Count - 1))
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
 
         ''' <summary>Reads a real .xlsx. The path goes through System.IO as given (the same way the
         ''' program's own File calls see it); if no such file exists and the path has backslashes, the
@@ -106,15 +82,6 @@ Namespace Microsoft.Office.Interop.Excel
             ' stay in memory until Close; the file itself is not held open.
             Dim ms As New MemoryStream(File.ReadAllBytes(path))
             Dim wb As New Workbook(_app, New XLWorkbook(ms), ms, System.IO.Path.GetFullPath(path))
-            _list.Add(wb)
-            Return wb
-        End Function
-
-        ''' <summary>A new workbook with one sheet named "Hoja1" (as Spanish Excel names it).</summary>
-        Public Function Add(Optional Template As Object = Nothing) As Workbook
-            Dim xl As New XLWorkbook()
-            xl.Worksheets.Add("Hoja1")
-            Dim wb As New Workbook(_app, xl, Nothing, Nothing)
             _list.Add(wb)
             Return wb
         End Function

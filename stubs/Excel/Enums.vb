@@ -9,40 +9,25 @@ Namespace Microsoft.Office.Interop.Excel
     Public Enum Constants
         xlLeft = -4131
         xlCenter = -4108
-        xlRight = -4152
-        xlTop = -4160
-        xlBottom = -4107
     End Enum
 
     Public Enum XlHAlign
-        xlHAlignGeneral = 1
         xlHAlignLeft = -4131
         xlHAlignCenter = -4108
-        xlHAlignRight = -4152
-        xlHAlignFill = 5
-        xlHAlignJustify = -4130
-        xlHAlignCenterAcrossSelection = 7
-        xlHAlignDistributed = -4117
     End Enum
 
     Public Enum XlVAlign
-        xlVAlignTop = -4160
         xlVAlignCenter = -4108
         xlVAlignBottom = -4107
-        xlVAlignJustify = -4130
-        xlVAlignDistributed = -4117
     End Enum
 
     Public Enum XlDirection
         xlUp = -4162
         xlDown = -4121
         xlToLeft = -4159
-        xlToRight = -4161
     End Enum
 
     Public Enum XlBordersIndex
-        xlDiagonalDown = 5
-        xlDiagonalUp = 6
         xlEdgeLeft = 7
         xlEdgeTop = 8
         xlEdgeBottom = 9
@@ -71,19 +56,14 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Enum XlFileFormat
         xlOpenXMLWorkbook = 51
-        xlWorkbookDefault = 51
     End Enum
 
     Public Enum XlSaveAsAccessMode
         xlNoChange = 1
-        xlShared = 2
-        xlExclusive = 3
     End Enum
 
     Public Enum XlSaveConflictResolution
-        xlUserResolution = 1
         xlLocalSessionChanges = 2
-        xlOtherSessionChanges = 3
     End Enum
 
     Public Enum XlPasteType
@@ -98,7 +78,6 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Enum XlCutCopyMode
         xlCopy = 1
-        xlCut = 2
     End Enum
 
 End Namespace

@@ -28,15 +28,6 @@ Namespace Microsoft.Office.Interop.Excel
             Return XLColor.FromArgb(255, CInt(v And &HFF), CInt((v >> 8) And &HFF), CInt((v >> 16) And &HFF))
         End Function
 
-        Public Function ToOleColor(c As XLColor) As Double
-            Try
-                Dim d = c.Color
-                Return d.R + d.G * 256.0 + d.B * 65536.0
-            Catch ex As Exception
-                Return 0 ' theme colours have no fixed RGB here
-            End Try
-        End Function
-
         Public Function IsMissing(o As Object) As Boolean
             Return o Is Nothing OrElse TypeOf o Is System.Reflection.Missing
         End Function
@@ -110,14 +101,11 @@ Namespace Microsoft.Office.Interop.Excel
 
         ''' <summary>Cells(row, col) / Cells(row, "A"): the cell at that offset from the top-left.
         ''' With one argument: the n-th column of a Columns range, the n-th row of a Rows range, or
-        ''' the n-th cell (row by row) otherwise. Setting it sets the Value.</summary>
-        Default Public Property _Default(RowIndex As Object, Optional ColumnIndex As Object = Nothing) As Object
+        ''' the n-th cell (row by row) otherwise.</summary>
+        Default Public ReadOnly Property _Default(RowIndex As Object, Optional ColumnIndex As Object = Nothing) As Object
             Get
                 Return Item(RowIndex, ColumnIndex)
             End Get
-            Set(value As Object)
-                DirectCast(Item(RowIndex, ColumnIndex), Range).Value = value
-            End Set
         End Property
 
         Public ReadOnly Property Item(RowIndex As Object, Optional ColumnIndex As Object = Nothing) As Object
@@ -162,33 +150,9 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Public ReadOnly Property EntireColumn As Range
-            Get
-                Return Area(1, Col1, MaxRow, Col2, RangeKind.Columns)
-            End Get
-        End Property
-
-        Public ReadOnly Property EntireRow As Range
-            Get
-                Return Area(Row1, 1, Row2, MaxCol, RangeKind.Rows)
-            End Get
-        End Property
-
         Public ReadOnly Property Row As Integer
             Get
                 Return Row1
-            End Get
-        End Property
-
-        Public ReadOnly Property Column As Integer
-            Get
-                Return Col1
-            End Get
-        End Property
-
-        Public ReadOnly Property Worksheet As Worksheet
-            Get
-                Return _sheet
             End Get
         End Property
 
@@ -294,7 +258,7 @@ Namespace Microsoft.Office.Interop.Excel
         ''' Setting writes every cell of the range.</summary>
         Public Property Value As Object
             Get
-                Return ReadValues(False)
+                Return ReadValues()
             End Get
             Set(value As Object)
                 For r = Row1 To Row2
@@ -305,21 +269,9 @@ Namespace Microsoft.Office.Interop.Excel
             End Set
         End Property
 
-        ''' <summary>As Value, but dates come back as Double serial numbers.</summary>
-        Public Property Value2 As Object
-            Get
-                Return ReadValues(True)
-            End Get
-            Set(value As Object)
-                Me.Value = value
-            End Set
-        End Property
-
-        Private Function ReadValues(serialDates As Boolean) As Object
+        Private Function ReadValues() As Object
             Dim one = Function(r As Integer, c As Integer) As Object
                           Dim v = GetCellValue(_sheet.XL.Cell(r, c))
-                          If serialDates AndAlso TypeOf v Is DateTime Then Return CDate(v).ToOADate()
-                          If serialDates AndAlso TypeOf v Is TimeSpan Then Return DirectCast(v, TimeSpan).TotalDays
                           Return v
                       End Function
             If Row1 = Row2 AndAlso Col1 = Col2 Then Return one(Row1, Col1)
@@ -357,114 +309,59 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        ''' <summary>Constants.xlLeft/xlCenter/xlRight or an XlHAlign value.</summary>
-        Public Property HorizontalAlignment As Object
-            Get
-                Select Case FirstStyle.Alignment.Horizontal
-                    Case XLAlignmentHorizontalValues.Left : Return XlHAlign.xlHAlignLeft
-                    Case XLAlignmentHorizontalValues.Center : Return XlHAlign.xlHAlignCenter
-                    Case XLAlignmentHorizontalValues.Right : Return XlHAlign.xlHAlignRight
-                    Case XLAlignmentHorizontalValues.Fill : Return XlHAlign.xlHAlignFill
-                    Case XLAlignmentHorizontalValues.Justify : Return XlHAlign.xlHAlignJustify
-                    Case XLAlignmentHorizontalValues.CenterContinuous : Return XlHAlign.xlHAlignCenterAcrossSelection
-                    Case XLAlignmentHorizontalValues.Distributed : Return XlHAlign.xlHAlignDistributed
-                    Case Else : Return XlHAlign.xlHAlignGeneral
-                End Select
-            End Get
+        ''' <summary>Constants.xlLeft/xlCenter or an XlHAlign value.</summary>
+        Public WriteOnly Property HorizontalAlignment As Object
             Set(value As Object)
                 Dim h As XLAlignmentHorizontalValues
                 Select Case CInt(value)
                     Case XlHAlign.xlHAlignLeft : h = XLAlignmentHorizontalValues.Left
                     Case XlHAlign.xlHAlignCenter : h = XLAlignmentHorizontalValues.Center
-                    Case XlHAlign.xlHAlignRight : h = XLAlignmentHorizontalValues.Right
-                    Case XlHAlign.xlHAlignFill : h = XLAlignmentHorizontalValues.Fill
-                    Case XlHAlign.xlHAlignJustify : h = XLAlignmentHorizontalValues.Justify
-                    Case XlHAlign.xlHAlignCenterAcrossSelection : h = XLAlignmentHorizontalValues.CenterContinuous
-                    Case XlHAlign.xlHAlignDistributed : h = XLAlignmentHorizontalValues.Distributed
                     Case Else : h = XLAlignmentHorizontalValues.General
                 End Select
                 Style.Alignment.Horizontal = h
             End Set
         End Property
 
-        ''' <summary>Constants.xlTop/xlCenter/xlBottom or an XlVAlign value.</summary>
-        Public Property VerticalAlignment As Object
-            Get
-                Select Case FirstStyle.Alignment.Vertical
-                    Case XLAlignmentVerticalValues.Top : Return XlVAlign.xlVAlignTop
-                    Case XLAlignmentVerticalValues.Center : Return XlVAlign.xlVAlignCenter
-                    Case XLAlignmentVerticalValues.Justify : Return XlVAlign.xlVAlignJustify
-                    Case XLAlignmentVerticalValues.Distributed : Return XlVAlign.xlVAlignDistributed
-                    Case Else : Return XlVAlign.xlVAlignBottom
-                End Select
-            End Get
+        ''' <summary>Constants.xlCenter or an XlVAlign value.</summary>
+        Public WriteOnly Property VerticalAlignment As Object
             Set(value As Object)
                 Dim v As XLAlignmentVerticalValues
                 Select Case CInt(value)
-                    Case XlVAlign.xlVAlignTop : v = XLAlignmentVerticalValues.Top
                     Case XlVAlign.xlVAlignCenter : v = XLAlignmentVerticalValues.Center
-                    Case XlVAlign.xlVAlignJustify : v = XLAlignmentVerticalValues.Justify
-                    Case XlVAlign.xlVAlignDistributed : v = XLAlignmentVerticalValues.Distributed
                     Case Else : v = XLAlignmentVerticalValues.Bottom
                 End Select
                 Style.Alignment.Vertical = v
             End Set
         End Property
 
-        Public Property WrapText As Object
-            Get
-                Return FirstStyle.Alignment.WrapText
-            End Get
+        Public WriteOnly Property WrapText As Object
             Set(value As Object)
                 Style.Alignment.WrapText = CBool(value)
             End Set
         End Property
 
-        Public Property IndentLevel As Object
-            Get
-                Return FirstStyle.Alignment.Indent
-            End Get
+        Public WriteOnly Property IndentLevel As Object
             Set(value As Object)
                 Style.Alignment.Indent = CInt(value)
             End Set
         End Property
 
         ''' <summary>Whether the cells stay locked once the sheet is protected (default True).</summary>
-        Public Property Locked As Object
-            Get
-                Return FirstStyle.Protection.Locked
-            End Get
+        Public WriteOnly Property Locked As Object
             Set(value As Object)
                 Style.Protection.Locked = CBool(value)
             End Set
         End Property
 
-        ''' <summary>An Excel format code such as "0.00", "dd/mm/yyyy" or "@".</summary>
-        Public Property NumberFormat As Object
-            Get
-                Dim f = FirstStyle.NumberFormat.Format
-                Return If(String.IsNullOrEmpty(f), "General", f)
-            End Get
-            Set(value As Object)
-                Style.NumberFormat.Format = CStr(value)
-            End Set
-        End Property
-
         ''' <summary>Width of every column the range spans, in Excel's character units.</summary>
-        Public Property ColumnWidth As Object
-            Get
-                Return _sheet.XL.Column(Col1).Width
-            End Get
+        Public WriteOnly Property ColumnWidth As Object
             Set(value As Object)
                 _sheet.XL.Columns(Col1, Col2).Width = CDbl(value)
             End Set
         End Property
 
         ''' <summary>Height of every row the range spans, in points.</summary>
-        Public Property RowHeight As Object
-            Get
-                Return _sheet.XL.Row(Row1).Height
-            End Get
+        Public WriteOnly Property RowHeight As Object
             Set(value As Object)
                 _sheet.XL.Rows(Row1, Row2).Height = CDbl(value)
             End Set
@@ -472,11 +369,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         ''' <summary>Hides the columns (Columns ranges, whole columns) or the rows (Rows ranges,
         ''' whole rows) the range spans.</summary>
-        Public Property Hidden As Object
-            Get
-                If _kind = RangeKind.Columns OrElse (FullColumns AndAlso Not FullRows) Then Return _sheet.XL.Column(Col1).IsHidden
-                Return _sheet.XL.Row(Row1).IsHidden
-            End Get
+        Public WriteOnly Property Hidden As Object
             Set(value As Object)
                 If _kind = RangeKind.Columns OrElse (FullColumns AndAlso Not FullRows) Then
                     If CBool(value) Then _sheet.XL.Columns(Col1, Col2).Hide() Else _sheet.XL.Columns(Col1, Col2).Unhide()
@@ -617,29 +510,20 @@ Namespace Microsoft.Office.Interop.Excel
             _r = r
         End Sub
 
-        Public Property Bold As Object
-            Get
-                Return _r.FirstStyle.Font.Bold
-            End Get
+        Public WriteOnly Property Bold As Object
             Set(value As Object)
                 _r.Style.Font.Bold = CBool(value)
             End Set
         End Property
 
-        Public Property Size As Object
-            Get
-                Return _r.FirstStyle.Font.FontSize
-            End Get
+        Public WriteOnly Property Size As Object
             Set(value As Object)
                 _r.Style.Font.FontSize = CDbl(value)
             End Set
         End Property
 
-        ''' <summary>An RGB integer (VB RGB()) or a System.Drawing.Color; reads back as RGB.</summary>
-        Public Property Color As Object
-            Get
-                Return ToOleColor(_r.FirstStyle.Font.FontColor)
-            End Get
+        ''' <summary>An RGB integer (VB RGB()) or a System.Drawing.Color.</summary>
+        Public WriteOnly Property Color As Object
             Set(value As Object)
                 _r.Style.Font.FontColor = ToXLColor(value)
             End Set
@@ -653,12 +537,8 @@ Namespace Microsoft.Office.Interop.Excel
             _r = r
         End Sub
 
-        ''' <summary>Solid fill: an RGB integer (VB RGB()) or a System.Drawing.Color; reads back as
-        ''' RGB.</summary>
-        Public Property Color As Object
-            Get
-                Return ToOleColor(_r.FirstStyle.Fill.BackgroundColor)
-            End Get
+        ''' <summary>Solid fill: an RGB integer (VB RGB()) or a System.Drawing.Color.</summary>
+        Public WriteOnly Property Color As Object
             Set(value As Object)
                 Dim fill = _r.Style.Fill
                 fill.PatternType = XLFillPatternValues.Solid
@@ -692,35 +572,19 @@ Namespace Microsoft.Office.Interop.Excel
             _index = index
         End Sub
 
-        Public Property LineStyle As Object
-            Get
-                Return Split(Current()).Key
-            End Get
+        Public WriteOnly Property LineStyle As Object
             Set(value As Object)
                 Apply(CType(CInt(value), XlLineStyle), Nothing, Nothing)
             End Set
         End Property
 
-        Public Property Weight As Object
-            Get
-                Return Split(Current()).Value
-            End Get
+        Public WriteOnly Property Weight As Object
             Set(value As Object)
                 Apply(Nothing, CType(CInt(value), XlBorderWeight), Nothing)
             End Set
         End Property
 
-        Public Property Color As Object
-            Get
-                Dim b = _r.FirstStyle.Border
-                Select Case _index
-                    Case XlBordersIndex.xlEdgeLeft : Return ToOleColor(b.LeftBorderColor)
-                    Case XlBordersIndex.xlEdgeTop : Return ToOleColor(b.TopBorderColor)
-                    Case XlBordersIndex.xlEdgeBottom, XlBordersIndex.xlInsideHorizontal : Return ToOleColor(b.BottomBorderColor)
-                    Case XlBordersIndex.xlEdgeRight, XlBordersIndex.xlInsideVertical : Return ToOleColor(b.RightBorderColor)
-                    Case Else : Return ToOleColor(b.DiagonalBorderColor)
-                End Select
-            End Get
+        Public WriteOnly Property Color As Object
             Set(value As Object)
                 Apply(Nothing, Nothing, ToXLColor(value))
             End Set
@@ -799,10 +663,6 @@ Namespace Microsoft.Office.Interop.Excel
                         SetSide(x.Row(r).Style.Border, 3, style, color)
                         SetSide(x.Row(r + 1).Style.Border, 2, style, color)
                     Next
-                Case XlBordersIndex.xlDiagonalDown, XlBordersIndex.xlDiagonalUp
-                    Dim b = x.Style.Border
-                    If _index = XlBordersIndex.xlDiagonalDown Then b.DiagonalDown = True Else b.DiagonalUp = True
-                    SetSide(b, 4, style, color)
             End Select
         End Sub
 

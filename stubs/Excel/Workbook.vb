@@ -34,21 +34,9 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Public ReadOnly Property Sheets As Sheets
-            Get
-                Return _sheets
-            End Get
-        End Property
-
         Public ReadOnly Property FullName As String
             Get
-                Return If(_fullName, "Libro1")
-            End Get
-        End Property
-
-        Public ReadOnly Property Name As String
-            Get
-                Return If(_fullName Is Nothing, "Libro1", System.IO.Path.GetFileName(_fullName))
+                Return _fullName
             End Get
         End Property
 
@@ -115,12 +103,6 @@ Namespace Microsoft.Office.Interop.Excel
                     xs = _book.XL.Worksheet(CInt(Index))
                 End If
                 Return Wrap(xs)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _book.XL.Worksheets.Count
             End Get
         End Property
 

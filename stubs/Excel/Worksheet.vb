@@ -17,22 +17,13 @@ Namespace Microsoft.Office.Interop.Excel
             _pageSetup = New PageSetup(xs)
         End Sub
 
-        Friend ReadOnly Property Book As Workbook
-            Get
-                Return _book
-            End Get
-        End Property
-
         Public ReadOnly Property Application As Application
             Get
                 Return _book.Application
             End Get
         End Property
 
-        Public Property Name As String
-            Get
-                Return XL.Name
-            End Get
+        Public WriteOnly Property Name As String
             Set(value As String)
                 XL.Name = value
             End Set
@@ -50,13 +41,6 @@ Namespace Microsoft.Office.Interop.Excel
         Public ReadOnly Property Columns As Range
             Get
                 Return New Range(Me, 1, 1, MaxRow, MaxCol, RangeKind.Columns)
-            End Get
-        End Property
-
-        ''' <summary>All rows; Rows(n) / Rows.Item(n) is sheet row n.</summary>
-        Public ReadOnly Property Rows As Range
-            Get
-                Return New Range(Me, 1, 1, MaxRow, MaxCol, RangeKind.Rows)
             End Get
         End Property
 
@@ -133,11 +117,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Sub
 
         ''' <summary>One print area, as an address such as "$A$1:$O$20" (Range.Address).</summary>
-        Public Property PrintArea As String
-            Get
-                Dim first = _xs.PageSetup.PrintAreas.FirstOrDefault()
-                Return If(first Is Nothing, "", first.RangeAddress.ToStringFixed(XLReferenceStyle.A1))
-            End Get
+        Public WriteOnly Property PrintArea As String
             Set(value As String)
                 _xs.PageSetup.PrintAreas.Clear()
                 If Not String.IsNullOrEmpty(value) Then _xs.PageSetup.PrintAreas.Add(value)

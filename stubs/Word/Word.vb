@@ -22,13 +22,6 @@ Namespace Microsoft.Office.Interop.Word
                 Return _documents
             End Get
         End Property
-
-        Public Property Visible As Boolean
-
-        ''' <summary>Nothing runs, so there is nothing to end; the arguments are ignored.</summary>
-        Public Sub Quit(Optional SaveChanges As Object = Nothing, Optional OriginalFormat As Object = Nothing,
-                        Optional RouteDocument As Object = Nothing)
-        End Sub
     End Class
 
     Public Class Documents
@@ -41,23 +34,21 @@ Namespace Microsoft.Office.Interop.Word
                              Optional OpenAndRepair As Object = Nothing, Optional DocumentDirection As Object = Nothing,
                              Optional NoEncodingDialog As Object = Nothing, Optional XMLTransform As Object = Nothing) As Document
             Dim path = DocumentText.Resolve(CStr(FileName))
-            Return New Document(path, DocumentText.Read(path))
+            Return New Document(DocumentText.Read(path))
         End Function
     End Class
 
     Public Class Document
         Private ReadOnly _window As Window
-        Private ReadOnly _fullName As String
         Friend ReadOnly Text As String
         Friend ReadOnly Rtf As String
 
         ''' <summary>An empty document (Visor makes one with New before it opens the real one).</summary>
         Public Sub New()
-            Me.New(Nothing, "")
+            Me.New("")
         End Sub
 
-        Friend Sub New(fullName As String, text As String)
-            _fullName = fullName
+        Friend Sub New(text As String)
             Me.Text = text
             Me.Rtf = DocumentText.ToRtf(text)
             _window = New Window(Me)
@@ -66,12 +57,6 @@ Namespace Microsoft.Office.Interop.Word
         Public ReadOnly Property ActiveWindow As Window
             Get
                 Return _window
-            End Get
-        End Property
-
-        Public ReadOnly Property FullName As String
-            Get
-                Return _fullName
             End Get
         End Property
 
@@ -107,13 +92,6 @@ Namespace Microsoft.Office.Interop.Word
         Public Sub WholeStory()
             _whole = True
         End Sub
-
-        ''' <summary>The selected text ("" before WholeStory: an insertion point).</summary>
-        Public ReadOnly Property Text As String
-            Get
-                Return If(_whole, _doc.Text, "")
-            End Get
-        End Property
 
         ''' <summary>Puts the selection on the clipboard as RTF and as text (Word refuses to copy
         ''' an empty selection, and so does this).</summary>
