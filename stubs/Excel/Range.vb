@@ -459,7 +459,6 @@ Namespace Microsoft.Office.Interop.Excel
                 DirectCast(Destination, Range).PasteFrom(Me, True, True)
             Else
                 _sheet.Application.CopiedRange = Me
-                _sheet.Application.CutCopyMode = XlCutCopyMode.xlCopy
             End If
             Return True
         End Function
