@@ -370,19 +370,23 @@ Partial Public Class Alojamientos
         ' sits there at a time.
         If boton.Tag = 1 Then
             tlp_alojamientos.Controls.Remove(tlp_procesos)
+            If tlp_procesos IsNot Nothing Then tlp_procesos.Dispose()
             tlp_procesos = añadir_tlp_empleados(tlp_alojamientos, 2, 2)
             tlp_alojamientos.Controls.Add(tlp_procesos, 0, 1)
         ElseIf boton.Tag = 2 Then
 
             tlp_alojamientos.Controls.Remove(tlp_procesos)
+            If tlp_procesos IsNot Nothing Then tlp_procesos.Dispose()
             tlp_procesos = añadir_tlp_necesidades_proceso_seleccion(tlp_alojamientos, 2, 2)
             tlp_alojamientos.Controls.Add(tlp_procesos, 0, 1)
         ElseIf boton.Tag = 3 Then
             tlp_alojamientos.Controls.Remove(tlp_procesos)
+            If tlp_procesos IsNot Nothing Then tlp_procesos.Dispose()
             tlp_procesos = añadir_tlp_directivos(tlp_alojamientos, 2, 2)
             tlp_alojamientos.Controls.Add(tlp_procesos, 0, 1)
         ElseIf boton.Tag = 4 Then
             tlp_alojamientos.Controls.Remove(tlp_procesos)
+            If tlp_procesos IsNot Nothing Then tlp_procesos.Dispose()
             tlp_procesos = añadir_tlp_empleados_portugal(tlp_alojamientos, 2, 2)
             tlp_alojamientos.Controls.Add(tlp_procesos, 0, 1)
         End If
