@@ -94,9 +94,12 @@ Partial Public Class Alojamientos
     Sub empleado_hotel(sender As DataGridView, e As DataGridViewCellEventArgs)
         Dim dtg As New DataGridView
         dtg = sender
+        If e.RowIndex < 0 Then
+            Exit Sub
+        End If
         For Each c As DataGridViewColumn In dtg.Columns
             If c.HeaderText = "Aloj_confirmado" Then
-                If dtg.Rows(e.RowIndex).Cells("codigo").Value > 0 Then
+                If IIf(IsDBNull(dtg.Rows(e.RowIndex).Cells("Aloj_confirmado").Value), 0, dtg.Rows(e.RowIndex).Cells("Aloj_confirmado").Value) > 0 Then
                     MsgBox("El empleado ya tiene un alojamiento asignado. Proceso cancelado")
                     Exit Sub
                 End If
