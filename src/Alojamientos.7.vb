@@ -156,8 +156,8 @@ Partial Public Class Alojamientos
             Return
         End If
 
-        ' With several rows selected, this outer pass repeats for each one, and every pass
-        ' rebuilds dt_reservas from all currently selected grid rows.
+        ' This outer pass runs only once, and it builds dt_reservas from all currently
+        ' selected grid rows.
         For Each row In dgv.SelectedRows
             Dim dt_reservas As New DataTable
             Dim dt As New DataTable
@@ -203,6 +203,7 @@ Partial Public Class Alojamientos
                         Try
                             oConsultas.ejecutar_update("UPDATE cptcn_hotel_reservas SET anulado = 'anulado', f_anular = Now(), e_anular = " & _auth_id & " WHERE id_hotel_reserva = " & n_habitacion)
                         Catch ex As Exception
+                            MsgBox(ex.Message)
 
                         End Try
                     Case 2
@@ -218,6 +219,7 @@ Partial Public Class Alojamientos
                             oConsultas.update_insert_select_tabla(dt_vacio, "cptcn_hotel_reservas", "id_hotel_reserva", n_habitacion)
                             MsgBox("Se han modificado los datos indicados")
                         Catch ex As Exception
+                            MsgBox(ex.Message)
 
                         End Try
                     Case 4
@@ -225,6 +227,7 @@ Partial Public Class Alojamientos
                             oConsultas.ejecutar_update("UPDATE cptcn_hotel_reservas SET f_eliminar = Now(), e_eliminar = " & _auth_id & " WHERE id_hotel_reserva = " & n_habitacion)
                             MsgBox("Se ha eliminado la reserva seleccionada")
                         Catch ex As Exception
+                            MsgBox(ex.Message)
 
                         End Try
                     Case 5
@@ -257,6 +260,7 @@ Partial Public Class Alojamientos
 
                             MsgBox("Se ha guardado delegación de empleado en seleccion de personal")
                         Catch ex As Exception
+                            MsgBox(ex.Message)
 
                         End Try
                 End Select
@@ -272,6 +276,7 @@ Partial Public Class Alojamientos
 
             bs.DataSource = dt_empleados
             dgv.DataSource = dt_empleados
+            Exit For
         Next
     End Sub
 
@@ -433,7 +438,7 @@ WHERE hr.id_hotel_reserva = " & id_solicitud)
             cod_empleado = row_("cod_empleado")
             nombre_empleado = row_("nombre_completo")
             hotel = row_("cod_hotel")
-            tipo_habitacion = row_("cod_tipo_habitacion")
+            tipo_habitacion = row_("cod_tipo_habitacion_pax")
             regimen = row_("cod_regimen_alojamiento")
             checkin = row_("checkin")
             checkout = row_("checkout")
@@ -480,7 +485,7 @@ WHERE hr.id_hotel_reserva = " & id_solicitud)
             cod_empleado = row_("cod_empleado")
             nombre_empleado = row_("nombre_completo")
             hotel = row_("cod_hotel")
-            tipo_habitacion = row_("cod_tipo_habitacion")
+            tipo_habitacion = row_("cod_tipo_habitacion_pax")
             regimen = row_("cod_regimen_alojamiento")
             checkin = row_("checkin")
             checkout = row_("checkout")
