@@ -9,11 +9,12 @@ Partial Public Class Alojamientos
         Dim SmtpServer As New SmtpClient(My.Settings.ServidorSMTP, 587)
 
         Dim mail As New MailMessage()
+        Try
         ' A malformed destinatario makes MailAddress throw FormatException before anything is
         ' sent.
         Dim address As New System.Net.Mail.MailAddress(destinatario)
         mail.To.Add(address)
-        mail.CC.Add("reservas.uno@empresa.example;reservas.dos@empresa.example")
+        mail.CC.Add("reservas.uno@empresa.example,reservas.dos@empresa.example")
         mail.From = New System.Net.Mail.MailAddress("viajes@empresa.example")
         mail.IsBodyHtml = True
         mail.Subject = asunto
@@ -23,6 +24,11 @@ Partial Public Class Alojamientos
         SmtpServer.EnableSsl = True
         SmtpServer.Send(mail)
         mail.Attachments.Dispose()
+        Finally
+            mail.Dispose()
+            mensaje.Dispose()
+            SmtpServer.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
@@ -216,13 +222,13 @@ VALUES(" & id_remesa & ", " & num & ", '" & escaparSql(prev) & "', '" & escaparS
     Private Sub tbN_reserva_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles tbN_reserva.TextChanged
         Dim raw_tb As New TextBox
         raw_tb = sender
-        If raw_tb.Text.Length = 0 Then Exit Sub
-
         If raw_tb.Text.Length > 0 Then
             bt_ModificarReserva.Enabled = True
         Else
             bt_ModificarReserva.Enabled = False
         End If
+
+        If raw_tb.Text.Length = 0 Then Exit Sub
 
         Dim id_reserva As Long
         ' Text that does not parse leaves the form as it is.
@@ -308,8 +314,7 @@ LEFT JOIN cptcn_tipos_habitacion_pax as th ON th.id_tipo_habitacion_pax=t.id_tip
         tbN_reserva.Text = num
         For Each page As TabPage In TcAlojamientos.TabPages
             If page.Name = "TpReservas" Then
-                Dim page_index As Integer = page.TabIndex
-                TcAlojamientos.SelectedIndex = page_index
+                TcAlojamientos.SelectedTab = page
             End If
         Next
 
