@@ -80,8 +80,11 @@ Partial Public Class Alojamientos
         Dim objeto As New ConsultasCaptador(id_asunto_, _auth_id, id_cliente_)
         Dim gb As New GroupBox
         Dim hotel_sel As Integer
-        ' Implicit string-to-integer conversion: with no hotel loaded the text is empty and this
-        ' throws before anything is saved.
+        If tbh_id_hotel.Text = "" Then
+            MsgBox("Seleccione hotel a modificar")
+            Exit Sub
+        End If
+        ' Implicit string-to-integer conversion; an empty id is rejected above.
         hotel_sel = tbh_id_hotel.Text
 
         For Each control As Control In ObtenerControles(Of GroupBox)(tlp_datoshotel1)
@@ -89,6 +92,18 @@ Partial Public Class Alojamientos
                 gb = control
             End If
 
+        Next
+        For Each ctrl2 As Control In ObtenerControles(Of CheckBox)(gb)
+            Dim chk0 As CheckBox = ctrl2
+            If chk0.Checked = True Then
+                For Each ctrl3 As Control In ObtenerControles(Of TextBox)(gb)
+                    Dim comprobar As Decimal
+                    If ctrl3.Name.Contains(LCase(chk0.Text)) AndAlso Not String.IsNullOrWhiteSpace(ctrl3.Text) AndAlso Not Decimal.TryParse(ctrl3.Text, comprobar) Then
+                        MsgBox("Indique un precio válido para " & chk0.Text)
+                        Exit Sub
+                    End If
+                Next
+            End If
         Next
         For Each ctrl2 As Control In ObtenerControles(Of CheckBox)(gb)
             Dim chk1 As CheckBox
@@ -102,11 +117,10 @@ Partial Public Class Alojamientos
                 nombre_pax = LCase(chk1.Text)
                 For Each ctrl3 As Control In ObtenerControles(Of TextBox)(gb)
                     Dim tb1 As TextBox = ctrl3
-                    If tb1.Name.Contains(nombre_pax) Then
+                    If tb1.Name.Contains(nombre_pax) AndAlso Not String.IsNullOrWhiteSpace(tb1.Text) Then
                         ' Parsed with the current culture, so the decimal separator follows the
-                        ' machine's regional settings. A box with empty or non-numeric text throws
-                        ' here and stops the loop partway, after earlier room types have been
-                        ' saved.
+                        ' machine's regional settings. An empty box leaves the price at 0, and
+                        ' non-numeric text is rejected before this loop starts.
                         precio = Decimal.Parse(tb1.Text)
                     End If
                 Next
@@ -257,6 +271,7 @@ WHERE th.f_eliminar IS NULL AND pax.cod_tipo_habitacion_pax = '" + escapar_sql(c
     Private Sub cb_tipo_habitacion_LostFocus(sender As Object, e As EventArgs) Handles cb_tipo_habitacion.LostFocus
         Dim combo As New ComboBox
         combo = sender
+        If String.IsNullOrEmpty(Convert.ToString(combo.SelectedValue)) Then Exit Sub
         ' Shows the active price of the selected room type.
         Dim precio As String = consulta_string("SELECT precio FROM cptcn_tipos_habitacion_precio WHERE f_eliminar IS NULL AND id_tipo_habitacion = " & combo.SelectedValue, "precio")
         lbr_precio.Text = precio
@@ -265,6 +280,7 @@ WHERE th.f_eliminar IS NULL AND pax.cod_tipo_habitacion_pax = '" + escapar_sql(c
     Private Sub cbh_provincia_LostFocus(sender As Object, e As EventArgs) Handles cbh_provincia.LostFocus
         Dim combo As New ComboBox
         combo = sender
+        If String.IsNullOrEmpty(Convert.ToString(combo.SelectedValue)) Then Exit Sub
         Dim comAutonoma As String = consulta_string("SELECT c.comunidad_autonoma FROM comunidades_autonomas2 as c LEFT JOIN provincias2 as p ON p.cod_com=c.cod_com WHERE p.cod_prov = " & combo.SelectedValue, "comunidad_autonoma")
         tbh_comAutonoma.Text = comAutonoma
         Dim cod_pais As String = consulta_string("SELECT c.pais FROM paises2 as c LEFT JOIN provincias2 as p ON p.cod_pais=c.cod_pais WHERE p.cod_prov = " & combo.SelectedValue, "pais")
@@ -376,6 +392,10 @@ or estado_asunto_libro='Gastos Generales';")
         tb = sender
         Dim cursorPosition As Integer = Len(tb.Text)
         Dim textoIngresado As String = tb.Text.ToLower
+        Static textoAnterior As String = ""
+        Dim borrando As Boolean = LCase(textoAnterior).StartsWith(textoIngresado)
+        textoAnterior = tb.Text
+        If borrando Then Exit Sub
         ' municipio is only filled when the province combo loses focus, so a province must be
         ' chosen before typing here.
         For Each row As Object In municipio.Rows
@@ -386,6 +406,7 @@ or estado_asunto_libro='Gastos Generales';")
                 ' The typed part stays unselected and the added tail stays selected, so the next
                 ' keystroke overwrites the suggestion.
                 tb.Text = complemento
+                textoAnterior = textoIngresado
                 tb.Select(cursorPosition, row("poblacion").ToString().Length)
 
                 Exit For
