@@ -66,6 +66,7 @@ Partial Public Class Alta
         Dim empleado_sol As New Empleado(id_asunto_, _auth_id, todos_datos)
         Dim dgv As New DataGridView
         dgv = sender
+        If e.RowIndex < 0 Then Exit Sub
         ' These stay disabled while the request loads and are enabled again at the end.
         bt_nueva_solicitud.Enabled = False
         bt_eliminar_solicitud.Enabled = False
@@ -80,7 +81,7 @@ Partial Public Class Alta
         dt_sol = consultasB.consulta_datatable("SELECT DISTINCT concat(LPAD(s.id_solicitud_altabaja, 5, '0') , '-', year(s.f_crear)) as codigo, s.f_crear as fecha, e.id_tipodeestado, t.cod_tipodeestado as estado, 
 cc.centro_cotizacion, s.id_centro_cotizacion,  UPPER(CONCAT(p.apellidos, ', ', p.nombre)) AS nombre_completo, s.e_crear, MAX(r.revision) as revision FROM cptcn_altasbajas_solicitud as s 
 LEFT JOIN cptcn_altasbajas_solicitud_estados as e on e.id_solicitud_altabaja=s.id_solicitud_altabaja and e.f_eliminar IS NULL
-LEFT JOIN cptcn_altasbajas_solicitud_revisiones as r on r.id_solicitud_altabaja=s.id_solicitud_altabaja and e.f_eliminar IS NULL
+LEFT JOIN cptcn_altasbajas_solicitud_revisiones as r on r.id_solicitud_altabaja=s.id_solicitud_altabaja and r.f_eliminar IS NULL
 LEFT JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=s.id_centro_cotizacion 
 LEFT JOIN empleados as p on p.cod_empleado=s.e_crear 
 LEFT JOIN cptcn_altasbajas_tiposdeestados as t on t.id_tipodeestado=e.id_tipodeestado WHERE s.f_eliminar IS NULL AND s.id_solicitud_altabaja = " & id_solicitud & " LIMIT 1")
@@ -522,25 +523,33 @@ IFNULL(e.grupo_categoria,'')), '}') as cod FROM excel_puestos_solvirel as e WHER
                     If i = MsgBoxResult.Cancel Then
                         Exit Sub
                     End If
-                    cod_empl = consultasB.consulta_string("SELECT cod_empleado FROM empleados WHERE dni_num = '" & MySqlHelper.EscapeString(row("dni_num").ToString) & "';", "cod_empleado")
-                    If cod_empl <> "" Then
-                        i = MsgBox("existe un empleado con el mismo dni y cod_empleado = " & cod_empl &
-                                                  ". Si el empleado que buscas es el indicado pulsa Cancelar en caso contrario pulsa continuar", MsgBoxStyle.OkCancel)
-                        If i = MsgBoxResult.Cancel Then
-                            Exit Sub
-                        End If
-                        cod_empl = consultasB.consulta_string("SELECT cod_empleado FROM empleados WHERE num_seg_soc = '" & MySqlHelper.EscapeString(row("num_seg_soc").ToString) & "';", "cod_empleado")
-                        If cod_empl <> "" Then
-                            i = MsgBox("existe un empleado con el mismo num_seg_soc y cod_empleado = " & cod_empl & ". Si el empleado que buscas es el indicado pulsa Cancelar en caso contrario pulsa continuar", MsgBoxStyle.OkCancel)
-                            If i = MsgBoxResult.Cancel Then
-                                Exit Sub
-                            End If
-                            cod_empl = consultasB.consulta_string("SELECT cod_empleado FROM empleados WHERE dni_num = '" & MySqlHelper.EscapeString(row("dni_num").ToString) & "';", "cod_empleado")
-                        End If
+                End If
+                cod_empl = consultasB.consulta_string("SELECT cod_empleado FROM empleados WHERE dni_num = '" & MySqlHelper.EscapeString(row("dni_num").ToString) & "';", "cod_empleado")
+                If cod_empl <> "" Then
+                    Dim i As Integer = MsgBox("existe un empleado con el mismo dni y cod_empleado = " & cod_empl &
+                                              ". Si el empleado que buscas es el indicado pulsa Cancelar en caso contrario pulsa continuar", MsgBoxStyle.OkCancel)
+                    If i = MsgBoxResult.Cancel Then
+                        Exit Sub
                     End If
+                End If
+                cod_empl = consultasB.consulta_string("SELECT cod_empleado FROM empleados WHERE num_seg_soc = '" & MySqlHelper.EscapeString(row("num_seg_soc").ToString) & "';", "cod_empleado")
+                If cod_empl <> "" AndAlso row("num_seg_soc").ToString <> "" Then
+                    Dim i As Integer = MsgBox("existe un empleado con el mismo num_seg_soc y cod_empleado = " & cod_empl & ". Si el empleado que buscas es el indicado pulsa Cancelar en caso contrario pulsa continuar", MsgBoxStyle.OkCancel)
+                    If i = MsgBoxResult.Cancel Then
+                        Exit Sub
+                    End If
+                    cod_empl = consultasB.consulta_string("SELECT cod_empleado FROM empleados WHERE dni_num = '" & MySqlHelper.EscapeString(row("dni_num").ToString) & "';", "cod_empleado")
                 End If
             Next
             '-------------------------------------------------------
+            ' This runs before the employee and position inserts, so a rejected letter leaves
+            ' nothing inserted.
+            For Each row In dt_insert_empleado.Rows
+                If letra <> row("dni_letra").ToString Then
+                    logUI.Aviso("La letra del dni es incorrecta. Por favor revisalos. Proceso cancelado")
+                    Exit Sub
+                End If
+            Next
             id_empleado = consultasB.insert_tabla(dt_insert_empleado, "empleados")
             ' A result of 0 is taken as a rejected insert because the DNI already exists. Nothing
             ' else is inserted.
@@ -558,15 +567,6 @@ IFNULL(e.grupo_categoria,'')), '}') as cod FROM excel_puestos_solvirel as e WHER
         'insertar el dataset
         Dim dt_ins_alta As New DataTable
         dt_ins_alta = datos_alta(id_empleado)
-
-        ' This runs after the employee and position inserts, so a rejected letter leaves those
-        ' rows in place. With an existing code this table is empty and the check is skipped.
-        For Each row In dt_insert_empleado.Rows
-            If letra <> row("dni_letra").ToString Then
-                logUI.Aviso("La letra del dni es incorrecta. Por favor revisalos. Proceso cancelado")
-                Exit Sub
-            End If
-        Next
 
         Dim resp_alta As Integer = consultasB.insert_tabla(dt_ins_alta, "cptcn_altasbajas_solicitud_datos")
 
