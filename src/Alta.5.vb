@@ -9,17 +9,21 @@ Partial Public Class Alta
         Dim estado_modificar_solicitud As Boolean = con.modificar_altas_bajas(id_solicitud, _permisos_cptcn)
         If Not estado_modificar_solicitud Then logUI.Aviso("El estado de la solicitud no permite su modificación. Proceso cancelado") : Exit Sub
         If MsgBox("¿Quiere eliminar al empleado seleccionado de la lista?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            Dim eliminado As Boolean = False
             For Each r As Object In dtg_empleados.SelectedRows
                 Dim id_dato_alta As Integer = dtg_empleados.Rows(r.Index).Cells("id_dato_solicitud_altabaja").Value
 
                 Dim resultado As Integer = con.ejecutar_update("UPDATE cptcn_altasbajas_solicitud_datos SET f_eliminar = Now(), e_eliminar = " + _auth_id + " WHERE id_dato_solicitud_altabaja = " & id_dato_alta)
                 If resultado = 1 Then
                     logUI.Ok("Se ha eliminado el empleado indicado")
-                    Dim source As New BindingSource()
-                    source.DataSource = actualizar_empleados_alta(id_solicitud)
-                    dtg_empleados.DataSource = source
+                    eliminado = True
                 End If
             Next
+            If eliminado Then
+                Dim source As New BindingSource()
+                source.DataSource = actualizar_empleados_alta(id_solicitud)
+                dtg_empleados.DataSource = source
+            End If
         End If
     End Sub
     Private Sub bt_actualizar_empleado_Click(ByVal sender As Object, e As EventArgs) Handles bt_actualizar_empleado.Click
@@ -209,7 +213,7 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id_solicitud, "revision
             Return estado_admitido
         End If
         Dim NIF As String = tb_nif.Text
-        If IsNumeric(NIF.Substring(NIF.Length - 1, 1)) Then
+        If NIF.Length > 0 AndAlso IsNumeric(NIF.Substring(NIF.Length - 1, 1)) Then
             logUI.Aviso("El Nif no contiene letra al final")
             estado_admitido = False
             Return estado_admitido
@@ -415,8 +419,8 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & id_solicitud, "revision
 
             Else
                 Dim valor_email As Long = env.enviar(2, -1, id_solicitud, auth_code_texto, fichero, silenciar_email, list_cc)
-                valor_email = env.enviar(4, -1, id_solicitud, auth_code_texto, fichero, silenciar_email, list_cc)
-                valor_email = env.enviar(3, -1, id_solicitud, auth_code_texto, fichero, silenciar_email, list_cc)
+                If env.enviar(4, -1, id_solicitud, auth_code_texto, fichero, silenciar_email, list_cc) = 0 Then valor_email = 0
+                If env.enviar(3, -1, id_solicitud, auth_code_texto, fichero, silenciar_email, list_cc) = 0 Then valor_email = 0
 
                 If valor_email = 0 Then
                     logUI.ErrorLog("No se ha podido enviar la comunicación por email, puede haber un problema de servidor de correo, pongase en contacto con el departamento de desarrollo. Proceso cancelado")
