@@ -23,6 +23,10 @@ Partial Public Class Alta
             Exit Sub
         End If
 
+        If Not letra_nif.All(AddressOf Char.IsDigit) Then
+            Exit Sub
+        End If
+
 
         control_existe_empleado = existe_empleado("", letra_nif)
 
@@ -78,6 +82,10 @@ Partial Public Class Alta
 
         tb = sender
         nafx = tb.Text
+
+        If nafx = "" Then
+            Exit Sub
+        End If
 
         control_existe_empleado = existe_empleado(nafx, "")
 
@@ -144,7 +152,7 @@ Partial Public Class Alta
         Dim long_textbox As Integer
         long_textbox = tb.Text.Length
 
-        If long_textbox > 7 Then
+        If long_textbox > 7 AndAlso Not Char.IsControl(e.KeyChar) AndAlso tb.SelectionLength = 0 Then
             e.Handled = True
             Exit Sub
         End If
