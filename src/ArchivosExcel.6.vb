@@ -15,6 +15,7 @@ Partial Public Class ArchivosExcel
         Dim Sheet As Microsoft.Office.Interop.Excel.Worksheet  ' worksheet
         Dim newbook As Microsoft.Office.Interop.Excel.Workbook
         Dim app As Microsoft.Office.Interop.Excel.Application
+        Dim books As Microsoft.Office.Interop.Excel.Workbooks = Nothing
         Dim pIndex As Integer = 0
         Dim rowx As Long = 1
         ' Data starts on row 2, under the header on row 1.
@@ -30,7 +31,8 @@ Partial Public Class ArchivosExcel
             ' The template is written to disk under a fixed name and overwritten on each run. ruta
             ' is joined without a separator, so it must end with one.
             File.WriteAllBytes(ruta & "Listado_curso.XLSX", Buffer)
-            newbook = app.Workbooks.Open(ruta & "Listado_curso.XLSX")
+            books = app.Workbooks
+            newbook = books.Open(ruta & "Listado_curso.XLSX")
 
             pIndex = 1
             Sheet = newbook.Worksheets("Listado")
@@ -105,13 +107,18 @@ Partial Public Class ArchivosExcel
             MsgBox("Excepcion: " & eq.Message & " ")
 
         Finally
+            If Sheet IsNot Nothing AndAlso Marshal.IsComObject(Sheet) Then Marshal.ReleaseComObject(Sheet)
             Sheet = Nothing
 
             If newbook IsNot Nothing Then
                 ' Runs on failure too, closing the workbook without saving it.
                 newbook.Close()
+                If Marshal.IsComObject(newbook) Then Marshal.ReleaseComObject(newbook)
                 newbook = Nothing
             End If
+
+            If books IsNot Nothing AndAlso Marshal.IsComObject(books) Then Marshal.ReleaseComObject(books)
+            books = Nothing
 
             If app IsNot Nothing Then
                 app.DisplayAlerts = True
