@@ -241,7 +241,7 @@ Partial Public Class Baja
                 ' If several rows come back, the last row's account number is the one that stays
                 ' in the box.
                 For Each centro_cotizacion In tabla_centro_cotizacion.Rows
-                    tb_ccc.Text = centro_cotizacion("num_cuenta_cotizacion")
+                    tb_ccc.Text = centro_cotizacion("num_cuenta_cotizacion").ToString()
                 Next
             End If
             tb_id_centro_cotizacion.Text = id_centro_cotizacion
@@ -333,7 +333,7 @@ Partial Public Class Baja
                     tb_nombre_empleado.Text = row("nombre_completo")
                     tb_nif.Text = row("dni_sf")
                     tb_naf.Text = row("num_seg_soc")
-                    tb_centro_cotizacion_empleado.Text = row("centro_cotizacion_empleado")
+                    tb_centro_cotizacion_empleado.Text = row("centro_cotizacion_empleado").ToString()
 
                     ' These three columns can be null through the LEFT JOINs. When they are, the
                     ' box keeps its cleared or previous text.
