@@ -235,7 +235,7 @@ ORDER BY d.cod_empleado DESC, d.f_alta_baja ASC) as a GROUP BY a.nif")
         dt = consultas.consulta_datatable("SELECT DISTINCT concat(LPAD(s.id_solicitud_altabaja, 5, '0') , '-', year(s.f_crear)) as codigo, s.f_crear as fecha, e.id_tipodeestado, t.cod_tipodeestado as estado, 
 cc.centro_cotizacion, s.id_centro_cotizacion,  UPPER(CONCAT(p.apellidos, ', ', p.nombre)) AS nombre_completo, s.e_crear, MAX(r.revision) as revision FROM cptcn_altasbajas_solicitud as s 
 LEFT JOIN cptcn_altasbajas_solicitud_estados as e on e.id_solicitud_altabaja=s.id_solicitud_altabaja and e.f_eliminar IS NULL
-LEFT JOIN cptcn_altasbajas_solicitud_revisiones as r on r.id_solicitud_altabaja=s.id_solicitud_altabaja and e.f_eliminar IS NULL
+LEFT JOIN cptcn_altasbajas_solicitud_revisiones as r on r.id_solicitud_altabaja=s.id_solicitud_altabaja and r.f_eliminar IS NULL
 LEFT JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=s.id_centro_cotizacion 
 LEFT JOIN empleados as p on p.cod_empleado=s.e_crear 
 LEFT JOIN cptcn_altasbajas_tiposdeestados as t on t.id_tipodeestado=e.id_tipodeestado WHERE s.f_eliminar IS NULL AND s.id_solicitud_altabaja = " & id_solicitud & " LIMIT 1")
@@ -426,7 +426,7 @@ LEFT JOIN cptcn_altasbajas_tiposdeestados as t on t.id_tipodeestado=e.id_tipodee
         ' padded to six digits, so '000123' becomes 123. When NIF/NAF are used, the code stays -1
         ' for the duplicate check.
         If tb_codigo_empleado.Text.Length <> 0 Then 'si busco por codigo_empleado
-            cod_empleado = Integer.Parse(tb_codigo_empleado.Text.TrimStart("0"c))
+            Integer.TryParse(tb_codigo_empleado.Text.TrimStart("0"c), cod_empleado)
         Else
             nif = tb_nif.Text
             naf = tb_naf.Text
@@ -455,7 +455,8 @@ LEFT JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_cotiz
 LEFT JOIN desglose_ficheros_excel as f on f.cod_empleado=e.cod_empleado AND f.f_alta=(SELECT max(f_alta) FROM desglose_ficheros_excel WHERE cod_empleado=@cod_empleado)
 WHERE e.cod_empleado = @cod_empleado LIMIT 1", "centro_cotizacion_empleado")
 
-        Dim centro_cotizacion_empleado As Integer = Integer.Parse(sql_cc_solicitud)
+        Dim centro_cotizacion_empleado As Integer
+        Integer.TryParse(sql_cc_solicitud, centro_cotizacion_empleado)
         ' The employee's account comes from their latest contract by f_alta and must equal the
         ' request's account.
         If centro_cotizacion_solicitud <> centro_cotizacion_empleado Then
