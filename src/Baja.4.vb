@@ -25,6 +25,7 @@ Partial Public Class Baja
         If opcion = vbYes Then
             Dim id_dato_solicitud_altabaja As Integer
             Dim res As Integer
+            Dim eliminado As Boolean = False
             For Each cb In dtg_empleados.SelectedRows
 
                 id_dato_solicitud_altabaja = dtg_empleados.Rows.Item(cb.Index).Cells("id_dato_solicitud_altabaja").Value
@@ -36,11 +37,14 @@ Partial Public Class Baja
                 ' and shows no message.
                 If res = 1 Then
                     logUI.Ok("Se ha eliminado el empleado indicado")
-                    Dim myBind As New BindingSource
-                    myBind.DataSource = actualizar_empleados_baja(id_solicitud_altabaja)
-                    dtg_empleados.DataSource = myBind
+                    eliminado = True
                 End If
             Next
+            If eliminado Then
+                Dim myBind As New BindingSource
+                myBind.DataSource = actualizar_empleados_baja(id_solicitud_altabaja)
+                dtg_empleados.DataSource = myBind
+            End If
         End If
     End Sub
 
@@ -252,9 +256,13 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & Integer.Parse(cod_vb), 
             myBind.DataSource = actualizar_solicitud_baja(_auth_id)
             dtg_solicitudes.DataSource = myBind
         Else
-            ' Two messages are sent, types 4 and 3, both with -1 as the centre. Only the result of
-            ' the second send is checked.
+            ' Two messages are sent, types 4 and 3, both with -1 as the centre. The result of
+            ' each send is checked.
             Dim id As Long = enviarEmail.enviar(4, -1, id_solicitud_altabaja, "", archivo, 0, list_cc) 'envio email al gestor
+            If id = 0 Then
+                logUI.Aviso("No se ha podido enviar la comunicación por email, puede haber un problema de servidor de correo, pongase en contacto con el departamento de desarrollo. Proceso cancelado")
+                Return
+            End If
             id = enviarEmail.enviar(3, -1, id_solicitud_altabaja, "", archivo, 0, list_cc)
             If id = 0 Then
                 logUI.Aviso("No se ha podido enviar la comunicación por email, puede haber un problema de servidor de correo, pongase en contacto con el departamento de desarrollo. Proceso cancelado")
