@@ -32,7 +32,11 @@ Partial Public Class Baja
         tb_nombre_empleado.Text = nombre_empleado
         tb_nif.Text = nif_empleado
         tb_naf.Text = naf_empleado
-        dtp_f_nacimiento.Value = f_nacimiento
+        If f_nacimiento = "" Then
+            dtp_f_nacimiento.ResetText()
+        Else
+            dtp_f_nacimiento.Value = f_nacimiento
+        End If
         ' The date picker is set back to the short format before the new date is shown.
         dtp_f_baja.Format = DateTimePickerFormat.Short
         dtp_f_baja.CustomFormat = False
@@ -161,6 +165,8 @@ Partial Public Class Baja
         Return gb_adjuntos
     End Function
 
+    Private menu_documentos_anterior As ContextMenuStrip
+
     ''' <summary>
     ''' The menu opens only on a left click. Each option gets the button's Tag, so its handler knows
     ''' which file type it acts on.
@@ -173,7 +179,9 @@ Partial Public Class Baja
         ' Capturar el Botón presionado
         If e.Button = MouseButtons.Left Then
             ' Crear un ContextMenuStrip
+            If menu_documentos_anterior IsNot Nothing Then menu_documentos_anterior.Dispose()
             Dim contextMenu As New ContextMenuStrip()
+            menu_documentos_anterior = contextMenu
 
             ' Agregar elementos al menú contextual
             Dim opcion1 As New ToolStripMenuItem()
@@ -230,6 +238,7 @@ Partial Public Class Baja
     Private Sub bt_eliminar_solicitud_Click(sender As Object, e As EventArgs) Handles bt_eliminar_solicitud.Click
         Dim consulta As New ConsultasCaptador(id_asunto_, _auth_id, id_cliente_)
         Dim solicitudes_altabaja_con_datos As Integer = -1
+        Dim recargar_solicitudes As Boolean = False
 
         For Each fila_solicitud In dtg_solicitudes.SelectedRows
             ' -1 means no data was found. It is reset for every selected request so one request's
@@ -265,13 +274,12 @@ Partial Public Class Baja
                 'Si la solicitud de baja no tiene datos se elimina
                 If solicitudes_altabaja_con_datos = -1 Then
                     ' This is a soft delete: it stamps the deletion time and user instead of
-                    ' removing the row. The list reloads only when exactly one row was updated.
+                    ' removing the row. The list is marked for reloading only when exactly one row
+                    ' was updated.
                     Dim actualizado As Integer = consulta.ejecutar_update("UPDATE cptcn_altasbajas_solicitud SET f_eliminar = Now(), e_eliminar = " & _auth_id & " WHERE id_solicitud_altabaja = " & id_solicitud)
                     If actualizado = 1 Then
                         logUI.Ok("Se ha eliminado la solicitud " & cod_solicitud)
-                        Dim bs_bajas As New BindingSource
-                        bs_bajas.DataSource = actualizar_solicitud_baja(_auth_id)
-                        dtg_solicitudes.DataSource = bs_bajas
+                        recargar_solicitudes = True
                     End If
                 End If
             Catch ex As Exception
@@ -281,6 +289,12 @@ Partial Public Class Baja
                 logUI.ErrorLog("Error numero: " & Err.Number & Err.Description)
             End Try
         Next
+
+        If recargar_solicitudes Then
+            Dim bs_bajas As New BindingSource
+            bs_bajas.DataSource = actualizar_solicitud_baja(_auth_id)
+            dtg_solicitudes.DataSource = bs_bajas
+        End If
     End Sub
 
     ' ---------------------------------------------------------------------------------------------------------------------------
@@ -427,6 +441,7 @@ Partial Public Class Baja
             If control_.Name <> "lb_concopia" Then
                 Dim label_ = DirectCast(control_, Label)
                 Me.tlp_concopia.Controls.Remove(label_)
+                label_.Dispose()
             End If
         Next
         Dim pos_x As Integer = 1
