@@ -65,7 +65,9 @@ Public Class BlocNotas
         tlp_blocnotas.Controls.Add(tb_blocnotas, 0, 1)
         tlp_blocnotas.SetColumnSpan(tb_blocnotas, 10)
         tlp_blocnotas.SetRowSpan(tb_blocnotas, 6)
-        tlp_blocnotas.Controls.Add(tb_blocnotas_acumulado, 0, 1)
+        tlp_blocnotas.Controls.Add(tb_blocnotas_acumulado, 10, 1)
+        tlp_blocnotas.SetColumnSpan(tb_blocnotas_acumulado, 10)
+        tlp_blocnotas.SetRowSpan(tb_blocnotas_acumulado, 6)
 
         Me.Controls.Add(tlp_blocnotas)
 
