@@ -103,12 +103,14 @@ Public Class Conexion
         Dim varResultado As System.Data.IDataReader
         varResultado = consulta("SELECT " & campo & " FROM " & tabla & " WHERE id_union = " & id_union & " ORDER BY lastmodified DESC LIMIT 1")
 
-        While varResultado.Read()
-            id = Long.Parse(CStr(varResultado.Item(campo)))
-            Exit While
-        End While
-
-        varResultado.Close()
+        Try
+            While varResultado.Read()
+                id = Long.Parse(CStr(varResultado.Item(campo)))
+                Exit While
+            End While
+        Finally
+            varResultado.Close()
+        End Try
 
         Return id
     End Function
@@ -154,7 +156,6 @@ Public Class Conexion
     End Sub
 
     Sub abrirConexion()
-        conexion.Open()
         If conexion.State <> ConnectionState.Open Then
             conexion.Open()
             IniciarTemporizador()
