@@ -6,6 +6,8 @@ Imports System.Text.RegularExpressions
 
 Partial Public Class ConsultasCaptador
 
+    Private tootip_botones As ToolTip
+
     ''' <summary>
     ''' Devuelve el select de tipo de fichero para solicitudes de altas y bajas
     ''' </summary>
@@ -132,7 +134,9 @@ Partial Public Class ConsultasCaptador
         ' The connection is opened only if closed, and the reader is closed before the connection.
         If Not bd_con.isOpen Then bd_con.abrirConexion()
 
-        Dim data As MySqlDataReader = bd_con.consulta(sql)
+        Dim data As MySqlDataReader = Nothing
+        Try
+        data = bd_con.consulta(sql)
 
         While data.Read
 
@@ -148,9 +152,11 @@ Partial Public Class ConsultasCaptador
 
         End While
 
-        data.Close()
+        Finally
+        If data IsNot Nothing Then data.Close()
 
         bd_con.cerrarConexion()
+        End Try
 
         Return lista
     End Function
@@ -246,7 +252,10 @@ WHERE " & sql_periodicidad & ";"
         alto_img = grafica.MeasureString(cad, f_Text).Height
 
         'Redefinir el tamaño del mapa de bits
+        Dim bitmap_inicial As Bitmap = bitmap
         bitmap = New Bitmap(bitmap, New Size(ancho_img, alto_img))
+        grafica.Dispose()
+        bitmap_inicial.Dispose()
         grafica = Graphics.FromImage(bitmap)
 
         'Dibujar el texto
@@ -259,25 +268,27 @@ WHERE " & sql_periodicidad & ";"
         Select Case color_texto
 
             Case 0 'negro 
-                grafica.DrawString(cad, f_Text, New SolidBrush(Color.Black), 0, 0)
+                grafica.DrawString(cad, f_Text, Brushes.Black, 0, 0)
 
             Case 10 'negrita azul
-                grafica.DrawString(cad, f_Text, New SolidBrush(Color.CornflowerBlue), 0, 0)
+                grafica.DrawString(cad, f_Text, Brushes.CornflowerBlue, 0, 0)
 
             Case 20 'negrita amarillo
-                grafica.DrawString(cad, f_Text, New SolidBrush(Color.Goldenrod), 0, 0)
+                grafica.DrawString(cad, f_Text, Brushes.Goldenrod, 0, 0)
 
             Case 30 'negrita verde
-                grafica.DrawString(cad, f_Text, New SolidBrush(Color.DarkGreen), 0, 0)
+                grafica.DrawString(cad, f_Text, Brushes.DarkGreen, 0, 0)
 
             Case 40 'negrita rojo
-                grafica.DrawString(cad, f_Text, New SolidBrush(Color.IndianRed), 0, 0)
+                grafica.DrawString(cad, f_Text, Brushes.IndianRed, 0, 0)
 
         End Select
 
 
         'Eliminar cualquier ventana pendiente y guardarla
         grafica.Flush()
+        grafica.Dispose()
+        f_Text.Dispose()
         Return (bitmap)
 
     End Function
@@ -398,7 +409,8 @@ WHERE " & sql_periodicidad & ";"
         Dim boton As New Button
         boton = sender
 
-        Dim tootip As New ToolTip
+        If tootip_botones Is Nothing Then tootip_botones = New ToolTip
+        Dim tootip As ToolTip = tootip_botones
         tootip.SetToolTip(boton, boton.Text)
 
     End Sub
