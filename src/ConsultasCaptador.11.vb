@@ -304,6 +304,7 @@ Partial Public Class ConsultasCaptador
         ' A GroupBox passed in is returned as is. The walk goes up at most 101 parents, and if no
         ' group is found it returns a new GroupBox that is on no form.
         Do
+            If obj Is Nothing Then Exit Do
             If TypeOf obj Is GroupBox Then
                 VALOR_RETORNO = obj
                 Exit Do
