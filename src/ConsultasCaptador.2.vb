@@ -44,7 +44,7 @@ Partial Public Class ConsultasCaptador
                 ' Backslashes are doubled before quotes so the value stays inside a MySQL
                 ' single-quoted literal.
                 sql = "INSERT INTO " & tabla_insertado_tabla_caracteristicas & " (" & campo_id_insertado_tabla_caracteristicas & ",id_caracteristica, id_valor, valor, f_crear, e_crear) SELECT " & id_ & ", 
-            " & IIf(id_caracteristica = -1, "id_caracteristica", id_caracteristica) & ", " & IIf(id_valor = -1, "id_valor", id_valor) & ", '" & IIf(id_valor = -1, "valor", If(valor, "").Replace("\", "\\").Replace("'", "''")) & "', 
+            " & IIf(id_caracteristica = -1, "id_caracteristica", id_caracteristica) & ", " & IIf(id_valor = -1, "id_valor", id_valor) & ", " & IIf(id_valor = -1, "valor", "'" & If(valor, "").Replace("\", "\\").Replace("'", "''") & "'") & ", 
             Now(), " & Me._auth_id & " FROM " & tabla_insertado_tabla_caracteristicas & " WHERE " & id_insertado_tabla_caracteristicas_orig & " = " & id
                 conn.manipuladorDatos(sql)
 
@@ -52,7 +52,7 @@ Partial Public Class ConsultasCaptador
             Else
                 'no existe la caracterstica --> hay que insertarla
                 sql = "INSERT INTO " & tabla_insertado_tabla_caracteristicas & " (" & campo_id_insertado_tabla_caracteristicas & ", id_caracteristica, id_valor, valor, f_crear, e_crear) VALUES (" & id_ & ", 
-            " & IIf(id_caracteristica = -1, "Null", id_caracteristica) & ", " & IIf(id_valor = -1, "Null", id_valor) & ", '" & IIf(id_valor = -1, "Null", If(valor, "").Replace("\", "\\").Replace("'", "''")) & "', 
+            " & IIf(id_caracteristica = -1, "Null", id_caracteristica) & ", " & IIf(id_valor = -1, "Null", id_valor) & ", " & IIf(id_valor = -1, "Null", "'" & If(valor, "").Replace("\", "\\").Replace("'", "''") & "'") & ", 
             Now(), " & Me._auth_id & ")"
                 conn.manipuladorDatos(sql)
             End If
@@ -135,9 +135,13 @@ Partial Public Class ConsultasCaptador
         ' datocaracteristica is a shared field: each call clears and refills the same instance.
         ' The LEFT JOIN leaves cod_caracteristica NULL when the characteristic is not in
         ' gstpr_wm_caracteristicas.
-        datocaracteristica.Clear()
-        da.Fill(datocaracteristica)
-        conn.cerrarConexion()
+        Try
+            datocaracteristica.Clear()
+            datocaracteristica.Columns.Clear()
+            da.Fill(datocaracteristica)
+        Finally
+            conn.cerrarConexion()
+        End Try
 
         Return datocaracteristica
 
@@ -274,9 +278,9 @@ FIRST_VALUE(e1.cod_estado_activo) over w2 AS est_activo, d.delegacion, "
                 string_bajas_definitivas = registro("cod_empleado") & ", " & string_bajas_definitivas
             Next
             string_bajas_definitivas = string_bajas_definitivas.Substring(0, string_bajas_definitivas.Length - 2)
+        Else
+            string_bajas_definitivas = "100000000"
         End If
-
-        string_bajas_definitivas = "100000000"
 
         Return string_bajas_definitivas
 
