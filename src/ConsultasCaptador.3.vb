@@ -76,8 +76,11 @@ FROM
 	WHERE l.f_eliminar IS NULL AND l.id_proceso_seleccion = " & id_proceso_seleccion & " GROUP BY codigo" & bajas & " ORDER BY codigo DESC"
         Dim adapter = New MySqlDataAdapter(SQL, conn.conexion)
         Me.todosEmpleadosListado.Clear()
-        adapter.Fill(Me.todosEmpleadosListado)
-        conn.cerrarConexion()
+        Try
+            adapter.Fill(Me.todosEmpleadosListado)
+        Finally
+            conn.cerrarConexion()
+        End Try
         Return todosEmpleadosListado
     End Function
     Public Function GetEmpleados_Listado_alojamiento_completo() As String
@@ -96,7 +99,7 @@ WITH jr AS (WITH d as (SELECT d.id_delegacion, d.delegacion FROM delegaciones as
 					LEFT JOIN cuentas_cotizacion as ccc on ccc.id_cuenta_cotizacion=cc.id_cuenta_cotizacion WHERE hc.f_alta = (SELECT MAX(hc2.f_alta) As fecha FROM historico_contratos AS hc2 
 					WHERE hc2.cod_empleado = hc.cod_empleado)),
 		hc as (SELECT hc.* FROM historico_contratos as hc INNER JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_cotizacion and cc.cod_empresa = 100 
-INNER JOIN (SELECT id_historico_contrato, max(f_alta) as ult_alta, cod_empleado FROM historico_contratos GROUP BY cod_empleado) as a on a.id_historico_contrato=hc.id_historico_contrato)
+INNER JOIN (SELECT max(f_alta) as ult_alta, cod_empleado FROM historico_contratos GROUP BY cod_empleado) as a on a.cod_empleado=hc.cod_empleado and a.ult_alta=hc.f_alta)
 SELECT DISTINCT e.cod_empleado, 
 IFNULL(d_jr.delegacion, IFNULL(d_dom.delegacion, IFNULL(d_g.delegacion, d_cc.delegacion))) as delegacion, 
 IFNULL(pm_jr.puesto, IFNULL(pm_fr.puesto, IFNULL(CONCAT(hc.oficio_gestoria,' ', hc.categoria_gestoria), e.oficio))) as puesto	
@@ -232,9 +235,11 @@ WHERE l.f_eliminar IS NULL " & SQL_fechas & " GROUP BY Numero ORDER BY l.checkin
         adapter.SelectCommand.Parameters.AddWithValue("@ano_curso", ano_curso)
         adapter.SelectCommand.Parameters.AddWithValue("@mes_curso", mes_curso)
         Me.todosEmpleadosListado.Clear()
-        adapter.Fill(Me.todosEmpleadosListado)
-
-        conn.cerrarConexion()
+        Try
+            adapter.Fill(Me.todosEmpleadosListado)
+        Finally
+            conn.cerrarConexion()
+        End Try
         Return todosEmpleadosListado
     End Function
 
