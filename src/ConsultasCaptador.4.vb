@@ -15,9 +15,9 @@ Partial Public Class ConsultasCaptador
         ' blank, every booking that is not deleted is listed.
         If mes_curso <> "" And ano_curso <> "" Then
             ' This is inserted right after "WHERE l.f_eliminar IS NULL", so it must begin with
-            ' AND. It compares year and month as separate numbers, and a booking with no return
+            ' AND. It compares year and month together as one number, and a booking with no return
             ' date passes the return-side test.
-            mat_curso = "AND (YEAR(l.ida) <= @ano_curso and MONTH(l.ida) <= @mes_curso ) and ((YEAR(l.vuelta) >= @ano_curso and MONTH(l.vuelta) >= @mes_curso ) OR ISNULL(l.vuelta))"
+            mat_curso = "AND ((YEAR(l.ida)*100 + MONTH(l.ida)) <= (@ano_curso*100 + @mes_curso) ) and (((YEAR(l.vuelta)*100 + MONTH(l.vuelta)) >= (@ano_curso*100 + @mes_curso) ) OR ISNULL(l.vuelta))"
 
         End If
 
@@ -106,8 +106,11 @@ WHERE l.f_eliminar IS NULL " & mat_curso & " GROUP BY Numero ORDER BY l.ida DESC
         ' The same DataTable is cleared and refilled on each call, so every caller holds the same
         ' instance and sees the latest rows.
         todosEmpleadosListado.Clear()
-        da.Fill(todosEmpleadosListado)
-        conn.cerrarConexion()
+        Try
+            da.Fill(todosEmpleadosListado)
+        Finally
+            conn.cerrarConexion()
+        End Try
         Return todosEmpleadosListado
     End Function
 
@@ -148,7 +151,7 @@ WHERE l.f_eliminar IS NULL " & mat_curso & " GROUP BY Numero ORDER BY l.ida DESC
 		cc as (SELECT hc.cod_empleado, ccc.id_delegacion FROM historico_contratos as hc LEFT JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_cotizacion 
 					LEFT JOIN cuentas_cotizacion as ccc on ccc.id_cuenta_cotizacion=cc.id_cuenta_cotizacion WHERE hc.f_alta = (SELECT MAX(hc2.f_alta) As fecha FROM historico_contratos AS hc2 
 					WHERE hc2.cod_empleado = hc.cod_empleado)),
-		hc as (SELECT hc.* FROM historico_contratos as hc INNER JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_cotizacion and cc.cod_empresa = 100 INNER JOIN (SELECT id_historico_contrato, max(f_alta) as ult_alta, cod_empleado FROM historico_contratos GROUP BY cod_empleado) as a on a.id_historico_contrato=hc.id_historico_contrato),
+		hc as (SELECT hc.* FROM historico_contratos as hc INNER JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_cotizacion and cc.cod_empresa = 100 INNER JOIN (SELECT max(f_alta) as ult_alta, cod_empleado FROM historico_contratos GROUP BY cod_empleado) as a on a.cod_empleado=hc.cod_empleado and a.ult_alta=hc.f_alta),
         datos as (SELECT e.cod_empleado, e.oficio, UCASE(concat(e.apellidos, ', ', e.nombre)) AS nombre, e.cod_RRHH, e.nacionalidad, e.email_personal, e.tlf_personal_1, e.tlf_personal_2, e.tlf_emergencia, e.avisar_a, e.observaciones, 
 REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(e.delegacion_domicilio, 'á', 'a'), 'é','e'), 'í', 'i'), 'ó', 'o'), 'ú','u') as delegacion_domicilio, REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(dlg_cc.delegacion, 'á', 'a'), 'é','e'), 'í', 'i'), 'ó', 'o'), 'ú','u') As delegacion_cc, 
 REPLACE(REPLACE(REPLACE(REPLACE(REPLACE(dlg_g.delegacion, 'á', 'a'), 'é','e'), 'í', 'i'), 'ó', 'o'), 'ú','u') As delegacion_gestion, DATE_FORMAT(e.f_rm, '%d/%m/%Y') as f_rm, e.observaciones_laborales, l.num_largo, 
@@ -291,10 +294,10 @@ IFNULL(pa.listado, 0) as listado "
                         sqlwhere_estado_empleado = " AND estado_empleado <> 'Sin Histórico' "
                     ElseIf aryl.Contains(filtro_ALTA) And aryl.Contains(filtro_SIN_HISTORICO) And aryl.Contains(filtro_EN_CARTERA) = False Then
 
-                        sqlwhere_estado_empleado = " AND (estado_empleado = 'Alta' OR estado_empleado = 'Alta (con Baja planificada)') OR estado_empleado = 'Sin Histórico' "
-                    ElseIf aryl.Contains(filtro_EN_CARTERA) And aryl.Contains(filtro_SIN_HISTORICO) = False And aryl.Contains(filtro_ALTA) = False Then
+                        sqlwhere_estado_empleado = " AND ((estado_empleado = 'Alta' OR estado_empleado = 'Alta (con Baja planificada)') OR estado_empleado = 'Sin Histórico') "
+                    ElseIf aryl.Contains(filtro_EN_CARTERA) And aryl.Contains(filtro_SIN_HISTORICO) And aryl.Contains(filtro_ALTA) = False Then
 
-                        sqlwhere_estado_empleado = " AND estado_empleado <> 'Sin Histórico' "
+                        sqlwhere_estado_empleado = " AND estado_empleado <> 'Alta' AND estado_empleado <> 'Alta (con Baja planificada)' "
 
                     Else
                         ' Every combination not matched above, including all three options or
@@ -326,13 +329,13 @@ IFNULL(pa.listado, 0) as listado "
 
                 Case 5
 
-                    ' txt_a is reset on every item and the condition is reassigned each time, so
-                    ' the last item in aryl decides the threshold. A non-numeric or negative last
-                    ' item gives ">= 0", which still removes employees with no scores, because
+                    ' txt_a keeps the highest numeric item and the condition is reassigned each time, so
+                    ' that maximum decides the threshold. With no positive numeric
+                    ' item it gives ">= 0", which still removes employees with no scores, because
                     ' their punt_media is NULL. A numeric string is rounded to even when converted
                     ' to Integer: "3.5" becomes 4 and "2.5" becomes 2.
+                    Dim txt_a As Integer = 0 'dato recogido en el label
                     For Each valor_a As Object In aryl
-                        Dim txt_a As Integer = 0 'dato recogido en el label
                         If IsNumeric(valor_a) Then
                             If valor_a > txt_a Then
                                 txt_a = valor_a
