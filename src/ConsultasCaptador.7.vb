@@ -209,7 +209,7 @@ Partial Public Class ConsultasCaptador
         "						WHERE" & vbCrLf &
         "							r.id_empleado IN ( SELECT l.cod_empleado FROM cptcn_listados AS l WHERE l.id_proceso_seleccion = @id_proceso_seleccion AND l.f_eliminar IS NULL )" & vbCrLf &
         "						window w AS (PARTITION BY r.id_empleado ORDER BY r.f_realizacion DESC)" & vbCrLf &
-        "						) as e GROUP BY e.id_empleado" & vbCrLf &
+        "						) as e WHERE e.fecha_rm = e.fecha_ult_rm OR e.fecha_ult_rm IS NULL GROUP BY e.id_empleado" & vbCrLf &
         "			) as r)," & vbCrLf &
         "cursos as (" & sConsultaCursos & ")," & vbCrLf &
         "alq as (SELECT cod_empleado, 'OK' as EXPERIENCIA_ALQUILACION FROM cptcn_temp_excel WHERE texto_columna ='EXPERIENCIA ALQUILACION' AND (texto = 'A' or texto = 'OK') GROUP BY cod_empleado)" & vbCrLf &
