@@ -140,6 +140,7 @@ Partial Public Class ConsultasCaptador
         For Each ht As Hashtable In arl
             Dim critero_join As String = ""
             critero_join = ht("concatenar")
+            consulta_string = consulta_string & critero_join & ", "
         Next
         consulta_string = consulta_string.Substring(0, consulta_string.Length - 2).Replace(",,", ",").Replace(", )", ")")
         Return consulta_string
