@@ -125,11 +125,14 @@ estado_asunto_libro ='Abierto' or estado_asunto_libro ='Gastos Delegación' or e
 
         Dim sqlTexto As String = "SELECT tag_texto FROM cptcn_elementos_generales WHERE id_elemento_general = " & id_elemento
         dr = cn.consulta(sqlTexto)
-        While dr.Read
-            tag_texto = dr("tag_texto")
-        End While
-        dr.Close()
-        cn.cerrarConexion()
+        Try
+            While dr.Read
+                tag_texto = dr("tag_texto")
+            End While
+        Finally
+            dr.Close()
+            cn.cerrarConexion()
+        End Try
 
         Return tag_texto
     End Function
@@ -375,9 +378,9 @@ INNER JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_coti
             Dim estado As Integer
             If Now() < fecha_mayor Then
                 estado = 1
-            ElseIf Now() >= fecha_mayor And fecha_menor.AddDays(-7) > Now() Then
+            ElseIf Now() >= fecha_mayor And fecha_menor > Now().AddDays(7) Then
                 estado = 2
-            ElseIf Now() > fecha_menor.AddDays(-7) Then
+            ElseIf Now().AddDays(7) > fecha_menor Then
                 estado = 3
             End If
 
