@@ -189,10 +189,13 @@ Public Class Consultas_reservas
         If objeto_conexion.isOpen() = False Then
             objeto_conexion.abrirConexion()
         End If
-        Dim data_adapter = New MySqlDataAdapter(sql, objeto_conexion.conexion)
-        objeto_respuesta.Clear()
-        data_adapter.Fill(objeto_respuesta)
-        objeto_conexion.cerrarConexion()
+        Try
+            Dim data_adapter = New MySqlDataAdapter(sql, objeto_conexion.conexion)
+            objeto_respuesta.Clear()
+            data_adapter.Fill(objeto_respuesta)
+        Finally
+            objeto_conexion.cerrarConexion()
+        End Try
         Return objeto_respuesta
     End Function
 
