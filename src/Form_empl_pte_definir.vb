@@ -123,9 +123,7 @@ Public Class Form_empl_pte_definir
                     Dim nodito As New TreeNode
                     nodito = d
                     nodito.Text = nombre
-                    If id_listado = 0 Then
-                        t = 0
-                    Else
+                    If id_listado <> 0 Then
                         t += 1
                     End If
 
@@ -200,9 +198,7 @@ Public Class Form_empl_pte_definir
                 If d.Tag = "1001" Then
                     id_listado = consultorio.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & d.Name & " AND f_eliminar IS NULL", "id_listado")
                     id_listado = consultorio.update_insert_select_tabla(dtp_fecha2, "cptcn_listados", "id_listado", id_listado)
-                    If id_listado = 0 Then
-                        t = 0
-                    Else
+                    If id_listado <> 0 Then
                         t += 1
                     End If
 
@@ -287,6 +283,7 @@ Public Class Form_empl_pte_definir
                     consultorio.ejecutar_update("UPDATE cptcn_nodos SET f_eliminar = Now(), e_eliminar = " & _auth_id & " WHERE id_nodo = (SELECT id_nodo FROM cptcn_nodo_estructura WHERE id_estructura = " & d.Name & " )")
                     consultorio.ejecutar_update("UPDATE cptcn_nodo_estructura SET id_nodo = " & id_nodo & " WHERE id_estructura = " & d.Name)
 
+                    id_listado = consultorio.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & d.Name & " AND f_eliminar IS NULL", "id_listado")
                     id_listado = consultorio.update_insert_select_tabla(dtp_fecha2, "cptcn_listados", "id_listado", id_listado)
 
 
@@ -359,9 +356,7 @@ Public Class Form_empl_pte_definir
                 If d.Tag = "1001" Then
                     id_listado = consultorio.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & d.Name & " AND f_eliminar IS NULL", "id_listado")
                     id_listado = consultorio.update_insert_select_tabla(dtp_fecha2, "cptcn_listados", "id_listado", id_listado)
-                    If id_listado = 0 Then
-                        t = 0
-                    Else
+                    If id_listado <> 0 Then
                         t += 1
                     End If
 
@@ -432,9 +427,7 @@ Public Class Form_empl_pte_definir
                 If d.Tag = "1001" Then
                     id_listado = consultorio.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & d.Name & " AND f_eliminar IS NULL", "id_listado")
                     id_listado = consultorio.update_insert_select_tabla(dtp_fecha2, "cptcn_listados", "id_listado", id_listado)
-                    If id_listado = 0 Then
-                        t = 0
-                    Else
+                    If id_listado <> 0 Then
                         t += 1
                     End If
 
@@ -460,7 +453,7 @@ Public Class Form_empl_pte_definir
             Dim pos1 As Integer = txt.IndexOf(cadena1) + 1
             Dim pos2 As Integer = txt.IndexOf(cadena2) - 1
 
-            lon = txt.Substring(pos1, pos2)
+            lon = txt.Substring(pos1, pos2 - pos1 + 1)
 
         End If
         Return lon
