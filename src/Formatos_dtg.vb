@@ -192,7 +192,7 @@ Public Class Formatos_dtg
                     row.DefaultCellStyle.BackColor = Color.WhiteSmoke
                 End If
                 'Filas pertenecientes a procesos de selección
-                Dim t As String = IIf(IsDBNull(row.Cells("cod_proceso_seleccion").Value), "", row.Cells("cod_proceso_seleccion").Value)
+                Dim t As String = IIf(IsDBNull(row.Cells("cod_proceso_seleccion").Value) Or IsNothing(row.Cells("cod_proceso_seleccion").Value), "", row.Cells("cod_proceso_seleccion").Value)
                 If t.Length > 0 Then
                     row.DefaultCellStyle.BackColor = Color.PaleGoldenrod
                 End If
@@ -292,6 +292,7 @@ Public Class Formatos_dtg
 
         ' The Numero cell of the clicked row is converted to Integer before it is copied into the
         ' reservation box.
+        If e.RowIndex < 0 Then Exit Sub
         Dim idr As Integer = dtg.Rows(e.RowIndex).Cells("Numero").Value
 
         Dim gb_padre As New GroupBox
@@ -322,6 +323,7 @@ Public Class Formatos_dtg
         Dim dtg As New DataGridView
         dtg = sender
 
+        If e.RowIndex < 0 Then Exit Sub
         Dim idr As Integer = dtg.Rows(e.RowIndex).Cells("Numero").Value
 
         Dim gb_padre As New GroupBox
