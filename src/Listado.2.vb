@@ -62,11 +62,11 @@ Partial Public Class Listado
                 array_campos_vacios.Add(xx.Key)
                 If Not xx.Value <= 0 Then
                     ' Setting the process fires its handler again (re-added above), and that
-                    ' handler reloads cb_subcapitulo. The subcapitulo value only lands if the
-                    ' process has already been applied, and Hashtable enumeration order is not
-                    ' fixed.
+                    ' handler reloads cb_subcapitulo. The subcapitulo value is applied again right
+                    ' after the process, since Hashtable enumeration order is not fixed.
                     If xx.Key = "proceso_seleccion" Then
                         cb_proceso_seleccion.SelectedValue = xx.Value
+                        If hsh.ContainsKey("subcapitulo") AndAlso Not hsh("subcapitulo") <= 0 Then cb_subcapitulo.SelectedValue = hsh("subcapitulo")
                         ' Kept for the casero and conductor queries below and for locating the
                         ' process tree when setting start dates.
                         id_proceso_seleccion = xx.Value
@@ -85,10 +85,10 @@ Partial Public Class Listado
             RemoveHandler cb_casero.SelectedIndexChanged, AddressOf cb_casero_SelectedIndexChanged
             RemoveHandler cb_conductor.SelectedIndexChanged, AddressOf cb_conductor_SelectedIndexChanged
             Dim dtb_cod_casero As New DataTable
-            ' Lists employees whose casero value contains "<process id>#s". With process 12 this
-            ' is LIKE '%12#s%', and the leading wildcard also matches "112#s".
+            ' Lists employees whose casero value contains "#<process id>#s". With process 12 this
+            ' is LIKE '%#12#s%', so "112#s" does not match.
             dtb_cod_casero = consultas_captador.consulta_datatable("SELECT DISTINCT l.cod_empleado as codigo, e.nombre_completo as nombre FROM cptcn_listados as l LEFT JOIN empleados as e on e.cod_empleado=l.cod_empleado 
-WHERE l.f_eliminar IS NULL AND l.casero LIKE '%" & id_proceso_seleccion & "#s%';")
+WHERE l.f_eliminar IS NULL AND l.casero LIKE '%#" & id_proceso_seleccion & "#s%';")
             cargar_combobox(cb_casero, dtb_cod_casero)
             ' Clears the displayed text after binding, so no housing employee shows until the
             ' record sets one.
@@ -96,7 +96,7 @@ WHERE l.f_eliminar IS NULL AND l.casero LIKE '%" & id_proceso_seleccion & "#s%';
 
             Dim dtb_cod_conductor As New DataTable
             dtb_cod_conductor = consultas_captador.consulta_datatable("SELECT DISTINCT l.cod_empleado as codigo, e.nombre_completo as nombre FROM cptcn_listados as l LEFT JOIN empleados as e on e.cod_empleado=l.cod_empleado 
-WHERE l.f_eliminar IS NULL AND l.conductor LIKE '%" & id_proceso_seleccion & "#s%';")
+WHERE l.f_eliminar IS NULL AND l.conductor LIKE '%#" & id_proceso_seleccion & "#s%';")
             cargar_combobox(cb_conductor, dtb_cod_conductor)
             cb_conductor.ResetText()
             AddHandler cb_casero.SelectedIndexChanged, AddressOf cb_casero_SelectedIndexChanged
@@ -351,11 +351,9 @@ WHERE e.cod_empleado = " & cod_empleado, "id_delegacion")
                 'update bbdd lista excel
                 id_listado = consultas_captador.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & n.Name & " AND f_eliminar IS NULL", "id_listado")
                 id_listado = consultas_captador.update_insert_select_tabla(dt, "cptcn_listados", "id_listado", id_listado)
-                ' A returned id of 0 counts as failure and resets the count. Because of that
-                ' reset, the final message only counts successes after the last failure.
-                If id_listado = 0 Then
-                    contador_exito = 0
-                Else
+                ' A returned id of 0 counts as failure and is not added to the count of
+                ' successes.
+                If id_listado <> 0 Then
                     contador_exito = contador_exito + 1
                 End If
             End If
