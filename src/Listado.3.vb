@@ -71,9 +71,7 @@ Partial Public Class Listado
                 ' The looked-up id goes to update_insert_select_tabla and its result replaces
                 ' id_listado; a result of 0 is treated as failure.
                 id_listado = casacada.update_insert_select_tabla(dt_insert, "cptcn_listados", "id_listado", id_listado)
-                If id_listado = 0 Then
-                    contador_empleados = 0
-                Else
+                If id_listado <> 0 Then
                     contador_empleados = contador_empleados + 1
                 End If
             End If
@@ -153,9 +151,7 @@ Partial Public Class Listado
                 id_listado = casacada.update_insert_select_tabla(dt_insert, "cptcn_listados", "id_listado", id_listado)
                 ' The label ends up showing the value read back for the last candidate processed.
                 lb_confirmado.Text = casacada.consulta_string("SELECT confirmado FROM cptcn_listados WHERE id_listado = " & id_listado, "confirmado")
-                If id_listado = 0 Then
-                    contador_empleados = 0
-                Else
+                If id_listado <> 0 Then
                     contador_empleados = contador_empleados + 1
                 End If
             End If
@@ -179,6 +175,17 @@ Partial Public Class Listado
         dt_insert.Columns.Add("visible_excel")
         dt_insert.Columns.Add("e_crear")
         dt_insert.Columns.Add("f_crear")
+        Dim lista As New List(Of TreeNode)
+        lista = nodos_seleccionados(formllamador)
+        Dim hay_empleados As Boolean = False
+        If lista.Count > 0 Then
+            hay_empleados = True
+        End If
+
+        If hay_empleados = False Then
+            MsgBox("Selecciona un empleado al menos")
+            Exit Sub
+        End If
         ' The state is flipped before saving, so the stored value is the new state, and the icon
         ' shows it.
         If tag_boton = 0 Then
@@ -196,28 +203,15 @@ Partial Public Class Listado
             boton.BackgroundImageLayout = ImageLayout.Zoom
         End If
 
-        ' The button state and icon have already changed at this point, even if the selection
-        ' check below exits without saving.
+        ' The selection was checked above, so the button state and icon change only when there
+        ' is something to save.
         dt_insert.Rows.Add(tag_boton, _auth_id, Now)
         Dim contador_empleados As Integer = 0
-        Dim lista As New List(Of TreeNode)
-        lista = nodos_seleccionados(formllamador)
-        Dim hay_empleados As Boolean = False
-        If lista.Count > 0 Then
-            hay_empleados = True
-        End If
-
-        If hay_empleados = False Then
-            MsgBox("Selecciona un empleado al menos")
-            Exit Sub
-        End If
         For Each nodo In lista
             If nodo.Tag = "1000" Then
                 id_listado = casacada.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & nodo.Name & " AND f_eliminar IS NULL;", "id_listado")
                 id_listado = casacada.update_insert_select_tabla(dt_insert, "cptcn_listados", "id_listado", id_listado)
-                If id_listado = 0 Then
-                    contador_empleados = 0
-                Else
+                If id_listado <> 0 Then
                     contador_empleados = contador_empleados + 1
                 End If
             End If
@@ -361,9 +355,10 @@ Partial Public Class Listado
                 id_listado = casacada.consulta_string("SELECT id_listado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_proceso_seleccion = " & id_proceso_seleccion & " 
 AND id_estructura = " & id_estructura_buscado, "id_listado")
                 id_listado = casacada.update_insert_select_tabla(dt_insert, "cptcn_listados", "id_listado", id_listado)
-                ' Every candidate is counted whatever the save returns, so this message never
-                ' reports an error.
-                contador_empleados = contador_empleados + 1
+                ' Only candidates whose save returns a non-zero id are counted.
+                If id_listado <> 0 Then
+                    contador_empleados = contador_empleados + 1
+                End If
             End If
         Next
         MsgBox("Se han pasado a reserva en el listado " & contador_empleados & " empleados")
