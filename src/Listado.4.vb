@@ -261,7 +261,7 @@ AND id_estructura = " & id_estructura, "id_listado")
 
         Dim estado_baja_listado = 0
         Dim estado_reserva_listado = 0
-        Dim id_estructura_listado As Integer = ConsultasCaptador.consulta_string(Me.id_proceso_seleccion & "", "id_estructura")
+        Dim id_estructura_listado As Integer = ConsultasCaptador.consulta_string("SELECT e.id_estructura FROM cptcn_nodo_estructura as e WHERE e.id_padre IS NULL AND e.f_eliminar IS NULL AND e.id_proceso_seleccion = " & Me.id_proceso_seleccion & "", "id_estructura")
 
         Dim id_estructura_actual As Integer = ConsultasCaptador.consulta_string("SELECT id_estructura FROM cptcn_listados WHERE id_listado = " & id_listado, "id_estructura")
         Dim id_nodo_estructura As Integer = ConsultasCaptador.consulta_string("SELECT e.id_nodo FROM cptcn_nodo_estructura as e WHERE e.id_estructura = " & id_estructura_actual, "id_nodo")
