@@ -66,8 +66,8 @@ Partial Public Class Listado
                     ' Only rows with f_eliminar unset count. The id found here picks the listing
                     ' row for this process and structure before the shared update table is
                     ' written.
-                    id_listado = funciones.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & node.Name & " AND f_eliminar IS NULL;", "id_listado")
-                    id_listado = funciones.update_insert_select_tabla(update, "cptcn_listados", "id_listado", id_listado)
+                    Dim id_listado_nodo As String = funciones.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & node.Name & " AND f_eliminar IS NULL;", "id_listado")
+                    id_listado_nodo = funciones.update_insert_select_tabla(update, "cptcn_listados", "id_listado", id_listado_nodo)
                     n = n + 1
                 End If
             End If
@@ -91,8 +91,7 @@ Partial Public Class Listado
 
         update.Rows.Add(puesto, _auth_id, Now)
 
-        ' This writes to whatever listing row id_listado already holds, set by the caller or by an
-        ' earlier bulk action in this form.
+        ' This writes to whatever listing row id_listado already holds, as set by the caller.
         id_listado = funciones.update_insert_select_tabla(update, "cptcn_listados", "id_listado", id_listado)
 
         ' An employee has at most one active category row. Rows with f_eliminar set are ignored.
@@ -215,9 +214,13 @@ Partial Public Class Listado
 
         For Each node As TreeNode In arr_nodos_marcados
             If node.Tag = "1000" Then
-                id_listado = funciones.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & node.Name & " AND f_eliminar IS NULL;", "id_listado")
-                id_listado = funciones.update_insert_select_tabla(update, "cptcn_listados", "id_listado", id_listado)
-                n = n + 1
+                If node.Name = "" Then
+                    MsgBox("El empleado ha cambiado la estructura y no está actualizada, cierre el formulario y vuelve a entrar. Puedes copiar las observaciones y pegarlas una vez abierto de nuevo el formulario")
+                Else
+                    Dim id_listado_nodo As String = funciones.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & node.Name & " AND f_eliminar IS NULL;", "id_listado")
+                    id_listado_nodo = funciones.update_insert_select_tabla(update, "cptcn_listados", "id_listado", id_listado_nodo)
+                    n = n + 1
+                End If
             End If
         Next
         ' The text is captured before the toggle so the message names the action just done.
@@ -272,7 +275,7 @@ Partial Public Class Listado
         ' every active row tied to the chosen host in this process. The count includes the host,
         ' hence the minus one: 4 distinct employees show "casero + 3 inquilinos", and no rows show
         ' -1.
-        sql_consulta = funciones.consulta_datatable("SELECT DISTINCT cod_empleado FROM cptcn_listados WHERE f_eliminar IS NULL AND casero LIKE ('%" & combo.SelectedValue & "#" & id_proceso_seleccion & "#%');")
+        sql_consulta = funciones.consulta_datatable("SELECT DISTINCT cod_empleado FROM cptcn_listados WHERE f_eliminar IS NULL AND casero LIKE ('" & combo.SelectedValue & "#" & id_proceso_seleccion & "#%');")
         fila = sql_consulta.Rows.Count - 1
         lb_casero.Text = "casero + " & fila & " inquilinos"
     End Sub
@@ -284,7 +287,7 @@ Partial Public Class Listado
         Dim sql_consulta As New DataTable
         ' Same "<id>#<process id>#<flag>" format as casero; the driver counts as one of the rows,
         ' so 3 distinct employees show "conductor + 2 pasajeros".
-        sql_consulta = funciones.consulta_datatable("SELECT DISTINCT cod_empleado FROM cptcn_listados WHERE f_eliminar IS NULL AND conductor LIKE ('%" & combo.SelectedValue & "#" & id_proceso_seleccion & "#%');")
+        sql_consulta = funciones.consulta_datatable("SELECT DISTINCT cod_empleado FROM cptcn_listados WHERE f_eliminar IS NULL AND conductor LIKE ('" & combo.SelectedValue & "#" & id_proceso_seleccion & "#%');")
         fila = sql_consulta.Rows.Count - 1
         lb_conductor.Text = "conductor + " & fila & " pasajeros"
     End Sub
@@ -354,16 +357,16 @@ Partial Public Class Listado
                 ' For housing 57 in process 8 with "Sí" ticked this writes "57#8#s". The flag is
                 ' the first letter of the radio text, lowercased.
                 update.Rows.Add(id_vivienda & "#" & id_proceso_seleccion & "#" & rd_seleccionado.Text.Substring(0, 1).ToLower, _auth_id, Now)
-                id_listado = funciones.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & node.Name & " AND f_eliminar IS NULL;", "id_listado")
-                id_listado = funciones.update_insert_select_tabla(update, "cptcn_listados", "id_listado", id_listado)
+                Dim id_listado_nodo As String = funciones.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & node.Name & " AND f_eliminar IS NULL;", "id_listado")
+                id_listado_nodo = funciones.update_insert_select_tabla(update, "cptcn_listados", "id_listado", id_listado_nodo)
                 n = n + 1
             End If
         Next
 
         Dim sql_consulta As New DataTable
-        ' Hosts are the rows whose casero contains "<process id>#s". The handler is detached while
+        ' Hosts are the rows whose casero contains "#<process id>#s". The handler is detached while
         ' the combo reloads so loading does not run the tenant count query.
-        sql_consulta = funciones.consulta_datatable("SELECT DISTINCT l.cod_empleado as codigo, e.nombre_completo as nombre FROM cptcn_listados as l LEFT JOIN empleados as e on e.cod_empleado=l.cod_empleado " & vbCrLf & "WHERE l.f_eliminar IS NULL AND l.casero LIKE '%" & id_proceso_seleccion & "#s%';")
+        sql_consulta = funciones.consulta_datatable("SELECT DISTINCT l.cod_empleado as codigo, e.nombre_completo as nombre FROM cptcn_listados as l LEFT JOIN empleados as e on e.cod_empleado=l.cod_empleado " & vbCrLf & "WHERE l.f_eliminar IS NULL AND l.casero LIKE '%#" & id_proceso_seleccion & "#s%';")
         RemoveHandler cb_casero.SelectedIndexChanged, AddressOf cb_casero_SelectedIndexChanged
         cargar_combobox(cb_casero, sql_consulta)
         AddHandler cb_casero.SelectedIndexChanged, AddressOf cb_casero_SelectedIndexChanged
