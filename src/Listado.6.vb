@@ -88,7 +88,7 @@ Partial Public Class Listado
         For Each nodo_ As TreeNode In lista_nodos_checked
 
             'no tiene sentido un proceso sin nodo, salvo que se esté borrando todo, que ya lo abordo con el ""
-            If nodo_.Tag = "1000" Then
+            If nodo_.Tag = "1000" AndAlso nodo_.Name <> "" Then
                 ' In clear mode a single space is stored with no marker. The later check es <> " "
                 ' relies on this exact value.
                 If boton.Name.Contains("eliminar") Then
@@ -119,14 +119,16 @@ Partial Public Class Listado
                 id_listado = c.update_insert_select_tabla(dt_data, "cptcn_listados", "id_listado", id_listado)
 
                 conta_estructura = conta_estructura + 1
+            ElseIf nodo_.Tag = "1000" Then
+                MsgBox("El empleado ha cambiado la estructura y no está actualizada, cierre el formulario y vuelve a entrar.")
             End If
         Next
 
         Dim dt_sql As New DataTable
-        ' Drivers are the rows whose value carries "<process>#s", which is the marker written
+        ' Drivers are the rows whose value carries "#<process>#s", which is the marker written
         ' above with "Sí".
         dt_sql = c.consulta_datatable("SELECT DISTINCT l.cod_empleado as codigo, e.nombre_completo as nombre FROM cptcn_listados as l LEFT JOIN empleados as e on e.cod_empleado=l.cod_empleado 
-WHERE l.f_eliminar IS NULL AND l.conductor LIKE '%" & id_proceso_seleccion & "#s%';")
+WHERE l.f_eliminar IS NULL AND l.conductor LIKE '%#" & id_proceso_seleccion & "#s%';")
         ' The handler is detached while rebinding so that reloading the list does not fire the
         ' selection-change logic.
         RemoveHandler cb_conductor.SelectedIndexChanged, AddressOf cb_conductor_SelectedIndexChanged
