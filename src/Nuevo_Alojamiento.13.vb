@@ -187,7 +187,7 @@ Partial Public Class Nuevo_Alojamiento
                         ' Long.Parse requires _auth_id to be numeric and throws otherwise.
                         _consultas.ejecutar_update("UPDATE cptcn_hotel_reservas SET anulado = 'anulado', f_anular = Now(), e_anular = " & Long.Parse(_auth_id) & " WHERE id_hotel_reserva = " & id_hotel_reserva)
                     Catch ex As Exception
-
+                        MsgBox(ex.Message)
                     End Try
                 Case = 2
                     Try
@@ -203,12 +203,14 @@ Partial Public Class Nuevo_Alojamiento
                         _consultas.update_insert_select_tabla(dt_aj_re, "cptcn_hotel_reservas", "id_hotel_reserva", id_hotel_reserva)
                         MsgBox("Se han modificado los datos indicados")
                     Catch ex As Exception
+                        MsgBox(ex.Message)
                     End Try
                 Case = 4
                     Try
                         _consultas.ejecutar_update("UPDATE cptcn_hotel_reservas SET f_eliminar = Now(), e_eliminar = " & Long.Parse(_auth_id) & " WHERE id_hotel_reserva = " & id_hotel_reserva)
                         MsgBox("Se ha eliminado la reserva seleccionada")
                     Catch ex As Exception
+                        MsgBox(ex.Message)
                     End Try
                 Case = 5
                     Try
@@ -237,6 +239,7 @@ Partial Public Class Nuevo_Alojamiento
                         End If
                         MsgBox("Se ha guardado delegación de empleado en seleccion de personal")
                     Catch ex As Exception
+                        MsgBox(ex.Message)
                     End Try
 
             End Select
@@ -274,6 +277,7 @@ Partial Public Class Nuevo_Alojamiento
             dgv = ctrl
             tlp = dgv.Parent
             tlp.Controls.Remove(dgv)
+            dgv.Dispose()
         Next
         dgv = dgv_relacion_reservas(dt_listado_reservas, "dtg_relacion_reservas")
 
@@ -300,6 +304,7 @@ Partial Public Class Nuevo_Alojamiento
             dgv = ctrl
             tlp = dgv.Parent
             tlp.Controls.Remove(dgv)
+            dgv.Dispose()
         Next
         dgv = dgv_relacion_reservas(dt_listado_reservas, "dtg_relacion_reservas")
 
@@ -327,6 +332,7 @@ Partial Public Class Nuevo_Alojamiento
             dgv = ctrl
             tlp = dgv.Parent
             tlp.Controls.Remove(dgv)
+            dgv.Dispose()
         Next
         dgv = dgv_relacion_reservas(dt_listado_reservas, "dtg_relacion_reservas")
         AddHandler dgv.DataBindingComplete, AddressOf formatos.dgv_autosize
@@ -351,6 +357,7 @@ Partial Public Class Nuevo_Alojamiento
             dgv = ctrl
             tlp = dgv.Parent
             tlp.Controls.Remove(dgv)
+            dgv.Dispose()
         Next
         dgv = dgv_relacion_reservas(dt_listado_reservas, "dtg_relacion_viajes")
         AddHandler dgv.DataBindingComplete, AddressOf formatos.dgv_autosize
