@@ -223,7 +223,7 @@ Partial Public Class Nuevo_Alojamiento
         ' The query filters on a single booking id. Zero rows leave every field as it was, and
         ' with several rows the last one wins.
         For Each fila As Object In dt_datos.Rows
-            tb_empleado_seleccionado.Text = fila("nombre_completo")
+            tb_empleado_seleccionado.Text = IIf(IsDBNull(fila("nombre_completo")), "", fila("nombre_completo"))
             tb_cod_empleado_seleccionado.Text = fila("cod_empleado")
             ' IIf evaluates both branches, so fila is read even when the value is DBNull. Only the
             ' chosen branch reaches Text.
@@ -232,7 +232,7 @@ Partial Public Class Nuevo_Alojamiento
             tb_cod_solicitante.Text = IIf(IsDBNull(fila("solicitante")), "", fila("solicitante"))
             ' The short date format is set before the value, so the picker shows only the date.
             dtp_f_solicitud.Format = DateTimePickerFormat.Short
-            dtp_f_solicitud.Value = IIf(IsDBNull(fila("solicitante")), Now(), fila("f_solicitud"))
+            dtp_f_solicitud.Value = IIf(IsDBNull(fila("f_solicitud")), Now(), fila("f_solicitud"))
             ' If id_asunto is DBNull, the subject combo keeps its current selection.
             If Not IsDBNull(fila("id_asunto")) Then cb_asunto.SelectedValue = fila("id_asunto")
             tb_hotel_seleccionado.Text = fila("cod_hotel")
