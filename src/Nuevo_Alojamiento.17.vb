@@ -152,7 +152,7 @@ WHERE vr.id_viaje_reserva = " & id_viaje_reserva)
         For Each row In dt.Rows
 
 
-            tb_empleado_seleccionado.Text = row("nombre_completo")
+            tb_empleado_seleccionado.Text = IIf(IsDBNull(row("nombre_completo")), "", row("nombre_completo"))
             tb_cod_empleado_seleccionado.Text = row("cod_empleado")
 
             tb_destino_obra.Text = IIf(IsDBNull(row("destino_obra")), "", row("destino_obra"))
@@ -172,7 +172,7 @@ WHERE vr.id_viaje_reserva = " & id_viaje_reserva)
             tb_compañia.Text = "(" & row("id_agencia") & ")"
 
             tb_origen_ida.Text = row("origen")
-            tb_destino_ida.Text = row("destino")
+            tb_destino_ida.Text = IIf(IsDBNull(row("destino")), "", row("destino"))
             dtp_ida.Format = DateTimePickerFormat.Short
             dtp_ida.Value = row("ida")
 
@@ -187,7 +187,7 @@ WHERE vr.id_viaje_reserva = " & id_viaje_reserva)
                 dtp_vuelta.Format = DateTimePickerFormat.Short
                 ' The return leg mirrors the outbound one, so an outbound trip from A to B returns
                 ' from B to A.
-                tb_origen_vuelta.Text = row("destino")
+                tb_origen_vuelta.Text = IIf(IsDBNull(row("destino")), "", row("destino"))
                 tb_destino_vuelta.Text = row("origen")
                 dtp_vuelta.Value = row("vuelta")
             Else
