@@ -45,9 +45,9 @@ Partial Public Class Nuevo_Alojamiento
                 'hay dos tablas la de tipos habitacion y tipos habitacion precio
                 For Each txt_precio As Control In clase.ObtenerControles(Of TextBox)(gb_tipos_habitacion)
                     Dim tb_precio_tipo_hab As TextBox = txt_precio
-                    If tb_precio_tipo_hab.Name.Contains(tipo_habitacion) Then
-                        ' Decimal.Parse uses the current culture and throws on an empty price box
-                        ' of a checked type.
+                    If tb_precio_tipo_hab.Name.Contains(tipo_habitacion) AndAlso Not String.IsNullOrWhiteSpace(tb_precio_tipo_hab.Text) Then
+                        ' Decimal.Parse uses the current culture. An empty price box of a checked
+                        ' type leaves the price at 0.
                         precio_tipo_habitacion = Decimal.Parse(tb_precio_tipo_hab.Text)
                     End If
                 Next
