@@ -11,6 +11,8 @@ Partial Public Class Nuevo_Alojamiento
 
     Public Sub New(asunto As String, _auth_id As String, id_cliente As String, permisos_cptcn As ArrayList)
 
+        InitializeComponent()
+
         asunto_ = asunto
         Me._auth_id = _auth_id
         ' The String argument is converted implicitly to Integer. A non-numeric value raises
