@@ -377,8 +377,8 @@ FROM cptcn_hoteles WHERE f_eliminar IS NULL ORDER BY id ASC", "dtg_relacion_hote
 
     ''' <summary>
     ''' Removes each group box whose top-left cell in tlp_nuevo_alojamiento is (col, fila). A
-    ''' spanned box reports its top-left cell. Controls.Remove detaches the box but does not dispose
-    ''' it.
+    ''' spanned box reports its top-left cell. Controls.Remove detaches the box, which is then
+    ''' disposed.
     ''' </summary>
     Public Function borrar_gb_posicion(col As Integer, fila As Integer) As Boolean
 
@@ -390,6 +390,7 @@ FROM cptcn_hoteles WHERE f_eliminar IS NULL ORDER BY id ASC", "dtg_relacion_hote
             gb_resultado = Ctl
             If tlp_nuevo_alojamiento.GetPositionFromControl(gb_resultado).Column = col And tlp_nuevo_alojamiento.GetPositionFromControl(gb_resultado).Row = fila Then
                 tlp_nuevo_alojamiento.Controls.Remove(gb_resultado)
+                gb_resultado.Dispose()
             End If
 
         Next
