@@ -27,7 +27,7 @@ Partial Public Class Nuevo_Alojamiento
         For i = 0 To total_palabras - 1
             ' Doubling the apostrophe keeps a word like O'Neil from ending the quoted literal in
             ' the filter expression.
-            Dim texto_busqueda As String = tb.Text.ToString.Split(" ")(i).Replace("'", "''")
+            Dim texto_busqueda As String = System.Text.RegularExpressions.Regex.Replace(tb.Text.ToString.Split(" ")(i).Replace("'", "''"), "[\[\]*%]", "[$0]")
             If i = 0 Then
                 Dim cont_columnas_string As Integer = 0
                 For Each column As DataColumn In dt_resultado.Columns
