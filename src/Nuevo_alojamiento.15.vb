@@ -12,9 +12,9 @@ Partial Public Class Nuevo_Alojamiento
         txb = sender
         Dim valor_longitud As Integer = Len(txb.Text)
         Dim nombre_actual = txb.Text.ToLower()
-        ' StartsWith("") is true, so clearing the box fills in the first town of the list with all
-        ' of it selected.
-        If municipio Is Nothing Then Exit Sub
+        ' StartsWith("") is true for every town, so an empty box is left as it is and nothing is
+        ' filled in.
+        If municipio Is Nothing OrElse nombre_actual = "" Then Exit Sub
         'comprobar en el datatable de las poblaciones y asignar
         For Each row In municipio.Rows
             Dim poblacion_actual = row("poblacion").ToString().ToLower() 'convertimos a minuscula 
@@ -51,6 +51,7 @@ Partial Public Class Nuevo_Alojamiento
             End If
         Next
 
+        If cmb.SelectedValue Is Nothing OrElse cmb.SelectedValue.ToString() = "" Then Exit Sub
         Dim com As String = consulta.consulta_string("SELECT c.comunidad_autonoma FROM comunidades_autonomas2 as c LEFT JOIN provincias2 as p ON p.cod_com=c.cod_com WHERE p.cod_prov = " & cmb.SelectedValue, "comunidad_autonoma")
         tbcom.Text = com
         Dim pais As String = consulta.consulta_string("SELECT c.pais FROM paises2 as c LEFT JOIN provincias2 as p ON p.cod_pais=c.cod_pais WHERE p.cod_prov = " & cmb.SelectedValue, "pais")
