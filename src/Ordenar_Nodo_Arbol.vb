@@ -36,7 +36,7 @@ Public Class Ordenar_Nodo_Arbol
     'Metodo que restrigue introducir letras en la celda de la grilla
     Private Sub Valid(ByVal sender As Object, ByVal e As KeyPressEventArgs)
         With e
-            If Char.IsDigit(CChar(.KeyChar)) Then
+            If Char.IsDigit(CChar(.KeyChar)) OrElse .KeyChar = ControlChars.Back Then
                 .Handled = False
             Else
                 .Handled = True
@@ -53,6 +53,10 @@ Public Class Ordenar_Nodo_Arbol
         Dim nuevo_orden_arr As New ArrayList
         For Each rows_obj In dtg_orden.Rows
             Dim orden_actual As Integer = dtg_orden.Rows(rows_obj.Index).Cells("orden_actual").Value
+            If IsDBNull(dtg_orden.Rows(rows_obj.Index).Cells("nuevo_orden").Value) Then
+                MsgBox("Falta algún registro. Proceso cancelado")
+                Exit Sub
+            End If
             Dim nuevo_orden As Integer = dtg_orden.Rows(rows_obj.Index).Cells("nuevo_orden").Value
             If orden_actual_arr.Contains(orden_actual) = False Then
                 orden_actual_arr.Add(orden_actual)
