@@ -184,6 +184,7 @@ Public Class Permisos
         ' into the same cells.
         For Each ctrl As TreeView In ObtenerControles(Of TreeView)(tlp)
             tlp.Controls.Remove(ctrl)
+            ctrl.Dispose()
         Next
 
         Dim x As Integer = 0
