@@ -346,7 +346,9 @@ window w as (PARTITION BY c.cod_empleado ORDER BY c.f_crear DESC), w1 as (PARTIT
             End If
         Next
         tlp_puntuar_asunto_mando = añadir_tlp_puntuar_asunto_mando(tlp_puntuaciones, 0, 1, id_asunto, id_mando)
-        tlp_puntuaciones.Controls.Add(tlp_puntuar_asunto_mando, 1, 2)
+        If tlp_puntuar_asunto_mando IsNot Nothing Then
+            tlp_puntuaciones.Controls.Add(tlp_puntuar_asunto_mando, 1, 2)
+        End If
     End Sub
     Public Function añadir_tlp_puntuar_asunto_mando(ByVal obj As TableLayoutPanel, ByVal col As Integer, ByVal fila As Integer, id_asunto As Integer, cod_mando As Integer) As TableLayoutPanel
         'Buscar los permisos de esta pantalla en la base de datos segun el codigo de empleado:
@@ -594,8 +596,11 @@ ORDER BY nombre"
         End If
         Dim da As New MySqlDataAdapter(sql, conn.conexion)
         dt.Clear() 'borramos lo que existiera antes, si existiera
-        da.Fill(dt)
-        conn.cerrarConexion()
+        Try
+            da.Fill(dt)
+        Finally
+            conn.cerrarConexion()
+        End Try
         Return dt
     End Function
     Public Function ObtenerControles(Of T As Control)(ByVal contenedor As Control) As List(Of T)
@@ -1027,7 +1032,7 @@ WHERE c.f_eliminar IS NULL GROUP BY c.cod_empleado) as a " & condicion & " ORDER
             dgv.Name = "dtg_mandos_asuntos"
             formato_dtg(1, dgv)
             Dim dt As New DataTable
-            dt = consulta_datatable("SELECT a.asunto, p.mando, e.nombre_completo FROM cptcn_puntuaciones_mandos as p LEFT JOIN empleados as e on e.cod_empleado=p.mando LEFT JOIN asuntos as a 
+            dt = consulta_datatable("SELECT a.asunto, p.mando AS codigo, e.nombre_completo FROM cptcn_puntuaciones_mandos as p LEFT JOIN empleados as e on e.cod_empleado=p.mando LEFT JOIN asuntos as a 
 ON a.id_asunto=p.id_asunto WHERE p.id_asunto =" & cb.SelectedValue)
             bs.DataSource = dt
             dgv.DataSource = bs
@@ -1051,11 +1056,15 @@ ON a.id_asunto=p.id_asunto WHERE p.id_asunto =" & cb.SelectedValue)
                 Exit For
             End If
         Next
+        Dim id_as As Integer
         For Each control As Control In tlp_excel.Controls
             control.Enabled = True
             If TypeOf control Is ComboBox Then
                 Dim cb As ComboBox = CType(control, ComboBox)
-                cargar_combobox(cb, cb.Tag)
+                cargar_combobox(cb, cb.Tag.ToString.Replace("@asunto", id_as))
+                If cb.Name.Contains("asunto") Then
+                    id_as = cb.SelectedValue
+                End If
             End If
         Next
     End Sub
@@ -1107,7 +1116,7 @@ ON a.id_asunto=p.id_asunto WHERE p.id_asunto =" & cb.SelectedValue)
             Dim cod_empleado As Integer = dgv.Rows(e.RowIndex).Cells("cod_empleado").Value
             Dim id_puntuacion_mando As Integer = consultas.consulta_string("SELECT id_puntuacion_mando FROM cptcn_puntuaciones_mandos WHERE id_asunto = " & id_asunto & " AND mando = " & id_mando & " AND f_eliminar IS NULL;", "id_puntuacion_mando")
             Dim id_puntuacion_especifica As String = consultas.consulta_string("SELECT id_puntuacion FROM cptcn_puntuaciones WHERE id_puntuacion_mando = " & id_puntuacion_mando & " AND cod_empleado = " & cod_empleado & " AND f_eliminar IS NULL;", "id_puntuacion")
-            If Not id_puntuacion = 0 Or IsDBNull(id_puntuacion_especifica) Then
+            If Not id_puntuacion = 0 Or Not id_puntuacion_especifica = "" Then
                 'actualizar o crear según el caso
                 If Not id_puntuacion_especifica = "" Then
                     consultas.ejecutar_update("UPDATE cptcn_puntuaciones SET valor = " & id_puntuacion.ToString.Replace(",", ".") & " WHERE id_puntuacion = " & id_puntuacion_especifica)
@@ -1158,7 +1167,7 @@ ON a.id_asunto=p.id_asunto WHERE p.id_asunto =" & cb.SelectedValue)
         End If
         'crear puntuacion 
         Dim id_puntuacion_especifica As String = consultas.consulta_string("SELECT id_puntuacion FROM cptcn_puntuaciones WHERE id_puntuacion_mando = " & id_puntuacion_mando & " AND cod_empleado = " & id_empleado & " AND f_eliminar IS NULL;", "id_puntuacion")
-        If Not val = 0 Or IsDBNull(id_puntuacion_especifica) Then 'si existe el caso en BBDD y se ha actualizado la puntuacion, actualiza. Si se ha hecho click en valor 0 y no aparece esta en BBDD no hace nada, si no aparecia y se hace click y es diferente a cero crea el caso
+        If Not val = 0 Or Not id_puntuacion_especifica = "" Then 'si existe el caso en BBDD y se ha actualizado la puntuacion, actualiza. Si se ha hecho click en valor 0 y no aparece esta en BBDD no hace nada, si no aparecia y se hace click y es diferente a cero crea el caso
             'actualizar o crear según el caso
             If Not id_puntuacion_especifica = "" Then 'si existe caso y se ha cambiado la puntuacion actualizamos el valor
                 consultas.ejecutar_update("UPDATE cptcn_puntuaciones SET valor = " & val.ToString.Replace(",", ".") & " WHERE id_puntuacion = " & id_puntuacion_especifica)
