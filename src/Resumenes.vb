@@ -16,6 +16,7 @@ Public Class Resumenes
     Sub New(id_asunto As String, _auth_id As String, id_proceso_activo As String, formllamador As Form)
         Me.id_asunto = id_asunto
         Me._auth_id = _auth_id
+        Me.id_proceso_activo = id_proceso_activo
         Me.id_cliente = id_cliente
         Me.formllamador = formllamador
     End Sub
@@ -39,7 +40,7 @@ Public Class Resumenes
         Next
         For Each item In tcinicio.TabPages
             Dim tp As TabPage = item
-            If tp.TabIndex = tcinicio.SelectedIndex Then
+            If tcinicio.TabPages.IndexOf(tp) = tcinicio.SelectedIndex Then
                 ' With several SplitContainers on the page, the last one is kept.
                 For Each ctrl In tp.Controls
                     If TypeOf ctrl Is SplitContainer Then
@@ -78,7 +79,7 @@ Public Class Resumenes
     Public Function datos_resumen_arbol() As DataTable
         Dim _ConsultasCaptador As New ConsultasCaptador(id_asunto, _auth_id, id_cliente)
         Dim dt_arbol As New DataTable
-        ' Reads id_proceso_activo from the field, so assign it before calling.
+        ' Reads id_proceso_activo from the field, which the constructor sets.
         dt_arbol = _ConsultasCaptador.consulta_datatable(_ConsultasCaptador.consulta_arbol(id_proceso_activo))
         Return dt_arbol
     End Function
