@@ -196,8 +196,8 @@ Partial Public Class SeleccionPersonal
             dtg_principal_paginado.BringToFront()
         Else
             For Each tp_tabcontrol As TabPage In tc_gestion_seleccionado.TabPages
-                If tp_tabcontrol.Text = proceso_seleccion + "#" + texto_tag Then
-                    Dim indice_tab = tp_tabcontrol.TabIndex.ToString
+                If tp_tabcontrol.Text = text_tabpage Then
+                    Dim indice_tab = tc_gestion_seleccionado.TabPages.IndexOf(tp_tabcontrol)
                     tc_gestion_seleccionado.SelectedIndex = indice_tab
                     If sc_tabpage.Panel1Collapsed = True Then
                         Exit Sub
