@@ -220,7 +220,7 @@ Partial Public Class SeleccionPersonal
                                     If .Items.Count = 1 Then
                                         .SelectedIndex = .SelectedIndex
                                     Else
-                                        .SelectedIndex += 1
+                                        .SelectedIndex = (.SelectedIndex + 1) Mod .Items.Count
                                     End If
                                 End If
                                 .SelectedValue = id_proceso
@@ -288,7 +288,7 @@ Partial Public Class SeleccionPersonal
                 ' when the tab was created.
                 For Each tagpage As TabPage In spc_gestion_principal.TabPages
                     If tagpage.Text = nombre Then
-                        Dim indice_pestaña As String = tagpage.TabIndex
+                        Dim indice_pestaña As String = spc_gestion_principal.TabPages.IndexOf(tagpage)
                         spc_gestion_principal.SelectedIndex = indice_pestaña
                         If spc_candidato.Panel1Collapsed = True Then
                             Exit Sub
