@@ -250,14 +250,15 @@ Partial Public Class SeleccionPersonal
         Dim id_caracteristica As Integer
         ' Buttons placed straight in the conversation panel carry the characteristic code as their
         ' text. Option buttons inside a group take it from their parent panel name instead.
-        If sender.Parent.Name.Contains("proceso_seleccion_conversacion") Then
+        If sender.Parent.Name.Contains("proceso_seleccion_conversacion") OrElse sender.Parent.Name = "tlp_conversacion" Then
             id_caracteristica = cp.consulta_string("SELECT id_caracteristica FROM cptcn_caracteristicas_ficha_individual WHERE cod_caracteristica = '" & escapar_texto_sql(sender.Text) & "'", "id_caracteristica")
         Else
             id_caracteristica = cp.consulta_string("SELECT id_caracteristica FROM cptcn_caracteristicas_ficha_individual WHERE cod_caracteristica = '" & escapar_texto_sql(sender.Parent.Name.Replace("tlp_", "")) & "'", "id_caracteristica")
         End If
 
         'Si la característica es volver_a_llamar
-        Dim id_valor As Integer = id_caracteristica
+        Dim id_valor As Integer
+        If Not Integer.TryParse(sender.Name, id_valor) Then id_valor = id_caracteristica
         Dim valor As String = sender.Text
 
         Select Case sender.Text
@@ -289,7 +290,7 @@ Partial Public Class SeleccionPersonal
         ' Soft delete plus insert keeps at most one live row per conversation and characteristic,
         ' and older values stay as history.
         If c_caracteristica_conversacion <> "" Then
-            cp.ejecutar_update("UPDATE cptcn_datos_caracteristicas_conversacion SET f_eliminar = Now(), e_eliminar = " & _auth_id & " WHERE id_conversacion = " & id_conversacion & " AND id_caracteristica = " & id_caracteristica & ";")
+            cp.ejecutar_update("UPDATE cptcn_datos_caracteristicas_conversacion SET f_eliminar = Now(), e_eliminar = " & _auth_id & " WHERE f_eliminar IS NULL AND id_conversacion = " & id_conversacion & " AND id_caracteristica = " & id_caracteristica & ";")
         End If
 
         cp.ejecutar_insert("INSERT INTO cptcn_datos_caracteristicas_conversacion (id_conversacion, id_caracteristica, id_valor, valor, f_crear, e_crear) 
@@ -345,7 +346,7 @@ VALUES (" & id_conversacion & ", " & id_caracteristica & ", " & id_valor & ", '"
             c_caracteristica_conversacion = cp.consulta_string("SELECT id_caracteristica FROM cptcn_datos_caracteristicas_conversacion WHERE f_eliminar IS NULL AND id_conversacion = " & id_conversacion & " AND id_caracteristica = " & id_caracteristica, "id_caracteristica")
 
             If c_caracteristica_conversacion <> "" Then
-                cp.ejecutar_update("UPDATE cptcn_datos_caracteristicas_conversacion SET f_eliminar = Now(), e_eliminar = " & _auth_id & " WHERE id_conversacion = " & id_conversacion & " AND id_caracteristica = " & id_caracteristica & ";")
+                cp.ejecutar_update("UPDATE cptcn_datos_caracteristicas_conversacion SET f_eliminar = Now(), e_eliminar = " & _auth_id & " WHERE f_eliminar IS NULL AND id_conversacion = " & id_conversacion & " AND id_caracteristica = " & id_caracteristica & ";")
             End If
 
             cp.ejecutar_insert("INSERT INTO cptcn_datos_caracteristicas_conversacion (id_conversacion, id_caracteristica, id_valor, valor, f_crear, e_crear) 
@@ -423,6 +424,7 @@ and f.tipo_filtro_candidato <> 3 WHERE fb.f_eliminar IS NULL ORDER BY fb.id_filt
             Dim ctrl_child As Control = spay.Panel2.Controls(j)
 
             spay.Panel2.Controls.Remove(ctrl_child)
+            ctrl_child.Dispose()
 
         Next
 
