@@ -41,7 +41,7 @@ Partial Public Class SeleccionPersonal
                 'añadimos el tabpage al tabcontrol
                 tabcontrol.TabPages.Add(tabPage1)
                 'nos situamos en la nueva pestaña
-                tabcontrol.SelectedIndex = tabPage1.TabIndex
+                tabcontrol.SelectedTab = tabPage1
                 '-----------------------------------------
                 Dim f As Formacion
                 f = New Formacion
@@ -70,7 +70,7 @@ Partial Public Class SeleccionPersonal
                 ' the first match.
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Formacion" Then
-                        Dim indice As String = tp.TabIndex
+                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
                         tabcontrol.SelectedIndex = indice
                     End If
                 Next
@@ -108,7 +108,7 @@ Partial Public Class SeleccionPersonal
                 'añadimos el tabpage al tabcontrol
                 tabcontrol.TabPages.Add(tabPage1)
                 'nos situamos en la nueva pestaña
-                tabcontrol.SelectedIndex = tabPage1.TabIndex
+                tabcontrol.SelectedTab = tabPage1
                 '-----------------------------------------
                 Dim frm As Configurador_cursos
                 frm = New Configurador_cursos
@@ -130,7 +130,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Configurador_cursos" Then
-                        Dim indice As String = tp.TabIndex
+                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
                         tabcontrol.SelectedIndex = indice
                     End If
                 Next
@@ -161,7 +161,7 @@ Partial Public Class SeleccionPersonal
                 'añadimos el tabpage al tabcontrol
                 tabcontrol.TabPages.Add(tabPage1)
                 'nos situamos en la nueva pestaña
-                tabcontrol.SelectedIndex = tabPage1.TabIndex
+                tabcontrol.SelectedTab = tabPage1
                 '-----------------------------------------
                 Dim nuevo_alojamiento As Nuevo_Alojamiento
                 nuevo_alojamiento = New Nuevo_Alojamiento
@@ -185,7 +185,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Alojamientos" Then
-                        Dim indice As String = tp.TabIndex
+                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
                         tabcontrol.SelectedIndex = indice
                     End If
                 Next
@@ -216,7 +216,7 @@ Partial Public Class SeleccionPersonal
                 'añadimos el tabpage al tabcontrol
                 tabcontrol.TabPages.Add(tabPage1)
                 'nos situamos en la nueva pestaña
-                tabcontrol.SelectedIndex = tabPage1.TabIndex
+                tabcontrol.SelectedTab = tabPage1
                 '-----------------------------------------
                 Dim frm As Vehiculos
                 frm = New Vehiculos
@@ -233,7 +233,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Vehiculos" Then
-                        Dim indice As String = tp.TabIndex
+                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
                         tabcontrol.SelectedIndex = indice
                     End If
                 Next
@@ -268,7 +268,7 @@ Partial Public Class SeleccionPersonal
                 'añadimos el tabpage al tabcontrol
                 tabcontrol.TabPages.Add(tabPage1)
                 'nos situamos en la nueva pestaña
-                tabcontrol.SelectedIndex = tabPage1.TabIndex
+                tabcontrol.SelectedTab = tabPage1
                 '-----------------------------------------
                 Dim frm As Alta
                 frm = New Alta
@@ -288,7 +288,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Altas" Then
-                        Dim indice As String = tp.TabIndex
+                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
                         tabcontrol.SelectedIndex = indice
                     End If
                 Next
@@ -320,7 +320,7 @@ Partial Public Class SeleccionPersonal
                 'añadimos el tabpage al tabcontrol
                 tabcontrol.TabPages.Add(tabPage1)
                 'nos situamos en la nueva pestaña
-                tabcontrol.SelectedIndex = tabPage1.TabIndex
+                tabcontrol.SelectedTab = tabPage1
                 '-----------------------------------------
                 Dim frm As Baja
                 frm = New Baja
@@ -340,7 +340,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Bajas" Then
-                        Dim indice As String = tp.TabIndex
+                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
                         tabcontrol.SelectedIndex = indice
                     End If
                 Next
@@ -371,7 +371,7 @@ Partial Public Class SeleccionPersonal
                 'añadimos el tabpage al tabcontrol
                 tabcontrol.TabPages.Add(tabPage1)
                 'nos situamos en la nueva pestaña
-                tabcontrol.SelectedIndex = tabPage1.TabIndex
+                tabcontrol.SelectedTab = tabPage1
                 '-----------------------------------------
                 Dim frm As Incidencias
                 frm = New Incidencias
@@ -393,7 +393,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Incidencias" Then
-                        Dim indice As String = tp.TabIndex
+                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
                         tabcontrol.SelectedIndex = indice
                     End If
                 Next
@@ -425,7 +425,7 @@ Partial Public Class SeleccionPersonal
                 'añadimos el tabpage al tabcontrol
                 tabcontrol.TabPages.Add(tabPage1)
                 'nos situamos en la nueva pestaña
-                tabcontrol.SelectedIndex = tabPage1.TabIndex
+                tabcontrol.SelectedTab = tabPage1
                 '-----------------------------------------
                 Dim frm As Consultas_llamadas
                 frm = New Consultas_llamadas
@@ -445,7 +445,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Consultas_llamadas" Then
-                        Dim indice As String = tp.TabIndex
+                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
                         tabcontrol.SelectedIndex = indice
                     End If
                 Next
@@ -478,7 +478,7 @@ Partial Public Class SeleccionPersonal
                 'añadimos el tabpage al tabcontrol
                 tabcontrol.TabPages.Add(tabPage1)
                 'nos situamos en la nueva pestaña
-                tabcontrol.SelectedIndex = tabPage1.TabIndex
+                tabcontrol.SelectedTab = tabPage1
                 '-----------------------------------------
                 Dim frm As blockNotas
                 frm = New blockNotas
@@ -498,7 +498,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "blockNotas" Then
-                        Dim indice As String = tp.TabIndex
+                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
                         tabcontrol.SelectedIndex = indice
                     End If
                 Next
@@ -530,7 +530,7 @@ Partial Public Class SeleccionPersonal
                 'añadimos el tabpage al tabcontrol
                 tabcontrol.TabPages.Add(tabPage1)
                 'nos situamos en la nueva pestaña
-                tabcontrol.SelectedIndex = tabPage1.TabIndex
+                tabcontrol.SelectedTab = tabPage1
                 '-----------------------------------------
                 Dim frm As Consultas_reservas
                 frm = New Consultas_reservas
@@ -550,7 +550,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Consultar Personal Disponible" Then
-                        Dim indice As String = tp.TabIndex
+                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
                         tabcontrol.SelectedIndex = indice
                     End If
                 Next
@@ -581,7 +581,7 @@ Partial Public Class SeleccionPersonal
                 'añadimos el tabpage al tabcontrol
                 tabcontrol.TabPages.Add(tabPage1)
                 'nos situamos en la nueva pestaña
-                tabcontrol.SelectedIndex = tabPage1.TabIndex
+                tabcontrol.SelectedTab = tabPage1
                 '-----------------------------------------
                 Dim frm As Puntuaciones
                 frm = New Puntuaciones
@@ -602,7 +602,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Puntuaciones" Then
-                        Dim indice As String = tp.TabIndex
+                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
                         tabcontrol.SelectedIndex = indice
                     End If
                 Next
@@ -634,7 +634,7 @@ Partial Public Class SeleccionPersonal
                 'añadimos el tabpage al tabcontrol
                 tabcontrol.TabPages.Add(tabPage1)
                 'nos situamos en la nueva pestaña
-                tabcontrol.SelectedIndex = tabPage1.TabIndex
+                tabcontrol.SelectedTab = tabPage1
                 '-----------------------------------------
                 Dim frm As Permisos
                 frm = New Permisos
@@ -655,7 +655,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Permisos" Then
-                        Dim indice As String = tp.TabIndex
+                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
                         tabcontrol.SelectedIndex = indice
                     End If
                 Next
