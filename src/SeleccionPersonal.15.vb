@@ -79,7 +79,7 @@ Partial Public Class SeleccionPersonal
         End If
 
         Dim form_comision_per As New Listado
-        form_comision_per.TopLevel = False
+        form_comision_per.TopLevel = True
         form_comision_per._auth_id = _auth_id
         form_comision_per._permisos = _permisos
         form_comision_per.id_asunto_ = id_asunto_
@@ -215,7 +215,7 @@ window w as (PARTITION BY l.cod_empleado), w1 as (PARTITION BY l.cod_empleado, l
             For Each boton_obra As Button In ObtenerControles(Of Button)(tlp_contenedor)
                 If boton_obra.Name.Contains("fin_obra") Then
                     If boton_obra.Text.Contains("_") Then
-                        boton_obra.Text = "Fin_obra" & fin_obra
+                        boton_obra.Text = "Fin_obra_" & fin_obra
                     End If
                 End If
             Next
@@ -279,6 +279,12 @@ window w as (PARTITION BY l.cod_empleado), w1 as (PARTITION BY l.cod_empleado, l
                     If respuestaNo = MsgBoxResult.Yes Then
                         conscapt.ejecutar_insert("INSERT INTO cptcn_autorizacion_coincidir_periodo (e_crear, f_crear, id_proceso_seleccion, cod_empleado, inicio, fin, respuesta) 
 VALUES(" & _auth_id & ", Now(), " & proceso_seleccion & ", " & empleado & ", '" & MySqlHelper.EscapeString(inicio_obra) & "', '" & MySqlHelper.EscapeString(fin_obra) & "', 'Yes')")
+                        If listadosDeterminado.Count > 0 Then
+                            hastListadosDeterminado("total_proc_sel") = CType(listadosDeterminado(0), Hashtable)("total_proc_sel")
+                        End If
+                        If htListados.Count > 0 Then
+                            hastListadosDeterminado("total_jornada") = CType(htListados(0), Hashtable)("total_jornada")
+                        End If
                         If hastListadosDeterminado("total_proc_sel") = 100 Then
                             MsgBox("No puede asignar mas del 100% de jornada en el periodo indicado")
                             Exit Sub
@@ -296,6 +302,9 @@ VALUES(" & _auth_id & ", Now(), " & proceso_seleccion & ", " & empleado & ", '" 
 VALUES(" & _auth_id & ", Now(), " & proceso_seleccion & ", " & empleado & ", '" & MySqlHelper.EscapeString(inicio_obra) & "', '" & MySqlHelper.EscapeString(fin_obra) & "', 'No')")
                         Exit Sub
                     End If
+                Else
+                    insertar_listado(0, listado, empleado, proceso_seleccion, subperiodo, inicio_obra, fin_obra, turno, categoria, subcapitulo, jornada, vinculacion, reserva, estado_listado)
+                    actualizar_elemento_ficha_individual(12)
                 End If
 
             Else
