@@ -57,11 +57,12 @@ tipo_periodo & ", " &
         Dim coincidir_listado_periodo As Boolean = False
         Dim cont As Integer = 0
 
-        ' This flags a match when inicio or fin falls inside a row's range, with both ends
+        ' This flags a match when the period overlaps a row's range, with both ends
         ' inclusive. An empty table returns False.
         For Each row In dt.Rows
             If (inicio >= row("inicio") And inicio <= row("fin")) Or
-                (fin >= row("inicio") And fin <= row("fin")) Then
+                (fin >= row("inicio") And fin <= row("fin")) Or
+                (inicio <= row("inicio") And fin >= row("fin")) Then
                 cont = 1
             End If
         Next
@@ -140,7 +141,7 @@ tipo_periodo & ", " &
 
         ' GROUP BY on the filtered process leaves at most one row, and its dates become the
         ' lodging period.
-        Dim check_existe_consulta As String = "SELECT l.id_listado, l.inicio, l.fin FROM cptcn_listados as l WHERE l.f_eliminar IS NULL AND l.cod_empleado = " & cod_empleado & " AND l.id_proceso_seleccion = " & id_proceso_seleccion & " GROUP BY l.id_proceso_seleccion"
+        Dim check_existe_consulta As String = "SELECT MIN(l.id_listado) AS id_listado, MIN(l.inicio) AS inicio, MAX(l.fin) AS fin FROM cptcn_listados as l WHERE l.f_eliminar IS NULL AND l.cod_empleado = " & cod_empleado & " AND l.id_proceso_seleccion = " & id_proceso_seleccion & " GROUP BY l.id_proceso_seleccion"
 
         Dim existe_registro As Boolean = existe_consulta(check_existe_consulta)
 
