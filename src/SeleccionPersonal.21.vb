@@ -225,11 +225,11 @@ Partial Public Class SeleccionPersonal
             Dim nodos As List(Of TreeNode) = FlattenBreadth(padre)
 
             For Each n As TreeNode In nodos
-                nodo_resultante = n
-                Dim texto As String = nodo_resultante.Name
+                Dim texto As String = n.Name
 
                 ' This matches on Name (the key), not on the text shown.
                 If texto = nombre Then
+                    nodo_resultante = n
                     trw.SelectedNode = nodo_resultante
                     Exit For
                 End If
@@ -350,11 +350,12 @@ Partial Public Class SeleccionPersonal
 
 
                 Dim padre As TreeNode = n
-                Dim texto_padre As String = nodoSeleccionado.Text
+                Dim texto_padre As String = padre.Text
                 texto_padre = LCase(texto_padre)
 
                 If texto_padre = txt_buscar Then
                     nodo_a_devolver = n
+                    Exit For
                 Else
                     Dim nodo_no_existe = New TreeNode
                     nodo_no_existe.Name = "no_existe"
@@ -506,7 +507,7 @@ Partial Public Class SeleccionPersonal
                 End If
             Next
 
-            caja_texto.Text = cod_empl
+            If Not IsNothing(caja_texto) Then caja_texto.Text = cod_empl
 
             Exit Sub
 
