@@ -75,7 +75,7 @@ Partial Public Class SeleccionPersonal
 
                 Dim incorporarse As String = cls_puente.consulta_string("SELECT incorporado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_listado = " & id_listado, "incorporado")
 
-                If incorporarse = 1 Then ' si valor = 1 se pone en null, es decir, se quita "incorporado" del candidato
+                If incorporarse = "1" Then ' si valor = 1 se pone en null, es decir, se quita "incorporado" del candidato
                     incorporarse = ""
                 Else
                     'si valor es distinto de 1 = null, se pone 1, es decir se incorpora el candidato
