@@ -109,7 +109,7 @@ Partial Public Class SeleccionPersonal
         ' Controls are removed from the last to the first so the remaining indices stay valid
         ' while the collection shrinks.
         For n = sc.Panel1.Controls.Count - 1 To 0 Step -1 'Borrar controles en panel1
-            Dim objeto = sc.Panel1.Controls(n) : sc.Panel1.Controls.Remove(objeto)
+            Dim objeto = sc.Panel1.Controls(n) : sc.Panel1.Controls.Remove(objeto) : objeto.Dispose()
         Next
 
         sc_mostrar = New SplitContainer
