@@ -15,6 +15,8 @@ Partial Public Class SeleccionPersonal
         For i = spc_panel_count To 0 Step -1
             Dim uc = spc.Panel2.Controls(i)
             spc.Panel2.Controls.Remove(uc)
+            ' Disposed after the current event, since Modificar_proceso still reads the old grid's rows.
+            BeginInvoke(New MethodInvoker(AddressOf uc.Dispose))
         Next
 
         Dim tlp_ficha_personal As New TableLayoutPanel
@@ -142,7 +144,7 @@ Partial Public Class SeleccionPersonal
             ' The tag keeps the number of buttons in this filter.
             tlp_filtro.Tag = dt_botones.Rows.Count
 
-            For i2 = 0 To tlp_filtro.RowCount - 1
+            For i2 = 0 To tlp_filtro.ColumnCount - 1
                 Dim ancho_ As Integer = tlp.Width / tlp_filtro.ColumnCount
                 tlp_filtro.ColumnStyles.Add(New ColumnStyle(SizeType.Absolute, ancho_))
             Next
@@ -254,9 +256,9 @@ Partial Public Class SeleccionPersonal
 
     Public Sub rightbutton_menu_candidatos(sender As DataGridView, e As DataGridViewCellMouseEventArgs)
         Dim leeringcode = "Generar estructura"
+        If e.Button <> MouseButtons.Right OrElse e.RowIndex < 0 Then Exit Sub
         Dim panelconfig As New Panel_Inicio
-        ' This runs on every mouse click in the grid, before the button is checked, so permissions
-        ' are reloaded and a user without access sees the message on left clicks too.
+        ' Permissions are reloaded on each right click on a row, before the menu is built.
         _permisos_cptcn = panelconfig.recuperar_permisos_cptcn(_auth_id)
 
         If Not _permisos_cptcn.Contains(leeringcode) Then
@@ -273,6 +275,7 @@ Partial Public Class SeleccionPersonal
             cod_empleado_estructura = sender.Rows(e.RowIndex).Cells("codigo").Value
 
             Dim aceptar_menus As New ContextMenuStrip
+            AddHandler aceptar_menus.Closed, Sub() BeginInvoke(New MethodInvoker(AddressOf aceptar_menus.Dispose))
             Dim tipo_documento_item As New ToolStripMenuItem
             tipo_documento_item.Text = "Añadir a proceso"
 
