@@ -63,7 +63,7 @@ Partial Public Class SeleccionPersonal
                         Next
                         boton_temp.Text = nuevo_titulo
                     End If
-                ElseIf boton_temp.Parent.Parent.Text = "EMPLEADO_VACIO" Then
+                ElseIf boton_temp.Parent.Parent.Text = "EMPLEADO_VACIO" And boton_temp.Text = boton.Text And boton_temp.Name = boton.Name Then
                     Dim cant As String = InputBox("¿Cuantos empleados quiere insertar?", "INSERTAR EMPLEADOS VACIOS", "")
                     If IsNumeric(cant) Then 'Es un numero
                         Dim t As Integer = Integer.Parse(cant)
@@ -238,7 +238,7 @@ Partial Public Class SeleccionPersonal
                     row.Cells("est_fabricacion").Style.BackColor = Color.Red
                 ElseIf est_fab = "trat_term" Then
                     row.Cells("est_fabricacion").Style.BackColor = Color.Salmon
-                ElseIf "pendiente pintura, enviado a pintura, en pintura, recogido de pintura, pintar en campo, pintad@".Contains(est_fab) Then
+                ElseIf Not String.IsNullOrEmpty(est_fab) AndAlso "pendiente pintura, enviado a pintura, en pintura, recogido de pintura, pintar en campo, pintad@".Contains(est_fab) Then
                     row.Cells("est_fabricacion").Style.BackColor = Color.Aqua
                 ElseIf est_fab = "liberad@" Then
                     row.Cells("est_fabricacion").Style.BackColor = Color.PaleGreen
