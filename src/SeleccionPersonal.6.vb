@@ -38,7 +38,7 @@ Partial Public Class SeleccionPersonal
             Next
         Next
 
-        If var_nombpe = "" Then
+        If var_nombpe = "" Or var_nombpe = "Introduce nombre" Then
             MsgBox("El nombre introducido o el asunto no es válido, proceso cancelado", , "NOMBRE NUEVO")
             Exit Sub
         Else
@@ -171,7 +171,7 @@ Partial Public Class SeleccionPersonal
         Else
             For Each tb As TabPage In tbc_datos.TabPages
                 If tb.Name = tag_elemento_general & "#" & cod_proceso_seleccion Then
-                    Dim tbc_idx As String = tb.TabIndex
+                    Dim tbc_idx As String = tbc_datos.TabPages.IndexOf(tb)
                     tbc_datos.SelectedIndex = tbc_idx
                 End If
             Next
