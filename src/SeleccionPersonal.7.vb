@@ -13,10 +13,10 @@ Partial Public Class SeleccionPersonal
         Dim cod_elemento_secundario As Integer = sender.Tag
         Dim id_proceso_seleccion As Integer
         ' The process id is the part of the selected tab page's name before the first "#". If no
-        ' page's TabIndex equals SelectedIndex, the id stays 0.
+        ' page is selected, the id stays 0.
         For Each tpnuevo As TabPage In tcinicio.TabPages
             With tpnuevo
-                If .TabIndex = tcinicio.SelectedIndex Then
+                If tpnuevo Is tcinicio.SelectedTab Then
                     id_proceso_seleccion = .Name.Split("#")(0)
                 End If
             End With
@@ -146,7 +146,7 @@ Partial Public Class SeleccionPersonal
 
                     For Each ctrl As Control In ObtenerControles(Of Button)(splitprincipal.Panel1)
 
-                        If ctrl.Text.Contains(cod) Then
+                        If ctrl.Name = "bt_" & id_relacion Then
 
                             Dim btn As Button = CType(ctrl, Button)
                             btn.BackColor = Color.PaleGreen
@@ -198,7 +198,7 @@ Partial Public Class SeleccionPersonal
 
                         ' Only rows with requerido = 1 tick a box. Other values leave it as
                         ' created.
-                        If ctrl.Name.Contains(id_relacion) And requerido = 1 Then
+                        If ctrl.Name = "ck_" & id_relacion And requerido = 1 Then
 
                             Dim btn As CheckBox = CType(ctrl, CheckBox)
                             btn.Checked = True
@@ -226,9 +226,9 @@ Partial Public Class SeleccionPersonal
             AddHandler btnsecundario.Click, AddressOf asignar_evento_dinamico_button
 
 
-            tlp.Controls.Add(btnsecundario, 0, col)
-            ' fila counts 0 to 4. On the fifth button it resets and col moves to the next row.
-            If fila <= 3 Then
+            tlp.Controls.Add(btnsecundario, fila, col)
+            ' fila counts 0 to 2. On the third button it resets and col moves to the next row.
+            If fila < 2 Then
                 fila = fila + 1
 
             Else
@@ -294,7 +294,7 @@ Partial Public Class SeleccionPersonal
 
         For Each tpnuevo As TabPage In tcinicio.TabPages
             With tpnuevo
-                If .TabIndex = tcinicio.SelectedIndex Then
+                If tpnuevo Is tcinicio.SelectedTab Then
                     id_proceso_seleccion = .Name.Split("#")(0)
                 End If
             End With
