@@ -56,6 +56,8 @@ Partial Public Class SeleccionPersonal
     Friend WithEvents cargar_arbol_Worker As System.ComponentModel.BackgroundWorker
 
     Public Sub New(ByVal asunto As String, ByVal _auth_id As String, ByVal id_cliente As String, ByVal permisos_cptcn As ArrayList)
+        ' Esta llamada es exigida por el diseñador.
+        InitializeComponent()
         asunto_ = asunto
         Me._auth_id = _auth_id
         ' The string is converted implicitly to Integer, so a non-numeric value throws here.
@@ -209,6 +211,7 @@ Partial Public Class SeleccionPersonal
         RectangleBoton.Width = 20
         RectangleBoton.Height = 20
         e.Graphics.DrawImage(img, RectangleBoton)
+        img.Dispose()
         ' This restores the transform so the rotation set above does not carry over to the next
         ' tab drawn with this Graphics.
         e.Graphics.ResetTransform()
