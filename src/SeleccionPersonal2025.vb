@@ -64,6 +64,7 @@ Partial Public Class SeleccionPersonal
         For i As Integer = spc_superior.Panel1.Controls.Count - 1 To 0 Step -1
             Dim control = spc_superior.Panel1.Controls(i)
             spc_superior.Panel1.Controls.Remove(control)
+            control.Dispose()
         Next
 
 
@@ -373,6 +374,8 @@ Partial Public Class SeleccionPersonal
                 End If
             End With
         Next
+        tp_activo = TC_inicio.SelectedTab
+        If tp_activo Is Nothing Then Exit Sub
 
         ' The Name part before "#" must convert to an Integer. It comes from pestaña_num in
         ' añadir_pestaña_tabcontrol.
