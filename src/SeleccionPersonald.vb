@@ -26,7 +26,7 @@ Partial Public Class SeleccionPersonal
 
                 ' The reserve check runs after striping, so a reserved row ("1") turns Orange over
                 ' its stripe; a null cell compares unequal to "1" and keeps the stripe.
-                Dim valor As String = row.Cells("reserva").Value
+                Dim valor As String = Convert.ToString(row.Cells("reserva").Value)
                 If valor = "1" Then
                     row.DefaultCellStyle.BackColor = Color.Orange
                 End If
@@ -55,7 +55,7 @@ Partial Public Class SeleccionPersonal
 
                 ' Same as the reserve colouring: a listed candidate's DodgerBlue replaces the
                 ' stripe colour set just above.
-                Dim valor As String = row.Cells("listado").Value
+                Dim valor As String = Convert.ToString(row.Cells("listado").Value)
                 If valor = "1" Then
                     row.DefaultCellStyle.BackColor = Color.DodgerBlue
                 End If
@@ -233,11 +233,12 @@ Partial Public Class SeleccionPersonal
             conexion.abrirConexion()
         End If
 
+        Try
         For Each row In Datagridview_principal.SelectedRows
             Dim codigo As Integer = Datagridview_principal.Rows(row.Index).Cells(cod_dtg).Value
             ' The code cell as currently shown in the grid is written back for the row keyed by
             ' its id; a null cell is stored as an empty string.
-            Dim id As String = Datagridview_principal.Rows(row.Index).Cells(cod_tabla_principal).Value
+            Dim id As String = Convert.ToString(Datagridview_principal.Rows(row.Index).Cells(cod_tabla_principal).Value)
             Using comando As New MySqlCommand("UPDATE " & tabla_principal & " SET " & cod_tabla_principal & " = @valor WHERE " & cod_dtg & " = @codigo", conexion.conexion)
                 comando.Parameters.AddWithValue("@valor", If(id, ""))
                 comando.Parameters.AddWithValue("@codigo", codigo)
@@ -245,7 +246,9 @@ Partial Public Class SeleccionPersonal
             End Using
         Next
 
-        conexion.cerrarConexion()
+        Finally
+            conexion.cerrarConexion()
+        End Try
 
         ' The tab's Name is passed as pestaña_num, which actualizar_grid_captacion splits to find
         ' its number.
@@ -367,7 +370,11 @@ Partial Public Class SeleccionPersonal
                                     cargar_combobox(cbx, consulta)
                                     ' The previous person is restored; otherwise the combo falls
                                     ' back to column 1 of the first row returned.
-                                    cbx.SelectedValue = IIf(id_persona = -1, consulta.Rows(0).Item(1).ToString, id_persona)
+                                    If id_persona <> -1 Then
+                                        cbx.SelectedValue = id_persona
+                                    ElseIf consulta.Rows.Count > 0 Then
+                                        cbx.SelectedValue = consulta.Rows(0).Item(1).ToString
+                                    End If
                                 End If
                             Next
                         End If
