@@ -85,7 +85,7 @@ Public Class UILogManager
 
         ' Limitar cantidad de mensajes
         If _contenedor.Controls.Count > _maxMensajes Then
-            _contenedor.Controls.RemoveAt(0)
+            _contenedor.Controls(0).Dispose()
         End If
 
         ' The newest message stays in view after each addition.
@@ -97,10 +97,16 @@ Public Class UILogManager
     ' =============================
     Public Sub Limpiar()
         If _contenedor.InvokeRequired Then
-            _contenedor.Invoke(Sub() _contenedor.Controls.Clear())
+            _contenedor.Invoke(Sub() LiberarControles())
         Else
-            _contenedor.Controls.Clear()
+            LiberarControles()
         End If
+    End Sub
+
+    Private Sub LiberarControles()
+        For i As Integer = _contenedor.Controls.Count - 1 To 0 Step -1
+            _contenedor.Controls(i).Dispose()
+        Next
     End Sub
 
     Public Sub Separador(Optional titulo As String = "")
