@@ -189,10 +189,14 @@ Public Class Vehiculos
         Dim tabla = New DataTable()
         Dim conn As Conexion = New Conexion
         If Not conn.isOpen Then conn.abrirConexion()
-        Dim da As New MySqlDataAdapter(sql, conn.conexion)
-        tabla.Clear()
-        da.Fill(tabla)
-        conn.cerrarConexion()
+        Try
+            Using da As New MySqlDataAdapter(sql, conn.conexion)
+                tabla.Clear()
+                da.Fill(tabla)
+            End Using
+        Finally
+            conn.cerrarConexion()
+        End Try
         Return tabla
     End Function
 
