@@ -22,6 +22,7 @@ Public Class autenticarLDAP
             'buscamos el ou segun el email
             Dim listaemails() As String = Strings.Split(email, "@")
             Dim listadominios() As String = Strings.Split(listaemails(1), ".")
+            If listadominios.Length < 2 Then Return False
             ou = "dc=" & listadominios(0) & ",dc=" & listadominios(1)
 
             'sacamo el usuario
@@ -33,6 +34,8 @@ Public Class autenticarLDAP
         End If
 
         Dim usuario As String = "uid=" & u & ",ou=people," & ou
+
+        If String.IsNullOrEmpty(contrasena) Then Return False
 
         Dim entry = New DirectoryEntry("LDAP://" & dominio, usuario, contrasena, AuthenticationTypes.None)
 
@@ -59,6 +62,7 @@ Public Class autenticarLDAP
             cnx.cerrarConexion()
 
         Catch ex As Exception
+            validado = False
             Return False
         Finally
             cnx.cerrarConexion()
