@@ -70,6 +70,7 @@ Public Class dgv_paginado
 
         ' Returning before paginar avoids CopyToDataTable, which throws when there are no rows.
         If dt_copy.Rows.Count = 0 Then
+            dgv_datos.DataSource = dt_copy
             Exit Sub
         Else
             dgv_datos.DataSource = paginar(dt_copy)
@@ -83,7 +84,9 @@ Public Class dgv_paginado
         lb_pagina.Text = pagina + 1
 
         ' Order by ColumnName1 DESC or ASC 
-        dt1.DefaultView.Sort = cb_ordenar.Text & asc_desc
+        If cb_ordenar.Text <> "" Then
+            dt1.DefaultView.Sort = cb_ordenar.Text & asc_desc
+        End If
 
         ' Sorts through the view first, then takes one page: with 300 per page, index 2 yields
         ' rows 601 to 900. pagina must stay below total_paginas, since CopyToDataTable throws on
@@ -111,7 +114,7 @@ Public Class dgv_paginado
     End Sub
 
     Private Sub bt_siguiente_Click(sender As Object, e As EventArgs) Handles bt_siguiente.Click
-        If lb_pagina.Text = total_paginas Then
+        If pagina + 1 >= total_paginas Then
             Exit Sub
         Else
             pagina += 1
@@ -149,8 +152,8 @@ Public Class dgv_paginado
 
     Private Sub tb_registros_pg_LostFocus(sender As Object, e As EventArgs) Handles tb_registros_pg.LostFocus
 
-        ' An empty box falls back to the default of 300.
-        If tb_registros_pg.TextLength = 0 Then
+        ' An empty box or a zero falls back to the default of 300.
+        If tb_registros_pg.TextLength = 0 OrElse Val(tb_registros_pg.Text) = 0 Then
             registros_pagina = 300
 
         Else
@@ -180,8 +183,8 @@ Public Class dgv_paginado
 
         pagina = 0
 
-        ' cargar_datos exits on zero rows without touching the grid, so this assignment is what
-        ' shows an empty result when nothing matches.
+        ' The search result is shown here first; cargar_datos then pages it, or shows it empty
+        ' when nothing matches.
         dgv_datos.DataSource = GetFiltroDatagrid(dt_copy, sender)
 
         cargar_datos(dt_copy, formato, 1)
@@ -238,9 +241,9 @@ Public Class dgv_paginado
 
                     If column.DataType = System.Type.GetType("System.String") Then
                         If q_colums = 0 Then
-                            bloque_colum = colum_temp & " like '%" & valor_temp & "%'"
+                            bloque_colum = "[" & colum_temp & "]" & " like '%" & valor_temp & "%'"
                         Else
-                            bloque_colum = bloque_colum & " or " & colum_temp & " like '%" & valor_temp & "%'"
+                            bloque_colum = bloque_colum & " or [" & colum_temp & "]" & " like '%" & valor_temp & "%'"
                         End If
                         q_colums = q_colums + 1
                     End If
@@ -259,9 +262,9 @@ Public Class dgv_paginado
 
                     If column.DataType = System.Type.GetType("System.String") Then
                         If q_colums = 0 Then
-                            bloque_colum = colum_temp & " like '%" & valor_temp & "%'"
+                            bloque_colum = "[" & colum_temp & "]" & " like '%" & valor_temp & "%'"
                         Else
-                            bloque_colum = bloque_colum & " or " & colum_temp & " like '%" & valor_temp & "%'"
+                            bloque_colum = bloque_colum & " or [" & colum_temp & "]" & " like '%" & valor_temp & "%'"
                         End If
                         q_colums = q_colums + 1
 
@@ -348,13 +351,13 @@ Public Class dgv_paginado
                 Select Case tipodato
                     Case "System.Byte"
                         hsh.Add("tipo_dato", "string")
-                    Case "System.Short"
+                    Case "System.Short", "System.Int16"
                         hsh.Add("tipo_dato", "integer")
                     Case "System.Integer"
                         hsh.Add("tipo_dato", "integer")
                     Case "System.Int32"
                         hsh.Add("tipo_dato", "integer")
-                    Case "System.Long"
+                    Case "System.Long", "System.Int64"
                         hsh.Add("tipo_dato", "integer")
                     Case "System.UInt16"
                         hsh.Add("tipo_dato", "integer")
@@ -475,8 +478,8 @@ Public Class dgv_paginado
                 If IsNumeric(tb.Name.Split("_")(1)) = True Then
                     Dim numero_filtro As Integer = tb.Name.Split("_")(1)
                     If numero_filtro > n_filtro Then
-                        tb.Name = tb.Name.Replace(numero_filtro, n_filtro)
-                        tlp_editar_filtros.SetColumn(tb, n_filtro)
+                        tb.Name = tb.Name.Replace(numero_filtro, numero_filtro - 1)
+                        tlp_editar_filtros.SetColumn(tb, numero_filtro - 1)
                     End If
                 End If
             Next
@@ -623,6 +626,7 @@ Public Class dgv_paginado
 
         ' Clearing always restores the full original data.
         dt_copy = dt_original.Copy
+        dt_filtrar = dt_original.Copy
         cargar_datos(dt_copy, formato, 1)
 
     End Sub
@@ -648,6 +652,8 @@ Public Class dgv_paginado
                     MsgBox("Filtros vacios. Operacion cancelada")
                     dt_copy = dt_original.Copy
                     dt_filtrar = dt_copy.Copy
+                    pagina = 0
+                    cargar_datos(dt_copy, formato, 1)
                     Exit Sub
                 End If
 
