@@ -96,11 +96,13 @@ Partial Public Class empleados_para_proceso
 
         ' Both TextChanged handlers run in the order they are added, so the autocomplete handler
         ' runs before limpiar.
-        AddHandler tb_buscar_empleado.TextChanged, AddressOf cargar_empleados.tb_TextChanged
-        AddHandler tb_buscar_empleado.TextChanged, AddressOf limpiar
-        AddHandler tb_buscar_empleado.Click, AddressOf cargar_empleados.input_Click
-        AddHandler tb_buscar_empleado.GotFocus, AddressOf cargar_empleados.input_Click
-        AddHandler lbx_buscar_empleado.KeyUp, AddressOf cargar_empleados.lista_autocomplete_KeyUp
+        Me.Invoke(New MethodInvoker(Sub()
+                                        AddHandler tb_buscar_empleado.TextChanged, AddressOf cargar_empleados.tb_TextChanged
+                                        AddHandler tb_buscar_empleado.TextChanged, AddressOf limpiar
+                                        AddHandler tb_buscar_empleado.Click, AddressOf cargar_empleados.input_Click
+                                        AddHandler tb_buscar_empleado.GotFocus, AddressOf cargar_empleados.input_Click
+                                        AddHandler lbx_buscar_empleado.KeyUp, AddressOf cargar_empleados.lista_autocomplete_KeyUp
+                                    End Sub))
 
     End Sub
     Private Sub bt_seleccionar_empleado_Click(sender As Object, e As EventArgs) Handles bt_seleccionar_empleado.Click
@@ -193,8 +195,11 @@ Partial Public Class empleados_para_proceso
         End If
 
         ' The node name is the text between the first and second ")". For example "(12) Nombre"
-        ' gives " Nombre" with its leading space. The text must contain a ")" or indexing element
-        ' 1 throws.
+        ' gives " Nombre" with its leading space. Text without a ")" is rejected first.
+        If Not tb_buscar_empleado.Text.Contains(")") Then
+            MsgBox("No hay datos para añadir al proceso de selección")
+            Exit Sub
+        End If
         Dim nombre_nodo As String = tb_buscar_empleado.Text.Split(")")(1)
         Dim id_dato_crear_nodo As String = crear_y_localizar_nodo.id_dato(tb_buscar_empleado.Text)
 
