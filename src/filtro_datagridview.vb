@@ -42,6 +42,7 @@ Public Class filtro_datagridview
                     Next
                     i = dtg.ColumnCount
                     For Each row As DataGridViewRow In dtg.Rows
+                        If row.IsNewRow Then Continue For
                         drow = dtb.NewRow
                         For j = 0 To i - 1
                             drow(j) = row.Cells(j).Value
