@@ -153,6 +153,9 @@ Partial Public Class Alojamientos
     Sub hoteles(sender As DataGridView, e As DataGridViewCellEventArgs)
         Dim dtg As New DataGridView
         dtg = sender
+        If e.RowIndex < 0 Then
+            Exit Sub
+        End If
         Dim id_hotel_ As Integer = dtg.Rows(e.RowIndex).Cells("id_hotel").Value
         Dim cod_hotel As String = dtg.Rows(e.RowIndex).Cells("cod_hotel").Value
 

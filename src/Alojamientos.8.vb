@@ -306,6 +306,9 @@ LEFT JOIN cptcn_tipos_habitacion_pax as th ON th.id_tipo_habitacion_pax=t.id_tip
     Public Sub recuperar_reserva(ByVal sender As DataGridView, ByVal e As DataGridViewCellEventArgs)
         Dim raw_dg As New DataGridView
         raw_dg = sender
+        If e.RowIndex < 0 Then
+            Exit Sub
+        End If
         Dim num As Integer
         ' The grid must have a column named Numero.
         num = raw_dg.Rows(e.RowIndex).Cells("Numero").Value

@@ -127,7 +127,7 @@ WITH jr AS (WITH d as (SELECT d.id_delegacion, d.delegacion FROM delegaciones as
 					LEFT JOIN cuentas_cotizacion as ccc on ccc.id_cuenta_cotizacion=cc.id_cuenta_cotizacion WHERE hc.f_alta = (SELECT MAX(hc2.f_alta) As fecha FROM historico_contratos AS hc2 
 					WHERE hc2.cod_empleado = hc.cod_empleado)),
 		hc as (SELECT hc.* FROM historico_contratos as hc INNER JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_cotizacion and cc.cod_empresa = 100 
-INNER JOIN (SELECT id_historico_contrato, max(f_alta) as ult_alta, cod_empleado FROM historico_contratos GROUP BY cod_empleado) as a on a.id_historico_contrato=hc.id_historico_contrato)
+INNER JOIN (SELECT max(f_alta) as ult_alta, cod_empleado FROM historico_contratos GROUP BY cod_empleado) as a on a.cod_empleado=hc.cod_empleado and a.ult_alta=hc.f_alta)
 SELECT DISTINCT e.cod_empleado, 
 IFNULL(d_jr.delegacion, IFNULL(d_dom.delegacion, IFNULL(d_g.delegacion, d_cc.delegacion))) as delegacion, 
 IFNULL(d_jr.id_delegacion, IFNULL(d_dom.id_delegacion, IFNULL(d_g.id_delegacion, d_cc.id_delegacion))) as id_delegacion, 
@@ -174,7 +174,7 @@ INNER JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_coti
                 Dim dt_cc = cc.consulta_datatable("SELECT cc.id_centro_cotizacion, cc.centro_cotizacion, ccc.num_cuenta_cotizacion FROM centros_cotizacion as cc 
 LEFT JOIN cuentas_cotizacion as ccc on ccc.id_cuenta_cotizacion=cc.id_cuenta_cotizacion WHERE id_centro_cotizacion = " & id_cc)
                 For Each row In dt_cc.Rows
-                    tb_ccc.Text = row("num_cuenta_cotizacion")
+                    tb_ccc.Text = row("num_cuenta_cotizacion").ToString()
                 Next
             End If
             ' The id is stored even when not numeric, so the non-empty check in bt_nueva_solicitud

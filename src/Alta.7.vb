@@ -41,7 +41,11 @@ Partial Public Class Alta
         tb_nombre_empleado.Text = nombre
         tb_nif.Text = nif
         tb_naf.Text = naf
-        dtp_f_nacimiento.Value = f_nacimiento
+        If f_nacimiento = "" Then
+            dtp_f_nacimiento.ResetText()
+        Else
+            dtp_f_nacimiento.Value = f_nacimiento
+        End If
         ' The picker is switched to the short format before the date is assigned, so the new value
         ' shows as a date only.
         dtp_f_alta.Format = DateTimePickerFormat.Short
@@ -207,13 +211,17 @@ Partial Public Class Alta
 
         Return gb_crear
     End Function
+    Private menu_documentos_anterior As ContextMenuStrip
+
     Public Sub rightbutton_menu_documentos(sender As Object, e As MouseEventArgs)
         Dim enviar As New Enviar_email(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
         Dim boton = New Button
         boton = CType(sender, Button)
         ' The menu opens on a left click only; other buttons do nothing.
         If e.Button = MouseButtons.Left Then
+            If menu_documentos_anterior IsNot Nothing Then menu_documentos_anterior.Dispose()
             Dim cms = New ContextMenuStrip
+            menu_documentos_anterior = cms
             Dim tsm1 = New ToolStripMenuItem()
             tsm1.Text() = "Subir Documento"
             ' Each menu item keeps the button's Tag, so the handler can tell which document button

@@ -190,6 +190,7 @@ WHERE id_dato_solicitud_altabaja = " & id_dato_solicitud_altabaja)
             If Not item.Name = "lb_concopia" Then
                 Dim borrar = CType(item, Label)
                 Me.tlp_concopia.Controls.Remove(borrar)
+                borrar.Dispose()
             End If
         Next
 

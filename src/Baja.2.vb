@@ -166,7 +166,7 @@ Partial Public Class Baja
         ' only returns the employee while a contract is active today in a centre with cod_empresa
         ' 100. Otherwise no row comes back.
         Dim sql_delegacion_empleado_1 As String = "hc as (SELECT hc.* FROM historico_contratos as hc INNER JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_cotizacion and cc.cod_empresa = 100 " & vbNewLine &
-            "INNER JOIN (SELECT id_historico_contrato, max(f_alta) as ult_alta, cod_empleado FROM historico_contratos GROUP BY cod_empleado) as a on a.id_historico_contrato=hc.id_historico_contrato)" & vbNewLine &
+            "INNER JOIN (SELECT max(f_alta) as ult_alta, cod_empleado FROM historico_contratos GROUP BY cod_empleado) as a on a.cod_empleado=hc.cod_empleado and a.ult_alta=hc.f_alta)" & vbNewLine &
             "SELECT DISTINCT e.cod_empleado, " & vbNewLine &
             "IFNULL(d_jr.delegacion, IFNULL(d_dom.delegacion, IFNULL(d_g.delegacion, d_cc.delegacion))) as delegacion, " & vbNewLine &
             "IFNULL(d_jr.id_delegacion, IFNULL(d_dom.id_delegacion, IFNULL(d_g.id_delegacion, d_cc.id_delegacion))) as id_delegacion, " & vbNewLine &

@@ -110,7 +110,7 @@ Partial Public Class empleados_para_proceso
             vbTab & vbTab & vbTab & vbTab & vbTab & "LEFT JOIN cuentas_cotizacion as ccc on ccc.id_cuenta_cotizacion=cc.id_cuenta_cotizacion WHERE hc.f_alta = (SELECT MAX(hc2.f_alta) As fecha FROM historico_contratos AS hc2 " & vbCrLf &
             vbTab & vbTab & vbTab & vbTab & vbTab & "WHERE hc2.cod_empleado = hc.cod_empleado))," & vbCrLf &
             vbTab & vbTab & "hc as (SELECT hc.* FROM historico_contratos as hc INNER JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_cotizacion and cc.cod_empresa = 100 " & vbCrLf &
-            "INNER JOIN (SELECT id_historico_contrato, max(f_alta) as ult_alta, cod_empleado FROM historico_contratos GROUP BY cod_empleado) as a on a.id_historico_contrato=hc.id_historico_contrato)" & vbCrLf &
+            "INNER JOIN (SELECT max(f_alta) as ult_alta, cod_empleado FROM historico_contratos GROUP BY cod_empleado) as a on a.cod_empleado=hc.cod_empleado and a.ult_alta=hc.f_alta)" & vbCrLf &
             "SELECT DISTINCT e.cod_empleado, " & vbCrLf &
             "IFNULL(d_jr.delegacion, IFNULL(d_dom.delegacion, IFNULL(d_g.delegacion, d_cc.delegacion))) as delegacion, " & vbCrLf &
             "IFNULL(pm_jr.puesto, IFNULL(pm_fr.puesto, IFNULL(CONCAT(hc.oficio_gestoria,' ', hc.categoria_gestoria), e.oficio))) as puesto" & vbTab & vbCrLf &
