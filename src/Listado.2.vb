@@ -349,11 +349,11 @@ WHERE e.cod_empleado = " & cod_empleado, "id_delegacion")
             ' the listing row for this process.
             If n.Tag = "1000" Then
                 'update bbdd lista excel
-                id_listado = consultas_captador.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & n.Name & " AND f_eliminar IS NULL", "id_listado")
-                id_listado = consultas_captador.update_insert_select_tabla(dt, "cptcn_listados", "id_listado", id_listado)
+                Dim id_listado_nodo As String = consultas_captador.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & n.Name & " AND f_eliminar IS NULL", "id_listado")
+                id_listado_nodo = consultas_captador.update_insert_select_tabla(dt, "cptcn_listados", "id_listado", id_listado_nodo)
                 ' A returned id of 0 counts as failure and is not added to the count of
                 ' successes.
-                If id_listado <> 0 Then
+                If id_listado_nodo <> 0 Then
                     contador_exito = contador_exito + 1
                 End If
             End If

@@ -67,11 +67,11 @@ Partial Public Class Listado
             ' the query.
             If nodo_em.Tag = "1000" Then
                 ' Only the listing entry not marked deleted (f_eliminar IS NULL) is looked up.
-                id_listado = casacada.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & nodo_em.Name & " AND f_eliminar IS NULL;", "id_listado")
+                Dim id_listado_nodo As String = casacada.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & nodo_em.Name & " AND f_eliminar IS NULL;", "id_listado")
                 ' The looked-up id goes to update_insert_select_tabla and its result replaces
-                ' id_listado; a result of 0 is treated as failure.
-                id_listado = casacada.update_insert_select_tabla(dt_insert, "cptcn_listados", "id_listado", id_listado)
-                If id_listado <> 0 Then
+                ' id_listado_nodo; a result of 0 is treated as failure.
+                id_listado_nodo = casacada.update_insert_select_tabla(dt_insert, "cptcn_listados", "id_listado", id_listado_nodo)
+                If id_listado_nodo <> 0 Then
                     contador_empleados = contador_empleados + 1
                 End If
             End If
@@ -147,11 +147,11 @@ Partial Public Class Listado
         End If
         For Each nodo In lista
             If nodo.Tag = "1000" Then
-                id_listado = casacada.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & nodo.Name & " AND f_eliminar IS NULL;", "id_listado")
-                id_listado = casacada.update_insert_select_tabla(dt_insert, "cptcn_listados", "id_listado", id_listado)
+                Dim id_listado_nodo As String = casacada.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & nodo.Name & " AND f_eliminar IS NULL;", "id_listado")
+                id_listado_nodo = casacada.update_insert_select_tabla(dt_insert, "cptcn_listados", "id_listado", id_listado_nodo)
                 ' The label ends up showing the value read back for the last candidate processed.
-                lb_confirmado.Text = casacada.consulta_string("SELECT confirmado FROM cptcn_listados WHERE id_listado = " & id_listado, "confirmado")
-                If id_listado <> 0 Then
+                lb_confirmado.Text = casacada.consulta_string("SELECT confirmado FROM cptcn_listados WHERE id_listado = " & id_listado_nodo, "confirmado")
+                If id_listado_nodo <> 0 Then
                     contador_empleados = contador_empleados + 1
                 End If
             End If
@@ -209,9 +209,9 @@ Partial Public Class Listado
         Dim contador_empleados As Integer = 0
         For Each nodo In lista
             If nodo.Tag = "1000" Then
-                id_listado = casacada.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & nodo.Name & " AND f_eliminar IS NULL;", "id_listado")
-                id_listado = casacada.update_insert_select_tabla(dt_insert, "cptcn_listados", "id_listado", id_listado)
-                If id_listado <> 0 Then
+                Dim id_listado_nodo As String = casacada.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & nodo.Name & " AND f_eliminar IS NULL;", "id_listado")
+                id_listado_nodo = casacada.update_insert_select_tabla(dt_insert, "cptcn_listados", "id_listado", id_listado_nodo)
+                If id_listado_nodo <> 0 Then
                     contador_empleados = contador_empleados + 1
                 End If
             End If
@@ -352,11 +352,11 @@ Partial Public Class Listado
                 ' baja 0, reserva 1, and confirmado reset to a single space.
                 dt_insert.Rows.Add(baja, reserva, " ", id_estructura_buscado, _auth_id, Now)
 
-                id_listado = casacada.consulta_string("SELECT id_listado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_proceso_seleccion = " & id_proceso_seleccion & " 
+                Dim id_listado_nodo As String = casacada.consulta_string("SELECT id_listado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_proceso_seleccion = " & id_proceso_seleccion & " 
 AND id_estructura = " & id_estructura_buscado, "id_listado")
-                id_listado = casacada.update_insert_select_tabla(dt_insert, "cptcn_listados", "id_listado", id_listado)
+                id_listado_nodo = casacada.update_insert_select_tabla(dt_insert, "cptcn_listados", "id_listado", id_listado_nodo)
                 ' Only candidates whose save returns a non-zero id are counted.
-                If id_listado <> 0 Then
+                If id_listado_nodo <> 0 Then
                     contador_empleados = contador_empleados + 1
                 End If
             End If

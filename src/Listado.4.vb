@@ -110,10 +110,10 @@ Partial Public Class Listado
                 data_listado.Columns.Add("f_crear")
                 data_listado.Rows.Add(baja, reserva, "Baja Listado", id_estructura, _auth_id, Now)
 
-                id_listado = ConsultasCaptador.consulta_string("SELECT id_listado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_proceso_seleccion = " & id_proceso_seleccion & " 
+                Dim id_listado_nodo As String = ConsultasCaptador.consulta_string("SELECT id_listado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_proceso_seleccion = " & id_proceso_seleccion & " 
 AND id_estructura = " & id_estructura, "id_listado")
 
-                id_listado = ConsultasCaptador.update_insert_select_tabla(data_listado, "cptcn_listados", "id_listado", id_listado)
+                id_listado_nodo = ConsultasCaptador.update_insert_select_tabla(data_listado, "cptcn_listados", "id_listado", id_listado_nodo)
 
                 resultado = resultado + 1
             End If
@@ -242,10 +242,10 @@ AND id_estructura = " & id_estructura, "id_listado")
                 data_listado.Columns.Add("f_crear")
                 data_listado.Rows.Add(baja, reserva, "No disponible", id_estructura, _auth_id, Now)
 
-                id_listado = ConsultasCaptador.consulta_string("SELECT id_listado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_proceso_seleccion = " & id_proceso_seleccion & " 
+                Dim id_listado_nodo As String = ConsultasCaptador.consulta_string("SELECT id_listado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_proceso_seleccion = " & id_proceso_seleccion & " 
 AND id_estructura = " & id_estructura, "id_listado")
 
-                id_listado = ConsultasCaptador.update_insert_select_tabla(data_listado, "cptcn_listados", "id_listado", id_listado)
+                id_listado_nodo = ConsultasCaptador.update_insert_select_tabla(data_listado, "cptcn_listados", "id_listado", id_listado_nodo)
 
                 resultado = resultado + 1
             End If
@@ -344,8 +344,8 @@ AND id_estructura = " & id_estructura, "id_listado")
             If node.Tag = "1000" Then
 
                 If node.Name <> "" Then
-                    id_listado = ConsultasCaptador.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & node.Name & " AND f_eliminar IS NULL;", "id_listado")
-                    id_listado = ConsultasCaptador.update_insert_select_tabla(data_listado, "cptcn_listados", "id_listado", id_listado)
+                    Dim id_listado_nodo As String = ConsultasCaptador.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & node.Name & " AND f_eliminar IS NULL;", "id_listado")
+                    id_listado_nodo = ConsultasCaptador.update_insert_select_tabla(data_listado, "cptcn_listados", "id_listado", id_listado_nodo)
                     resultado = resultado + 1
                 Else
                     MsgBox("El empleado ha cambiado la estructura y no está actualizada, cierre el formulario y vuelve a entrar. Puedes copiar las observaciones y pegarlas una vez abierto de nuevo el formulario")

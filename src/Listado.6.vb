@@ -113,10 +113,10 @@ Partial Public Class Listado
 
                 ' Finds the active listing row for this employee in this process.
                 ' update_insert_select_tabla then receives that id and returns the id that ends up
-                ' in id_listado.
-                id_listado = CInt(c.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & CInt(nodo_.Name) & " AND f_eliminar IS NULL;", "id_listado"))
+                ' in id_listado_nodo.
+                Dim id_listado_nodo As Integer = CInt(c.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & CInt(nodo_.Name) & " AND f_eliminar IS NULL;", "id_listado"))
 
-                id_listado = c.update_insert_select_tabla(dt_data, "cptcn_listados", "id_listado", id_listado)
+                id_listado_nodo = c.update_insert_select_tabla(dt_data, "cptcn_listados", "id_listado", id_listado_nodo)
 
                 conta_estructura = conta_estructura + 1
             ElseIf nodo_.Tag = "1000" Then
@@ -266,9 +266,9 @@ WHERE l.f_eliminar IS NULL AND l.conductor LIKE '%#" & id_proceso_seleccion & "#
                 ' employee is skipped and not counted.
                 If nodo_.Name <> "" Then
 
-                    id_listado = CInt(c.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & CInt(nodo_.Name) & " AND f_eliminar IS NULL;", "id_listado"))
+                    Dim id_listado_nodo As Integer = CInt(c.consulta_string("SELECT id_listado FROM cptcn_listados WHERE id_proceso_seleccion = " & id_proceso_seleccion & " AND id_estructura = " & CInt(nodo_.Name) & " AND f_eliminar IS NULL;", "id_listado"))
 
-                    id_listado = c.update_insert_select_tabla(dt_data, "cptcn_listados", "id_listado", id_listado)
+                    id_listado_nodo = c.update_insert_select_tabla(dt_data, "cptcn_listados", "id_listado", id_listado_nodo)
 
                     conta_estructura = conta_estructura + 1
                 Else
