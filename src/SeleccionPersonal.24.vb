@@ -1,5 +1,0 @@
-Partial Public Class SeleccionPersonal
-    Inherits System.Windows.Forms.Form
-
-
-End Class
