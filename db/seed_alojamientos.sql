@@ -1,4 +1,4 @@
--- Semilla del desarrollador "alojamientos" (ids 93000-93999), cargada por db/start.sh después de
+-- Semilla de Alojamientos (ids 93000-93999), cargada por db/start.sh después de
 -- seed.sql. Idempotente: INSERT IGNORE.
 SET NAMES utf8mb4;
 

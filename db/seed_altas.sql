@@ -1,4 +1,4 @@
--- Semilla de las pruebas de Altas (desarrollador "altas", ids 96000-96999). Idempotente.
+-- Semilla de las pruebas de Altas (ids 96000-96999). Idempotente.
 -- Dos empleados con código, contrato en MADRID CENTRO y datos completos para añadirlos a una
 -- solicitud de alta; el primero con categoría superior registrada (OFICIAL 1ª SOLDADOR).
 -- El administrativo de delegación (sin "Gestor Central") es el usuario 3 de db/seed.sql.

@@ -1,4 +1,4 @@
--- Bajas (issue 11): trabajadores y usuario propios, ids 97000-97999. Idempotente.
+-- Bajas: trabajadores y usuario propios, ids 97000-97999. Idempotente.
 -- 97000 = administrativo con "Acceso" y "Altas y Bajas" (sin "Gestor Central"), contrato en MADRID CENTRO.
 -- 97001, 97002 = trabajadores con el último contrato en MADRID CENTRO (centro 1).
 -- 97003 = trabajador con el último contrato en BARCELONA PUERTO (centro 2): línea rechazada.

@@ -1,4 +1,4 @@
--- Semilla de cursos y formación (desarrollador "cursos", ids 94000-94999). Idempotente: se carga
+-- Semilla de cursos y formación (ids 94000-94999). Idempotente: se carga
 -- después de seed.sql y se puede volver a aplicar en vivo en los dos puertos.
 --   Cursos: 94000 TIG (1 año), 94001 TIG avanzado (compatible con 94000), 94002 andamios (3 años),
 --           94003 caducado (f_fin_vigencia pasada).

@@ -1,4 +1,4 @@
--- Semilla del desarrollador "docs" (documentos y correo): los datos de un empleado en la solicitud
+-- Semilla de documentos y correo: los datos de un empleado en la solicitud
 -- 91001, sobre los que las pruebas de DocumentosTests suben, adjuntan, ven y envían documentos (no
 -- hay fila en cptcn_altasbajas_solicitud: esa solicitud no sale en las pantallas de Altas y Bajas).
 INSERT IGNORE INTO empleados (cod_empleado, apellidos, nombre, dni, dni_num, dni_letra, cod_empleado_creacion) VALUES

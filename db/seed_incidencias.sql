@@ -1,4 +1,4 @@
--- Filas de semilla de Incidencias y Puntuaciones (desarrollador "incidencias", ids 95000-95999).
+-- Filas de semilla de Incidencias y Puntuaciones (ids 95000-95999).
 -- db/start.sh lo carga después de seed.sql. Idempotente (INSERT IGNORE).
 --   95001: empleada a la que se abren incidencias y "No contratar" (baja definitiva).
 --   95002, 95003: trabajadores del proceso 95001 (asunto 95001) que se puntúan.

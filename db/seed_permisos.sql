@@ -1,4 +1,4 @@
--- Semilla de Permisos, Block de notas y Consultas de llamadas (desarrollador "permisos", ids
+-- Semilla de Permisos, Block de notas y Consultas de llamadas (ids
 -- 98000-98999). Idempotente: se carga después de seed.sql y se puede volver a aplicar en vivo en
 -- los dos puertos.
 --   Empleado 98000, sin contrato (el buscador del Block de notas lista todos los empleados): el de

@@ -1,4 +1,4 @@
--- Filas de semilla del desarrollador "procesos" (procesos de selección de la ventana principal).
+-- Filas de semilla de los procesos de selección de la ventana principal.
 -- Se carga después de db/seed.sql; idempotente. Ids propios en 92000-92999 salvo los que fija el código.
 
 SET NAMES utf8mb4;

@@ -1,7 +1,7 @@
 Imports ClosedXML.Excel
 
 ''' <summary>
-''' Altas (issue 10): solicitudes de alta de la creación a la tramitación, a través de los handlers
+''' Altas: solicitudes de alta de la creación a la tramitación, a través de los handlers
 ''' del propio formulario Alta abierto desde el menú (abrir_altas), contra MariaDB, el buzón del
 ''' SMTP local y el SFTP. Empleados de db/seed_altas.sql: 96001 y 96002 con código; el usuario 3
 ''' de db/seed.sql es administrativo de delegación (sin "Gestor Central"); DEMO tiene "Gestor Central".

@@ -1,7 +1,7 @@
 Imports ClosedXML.Excel
 
 ''' <summary>
-''' Bajas (issue 11): solicitudes de baja de la creación a la tramitación, a través de los
+''' Bajas: solicitudes de baja de la creación a la tramitación, a través de los
 ''' handlers del propio formulario Baja. Trabajadores y usuario de db/seed_bajas.sql:
 ''' 97000 administrativo (sin "Gestor Central"), 97001 y 97002 en MADRID CENTRO, 97003 en BARCELONA PUERTO.
 ''' </summary>
