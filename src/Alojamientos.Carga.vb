@@ -280,10 +280,10 @@ Partial Public Class Alojamientos
         tlp_hoteles.SetColumnSpan(dgv_hoteles, 2)
 
 
-        Dim bt_cargar_empleados As New Button
-        bt_cargar_empleados = nuevo_objeto(5, "configurar", "Configurar", "")
-        AddHandler bt_cargar_empleados.Click, AddressOf configurar_hoteles
-        tlp_hoteles.Controls.Add(bt_cargar_empleados, 1, 0)
+        Dim bt_configurar As New Button
+        bt_configurar = nuevo_objeto(5, "configurar", "Configurar", "")
+        AddHandler bt_configurar.Click, AddressOf configurar_hoteles
+        tlp_hoteles.Controls.Add(bt_configurar, 1, 0)
 
         Dim bt_titulo As New Button
         bt_titulo = nuevo_objeto(5, "bt_titulo", "Hoteles y alojamientos disponibles", "")

@@ -613,24 +613,24 @@ Public Class Configurador_cursos
         Next
         tlp_solo_vigentes_buscador.Dock = DockStyle.Fill
 
-        Dim bt_ver_todos As New Button
-        bt_ver_todos = nuevo_objeto(5, "bt_ver_solo_vigentes", "", "Filtra la tabla por los que están vigentes")
-        imagen = "filtro"
-        bt_ver_todos.BackgroundImage = My.Resources.ResourceManager.GetObject(imagen)
-        bt_ver_todos.BackgroundImageLayout = ImageLayout.Zoom
-        bt_ver_todos.TextImageRelation = TextImageRelation.ImageAboveText
-        AddHandler bt_ver_todos.Click, AddressOf bt_buscar_curso_por_vigencia
-
         Dim bt_ver_solo_vigentes As New Button
-        bt_ver_solo_vigentes = nuevo_objeto(5, "bt_ver_todos", "", "Borra el filtro aplicado de vigentes, muestra todos")
-        imagen = "x_cerrar"
+        bt_ver_solo_vigentes = nuevo_objeto(5, "bt_ver_solo_vigentes", "", "Filtra la tabla por los que están vigentes")
+        imagen = "filtro"
         bt_ver_solo_vigentes.BackgroundImage = My.Resources.ResourceManager.GetObject(imagen)
         bt_ver_solo_vigentes.BackgroundImageLayout = ImageLayout.Zoom
         bt_ver_solo_vigentes.TextImageRelation = TextImageRelation.ImageAboveText
         AddHandler bt_ver_solo_vigentes.Click, AddressOf bt_buscar_curso_por_vigencia
 
-        tlp_solo_vigentes_buscador.Controls.Add(bt_ver_todos, 0, 0)
-        tlp_solo_vigentes_buscador.Controls.Add(bt_ver_solo_vigentes, 1, 0)
+        Dim bt_ver_todos As New Button
+        bt_ver_todos = nuevo_objeto(5, "bt_ver_todos", "", "Borra el filtro aplicado de vigentes, muestra todos")
+        imagen = "x_cerrar"
+        bt_ver_todos.BackgroundImage = My.Resources.ResourceManager.GetObject(imagen)
+        bt_ver_todos.BackgroundImageLayout = ImageLayout.Zoom
+        bt_ver_todos.TextImageRelation = TextImageRelation.ImageAboveText
+        AddHandler bt_ver_todos.Click, AddressOf bt_buscar_curso_por_vigencia
+
+        tlp_solo_vigentes_buscador.Controls.Add(bt_ver_solo_vigentes, 0, 0)
+        tlp_solo_vigentes_buscador.Controls.Add(bt_ver_todos, 1, 0)
 
         gb_solo_vigentes.Controls.Add(tlp_solo_vigentes_buscador)
 

@@ -272,10 +272,10 @@ Public Class Form_empl_pte_definir
                     Dim campo As String = "empleados"
                     Dim condicion As String = "cod_empleado"
                     Dim id_condicion As Integer = cod_empleado
-                    Const id_padre As String = "1000"
+                    Const tag_empleado As String = "1000"
                     SeleccionPersonal._auth_id = _auth_id
                     Dim id_nodo As Integer
-                    id_nodo = SeleccionPersonal.insert_nodo(campo, condicion, id_condicion, id_padre)
+                    id_nodo = SeleccionPersonal.insert_nodo(campo, condicion, id_condicion, tag_empleado)
                     'consulto nombre de empleado y se lo paso
                     Dim nombre_empleado As String
                     nombre_empleado = consultorio.consulta_string("SELECT nombre FROM cptcn_nodos WHERE id_nodo = " & id_nodo, "nombre")
@@ -290,7 +290,7 @@ Public Class Form_empl_pte_definir
                     Dim nodo As New TreeNode
                     nodo = d
                     nodo.Text = nombre_empleado
-                    nodo.Tag = "1000"
+                    nodo.Tag = tag_empleado
                     nodo.Checked = False
                 End If
             Next

@@ -196,9 +196,9 @@ Partial Public Class Nuevo_Alojamiento
         AddHandler bt_Anulada_reserva.Click, AddressOf eventos_listado_reservas
         tlp_Botones_lista_reservas.Controls.Add(bt_Anulada_reserva, 1, 0)
 
-        Dim bt_Hoja_viaje_reserva As New Button
-        bt_Hoja_viaje_reserva = c.nuevo_objeto(5, "bt_sms_anulado", "SMS Anulado", 6)
-        tlp_Botones_lista_reservas.Controls.Add(bt_Hoja_viaje_reserva, 2, 0)
+        Dim bt_sms_anulado As New Button
+        bt_sms_anulado = c.nuevo_objeto(5, "bt_sms_anulado", "SMS Anulado", 6)
+        tlp_Botones_lista_reservas.Controls.Add(bt_sms_anulado, 2, 0)
 
         Dim bt_lista_completa As New Button
         bt_lista_completa = c.nuevo_objeto(5, "bt_listado_completo", "Restaurar Listado", "Actualiza el listado de reservas, el listado completo")

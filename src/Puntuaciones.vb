@@ -80,16 +80,16 @@ Public Class Puntuaciones
         tlp.Dock = DockStyle.Fill
         Dim lb_asunto As New Label
         lb_asunto = nuevo_objeto(4, "lb_asunto", "Asunto")
-        Dim bt_anadir As New Button
-        bt_anadir = nuevo_objeto(5, "bt_resetear", "Resetear", 0)
-        AddHandler bt_anadir.Click, AddressOf puntuacion_media_resetear
+        Dim bt_resetear As New Button
+        bt_resetear = nuevo_objeto(5, "bt_resetear", "Resetear", 0)
+        AddHandler bt_resetear.Click, AddressOf puntuacion_media_resetear
         Dim cb_asunto As New ComboBox
         cb_asunto = nuevo_objeto(1, "cb_asunto", "", "SELECT asunto AS nombre, id_asunto AS codigo FROM asuntos WHERE estado_asunto_libro ='Abierto' or estado_asunto_libro ='Gastos Delegación' or estado_asunto_libro='Gastos Generales'")
         cargar_combobox(cb_asunto, cb_asunto.Tag)
         AddHandler cb_asunto.SelectedValueChanged, AddressOf puntuacion_media_asunto
         tlp.Controls.Add(lb_asunto, 0, 0)
         tlp.Controls.Add(cb_asunto, 1, 0)
-        tlp.Controls.Add(bt_anadir, 4, 0)
+        tlp.Controls.Add(bt_resetear, 4, 0)
         Return tlp
     End Function
     Public Function añadir_tlp_puntuacion_excel(ByVal obj As TableLayoutPanel, ByVal col As Integer, ByVal fila As Integer) As TableLayoutPanel

@@ -445,9 +445,9 @@ and f.tipo_filtro_candidato <> 3 WHERE fb.f_eliminar IS NULL ORDER BY fb.id_filt
         For Each ctrl As Control In g.Controls
             If TypeOf ctrl Is TableLayoutPanel Then
                 Dim tlp As TableLayoutPanel = ctrl
-                For Each ctrl_water As Control In tlp.Controls
-                    If TypeOf ctrl_water Is DataGridView Then
-                        Dim dtg As DataGridView = ctrl_water
+                For Each ctrl_tlp As Control In tlp.Controls
+                    If TypeOf ctrl_tlp Is DataGridView Then
+                        Dim dtg As DataGridView = ctrl_tlp
                         formato_dtg(filtro_invisible_defecto.Ocultar_con_filtro_inicial, dtg)
                     End If
                 Next
