@@ -221,31 +221,31 @@ Partial Public Class SeleccionPersonal
     ''' </summary>
     Public Function bloqueo_nodo(padre As TreeNode, hijo As TreeNode) As Boolean
         Dim zdp As New ConsultasCaptador(id_asunto_, Me._auth_id, id_cliente_)
-        Dim habilitado As Boolean = True
-        Dim arrelegibles As New ArrayList
-        Dim elegibles As String
+        Dim bloqueado As Boolean = True
+        Dim arrbloqueados As New ArrayList
+        Dim bloqueados As String
         If padre.Tag = "0" Then
-            elegibles = "1000,1001,3,4"
+            bloqueados = "1000,1001,3,4"
         ElseIf padre.Tag = "1000" Then
-            elegibles = "1000,1001,0,1,2,3,4,5"
+            bloqueados = "1000,1001,0,1,2,3,4,5"
         Else
-            elegibles = zdp.consulta_string("SELECT c.limitar_nodo FROM cptcn_2_configurar_estructura as c WHERE c.id_configurar_estructura = " & padre.Tag, "limitar_nodo")
+            bloqueados = zdp.consulta_string("SELECT c.limitar_nodo FROM cptcn_2_configurar_estructura as c WHERE c.id_configurar_estructura = " & padre.Tag, "limitar_nodo")
         End If
         ' Entries are compared as exact strings, so a list such as "3, 4" would not match tag "4".
-        Dim tamaño As Integer = elegibles.Split(",").Count
+        Dim tamaño As Integer = bloqueados.Split(",").Count
         Dim tag_evaluar As String
         For i = 0 To tamaño - 1
-            If Not arrelegibles.Contains(elegibles.Split(",")(i)) Then
-                arrelegibles.Add(elegibles.Split(",")(i))
+            If Not arrbloqueados.Contains(bloqueados.Split(",")(i)) Then
+                arrbloqueados.Add(bloqueados.Split(",")(i))
             End If
         Next
         tag_evaluar = hijo.Tag
-        If Not arrelegibles.Contains(tag_evaluar) Then
-            habilitado = False
+        If Not arrbloqueados.Contains(tag_evaluar) Then
+            bloqueado = False
         End If
 
 
-        Return habilitado
+        Return bloqueado
     End Function
     Public Sub añadir_nodo(bt As Button, tabla As String, campo_id As String)
         Dim zdp As New ConsultasCaptador(id_asunto_, Me._auth_id, id_cliente_)
