@@ -254,7 +254,7 @@ WHERE th.f_eliminar IS NULL AND pax.cod_tipo_habitacion_pax = '" + escapar_sql(c
     ''' Both radio buttons share this handler. The state is read from whichever button in the group
     ''' is checked, not from sender.
     ''' </summary>
-    Private Sub rbutton1_CheckedChanged(sender As Object, e As EventArgs) Handles rb_dto_empleado_no.CheckedChanged, rb_dto_empleado_si.CheckedChanged
+    Private Sub rb_dto_empleado_CheckedChanged(sender As Object, e As EventArgs) Handles rb_dto_empleado_no.CheckedChanged, rb_dto_empleado_si.CheckedChanged
 
         Dim rbChecked As RadioButton = gb_dto_empleado.Controls.OfType(Of RadioButton).FirstOrDefault(Function(r) r.Checked)
 
@@ -434,7 +434,7 @@ or estado_asunto_libro='Gastos Generales';")
 
     End Sub
 
-    Private Sub bt_empleado_sin_codigo_Click(sender As Object, e As EventArgs) Handles bt_limpiar_hotel.Click
+    Private Sub bt_limpiar_hotel_Click(sender As Object, e As EventArgs) Handles bt_limpiar_hotel.Click
         tbh_cod_hotel.ResetText()
         tbh_id_hotel.ResetText()
         tbh_direccion.ResetText()

@@ -241,7 +241,7 @@ LEFT JOIN cuentas_cotizacion as ccc on ccc.id_cuenta_cotizacion=cc.id_cuenta_cot
         tb_nombre_empleado.Enabled = False
         ' Removing before the reset and adding again at the end keeps exactly one LostFocus
         ' subscription, however often this runs.
-        RemoveHandler tb_nif.LostFocus, AddressOf tb_nif_TextChanged
+        RemoveHandler tb_nif.LostFocus, AddressOf tb_nif_LostFocus
         tb_nif.ResetText()
         tb_naf.ResetText()
         tb_naf.Enabled = False
@@ -274,7 +274,7 @@ LEFT JOIN cuentas_cotizacion as ccc on ccc.id_cuenta_cotizacion=cc.id_cuenta_cot
         tb_duracion.ResetText()
         tb_letra_ext.ResetText()
         tb_letra_ext.Enabled = False
-        AddHandler tb_nif.LostFocus, AddressOf tb_nif_TextChanged
+        AddHandler tb_nif.LostFocus, AddressOf tb_nif_LostFocus
     End Sub
     Private Sub bt_seleccionar_empleado_Click(sender As Object, e As EventArgs) Handles bt_seleccionar_empleado.Click
         ''botón que, en solicitudes abiertas, se activua para seleccionar el empleado que se va a dar de alta. Se pueden modificar los datos como el puesto y 

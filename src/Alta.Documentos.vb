@@ -256,7 +256,7 @@ Partial Public Class Alta
     ''' Rebinding rebuilds every grid row and drops earlier styling, so the highlight has to be
     ''' reapplied on each tick.
     ''' </summary>
-    Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles tmr_actualizar_altas.Tick
+    Private Sub tmr_actualizar_altas_Tick(sender As Object, e As EventArgs) Handles tmr_actualizar_altas.Tick
         Dim bs = New BindingSource
         bs.DataSource = actualizar_solicitud_alta(_auth_id)
         dtg_solicitudes.DataSource = bs

@@ -6,7 +6,7 @@ Partial Public Class Alta
 
     'Eventos
 
-    Private Sub tb_nif_TextChanged(sender As Object, e As EventArgs) Handles tb_nif.LostFocus
+    Private Sub tb_nif_LostFocus(sender As Object, e As EventArgs) Handles tb_nif.LostFocus
 
         Dim CQ As New ConsultasCaptador(id_asunto_, _auth_id, id_cliente_)
         Dim SP As New SeleccionPersonal(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
@@ -70,7 +70,7 @@ Partial Public Class Alta
 
 
     End Sub
-    Private Sub tb_naf_TextChanged(sender As Object, e As EventArgs) Handles tb_naf.LostFocus
+    Private Sub tb_naf_LostFocus(sender As Object, e As EventArgs) Handles tb_naf.LostFocus
 
         Dim CQ As New ConsultasCaptador(id_asunto_, _auth_id, id_cliente_)
         Dim SP As New SeleccionPersonal(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)

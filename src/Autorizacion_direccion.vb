@@ -48,7 +48,7 @@ Public Class Autorizacion_direccion
         End If
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles bt_cancelar.Click
+    Private Sub bt_cancelar_Click(sender As Object, e As EventArgs) Handles bt_cancelar.Click
         Me.Close()
     End Sub
 

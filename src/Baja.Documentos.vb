@@ -206,7 +206,7 @@ Partial Public Class Baja
         End If
     End Sub
 
-    Private Sub Timer2_Tick(sender As Object, e As EventArgs) Handles tmr_actualizar_bajas.Tick
+    Private Sub tmr_actualizar_bajas_Tick(sender As Object, e As EventArgs) Handles tmr_actualizar_bajas.Tick
         actualizar_bajas = actualizar_bajas + 1
         ' The list reloads on every 600th tick, and the counter is then reset.
         If actualizar_bajas >= 600 Then
