@@ -344,7 +344,7 @@ Partial Public Class Alta
         Dim enviar As New Enviar_email(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
         Dim resultado As Boolean
         Dim sm = New ToolStripMenuItem
-        sm = CType(sender, ToolStripMenuItem)
+        sm = sender
         Dim forma As New Form
         forma = Me.FindForm
         resultado = enviar.subir_documento(forma, sm)
@@ -359,7 +359,7 @@ Partial Public Class Alta
         Dim enviar As New Enviar_email(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
         Dim resultado As Boolean
         Dim sm = New ToolStripMenuItem
-        sm = CType(sender, ToolStripMenuItem)
+        sm = sender
         Dim forma As New Form
         forma = Me.FindForm
         resultado = enviar.adjuntar_documento(forma, sm)
@@ -373,7 +373,7 @@ Partial Public Class Alta
         Dim enviar As New Enviar_email(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
         Dim resultado As Boolean
         Dim sm = New ToolStripMenuItem
-        sm = CType(sender, ToolStripMenuItem)
+        sm = sender
         Dim forma As New Form
         forma = Me.FindForm
         resultado = enviar.ver_documento(forma, sm)
@@ -387,7 +387,7 @@ Partial Public Class Alta
         Dim enviar As New Enviar_email(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
         Dim resultado As Boolean
         Dim sm = New ToolStripMenuItem
-        sm = CType(sender, ToolStripMenuItem)
+        sm = sender
         Dim forma As New Form
         forma = Me.FindForm
         resultado = enviar.adjuntar_documento(forma, sm)

@@ -283,7 +283,7 @@ Public Class Incidencias
         Dim consulta As New ConsultasCaptador(id_asunto_, _auth_id, id_cliente_)
         Dim rbutton_objeto As New RadioButton
 
-        rbutton_objeto = CType(sender, RadioButton)
+        rbutton_objeto = sender
 
         Dim codigo_triple_a As String = ""
 
@@ -609,7 +609,7 @@ WHERE i.f_eliminar IS NULL " & _condicion & ";")
         Dim consulta As New ConsultasCaptador(id_asunto_, _auth_id, id_cliente_)
 
         Dim sen As New DataGridView
-        sen = CType(sender, DataGridView)
+        sen = sender
         limpiar()
 
         ' The grid must be bound to the output of actualizar_tabla_incidencias, which carries the
