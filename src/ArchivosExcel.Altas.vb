@@ -188,7 +188,7 @@ Partial Public Class ArchivosExcel
                 Const letra_para_gift As String = "O"
                 ' The title and box cover column O from the first new hire to the last worker.
                 Dim rango_gift As Range = hoja_excel.Range(letra_para_gift & min_altas & ":" & letra_para_gift & linea_final_trabajadores)
-                hoja_excel.Range("O:O").Columns.ColumnWidth = 22.57
+                hoja_excel.Range(letra_para_gift & ":" & letra_para_gift).Columns.ColumnWidth = 22.57
                 'PONEMOS EL TÍTULO
                 hoja_excel.Cells(min_altas, letra_para_gift).Value = "TRABAJADORES DE NUEVA CONTRATACION"
 
