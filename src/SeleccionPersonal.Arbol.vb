@@ -215,7 +215,7 @@ Partial Public Class SeleccionPersonal
         Next
     End Sub
     ''' <summary>
-    ''' Returns True only when the child's tag appears in the list of tags allowed under the parent.
+    ''' Returns True only when the child's tag appears in the list of tags blocked under the parent (the callers then refuse it).
     ''' Root (Tag "0") and employee (Tag "1000") parents use fixed lists. Any other parent reads its
     ''' list from its configuration row.
     ''' </summary>
