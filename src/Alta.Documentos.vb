@@ -256,7 +256,7 @@ Partial Public Class Alta
     ''' Rebinding rebuilds every grid row and drops earlier styling, so the highlight has to be
     ''' reapplied on each tick.
     ''' </summary>
-    Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles tmr_actualizar_altas.Tick
+    Private Sub tmr_actualizar_altas_Tick(sender As Object, e As EventArgs) Handles tmr_actualizar_altas.Tick
         Dim bs = New BindingSource
         bs.DataSource = actualizar_solicitud_alta(_auth_id)
         dtg_solicitudes.DataSource = bs
@@ -344,7 +344,7 @@ Partial Public Class Alta
         Dim enviar As New Enviar_email(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
         Dim resultado As Boolean
         Dim sm = New ToolStripMenuItem
-        sm = CType(sender, ToolStripMenuItem)
+        sm = sender
         Dim forma As New Form
         forma = Me.FindForm
         resultado = enviar.subir_documento(forma, sm)
@@ -359,7 +359,7 @@ Partial Public Class Alta
         Dim enviar As New Enviar_email(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
         Dim resultado As Boolean
         Dim sm = New ToolStripMenuItem
-        sm = CType(sender, ToolStripMenuItem)
+        sm = sender
         Dim forma As New Form
         forma = Me.FindForm
         resultado = enviar.adjuntar_documento(forma, sm)
@@ -373,7 +373,7 @@ Partial Public Class Alta
         Dim enviar As New Enviar_email(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
         Dim resultado As Boolean
         Dim sm = New ToolStripMenuItem
-        sm = CType(sender, ToolStripMenuItem)
+        sm = sender
         Dim forma As New Form
         forma = Me.FindForm
         resultado = enviar.ver_documento(forma, sm)
@@ -387,7 +387,7 @@ Partial Public Class Alta
         Dim enviar As New Enviar_email(id_asunto_, _auth_id, id_cliente_, _permisos_cptcn)
         Dim resultado As Boolean
         Dim sm = New ToolStripMenuItem
-        sm = CType(sender, ToolStripMenuItem)
+        sm = sender
         Dim forma As New Form
         forma = Me.FindForm
         resultado = enviar.adjuntar_documento(forma, sm)
