@@ -303,8 +303,10 @@ Public Class BajasTests
             Assert.DoesNotContain(textos, Function(t) t.Contains("Excepcion"))
             Assert.Equal(5, Estado(id))
 
-            ' El gestor central, al abrir Bajas, acepta volver a pasar por revisión central
-            textos = ContestandoSi(Sub() Abrir(DEMO))
+            ' El gestor central, al abrir Bajas, acepta volver a pasar por revisión central (sin Abrir:
+            ' su Contestando, anidado, podía contestar antes la pregunta, sin Sí y sin dejar el texto)
+            Dim g As New Baja With {._auth_id = DEMO}
+            textos = ContestandoSi(Sub() g.Show())
             Assert.Contains(textos, Function(t) t.Contains("activar de nuevo el paso por gestor central"))
             Dim cerrada = Consulta("SELECT f_fin, e_fin FROM cptcn_altasbajas_tramitar_gestor_central WHERE id_tramitar = " & id_tramitar).Rows(0)
             Assert.False(IsDBNull(cerrada("f_fin")))
