@@ -57,6 +57,10 @@ Public Class AccesoTests
 
         textos = Entrar("demo@empresa.example", "")
         Assert.Contains(textos, Function(t) t.Contains("todos los campos"))
+
+        textos = Entrar("demo@empresa", "demo1234")
+        Assert.Contains(textos, Function(t) t.Contains("compruebe los datos"))
+        Assert.Null(Ventana(Of SeleccionPersonal))
         CerrarVentanas()
     End Sub
 

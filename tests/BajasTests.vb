@@ -213,6 +213,21 @@ Public Class BajasTests
         Return id
     End Function
 
+    <Fact>
+    Public Sub Eliminar_dos_lineas_seleccionadas_elimina_ambas()
+        CerrarVentanas()
+        Dim b = Abrir(ADMIN)
+        Dim id = SolicitudConDos(b)
+        ' En este orden SelectedRows da la fila 0 y luego la 1, que tras recargar la rejilla ya no existe.
+        b.dtg_empleados.Rows(1).Selected = True
+        b.dtg_empleados.Rows(0).Selected = True
+        Assert.Equal(2, b.dtg_empleados.SelectedRows.Count)
+        ContestandoSi(Sub() b.bt_eliminar_empleado.PerformClick())
+        Assert.Empty(Filas(id).Rows)
+        Assert.Equal(0, b.dtg_empleados.Rows.Count)
+        CerrarVentanas()
+    End Sub
+
     Private Function Libro(id_solicitud As Integer) As String
         Return "C:\Solvirel_SeleccionPersonal\Bajas\B_ MADRID CENTRO_ " & Today.AddDays(10).ToString("dd-MM-yyyy") & "_" & id_solicitud & ".xlsx"
     End Function

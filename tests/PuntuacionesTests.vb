@@ -197,7 +197,7 @@ Public Class PuntuacionesTests
             Dim fila = tabla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CInt(r.Cells("cod_empleado").Value) = 95002)
             Assert.Equal(2, tabla.Rows.Cast(Of DataGridViewRow).Where(Function(r) {95002, 95003}.Contains(CInt(r.Cells("cod_empleado").Value))).Count)
 
-            For Each texto In {"4,5", "2,75"}
+            For Each texto In {"4,5", "2,75", "0"}
                 tabla.CurrentCell = fila.Cells("valor")
                 Assert.True(tabla.BeginEdit(True))
                 tabla.EditingControl.Text = texto
