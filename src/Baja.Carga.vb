@@ -209,10 +209,12 @@ Partial Public Class Baja
 
         'CONTROL DE CAMBIO DE TEXTO de algún elemento
         ' Control de cambio de eventos
-        AddHandler tb_buscar_empleado.TextChanged, AddressOf EventosEmpleadosBaja.tb_TextChanged
-        AddHandler tb_buscar_empleado.Click, AddressOf EventosEmpleadosBaja.input_Click
-        AddHandler tb_buscar_empleado.GotFocus, AddressOf EventosEmpleadosBaja.input_Click
-        AddHandler lbx_buscar_empleado.KeyUp, AddressOf EventosEmpleadosBaja.lista_autocomplete_KeyUp
+        Me.Invoke(New MethodInvoker(Sub()
+                                        AddHandler tb_buscar_empleado.TextChanged, AddressOf EventosEmpleadosBaja.tb_TextChanged
+                                        AddHandler tb_buscar_empleado.Click, AddressOf EventosEmpleadosBaja.input_Click
+                                        AddHandler tb_buscar_empleado.GotFocus, AddressOf EventosEmpleadosBaja.input_Click
+                                        AddHandler lbx_buscar_empleado.KeyUp, AddressOf EventosEmpleadosBaja.lista_autocomplete_KeyUp
+                                    End Sub))
 
 
     End Sub

@@ -1421,7 +1421,7 @@ LEFT JOIN clientes as cl on cl.id_cliente=c.id_cliente;"
         ' such as dates and numbers are never searched. Repeated spaces give empty words, which
         ' turn into like '%%' and match any non-null value.
         For i = 0 To num_filtros - 1
-            Dim filtrado_parcial As String = tb.Text.ToString.Split(" ")(i)
+            Dim filtrado_parcial As String = System.Text.RegularExpressions.Regex.Replace(tb.Text.ToString.Split(" ")(i).Replace("'", "''"), "[\[\]*%]", "[$0]")
             If i = 0 Then
                 Dim col_num As Integer = 0
                 For Each column As DataColumn In filtrado.Columns

@@ -120,22 +120,24 @@ Public Class Incidencias
 
 
         '''buscar empleados
-        AddHandler tb_buscar_empleado.TextChanged, AddressOf buscador_empleados.tb_TextChanged
-        AddHandler tb_buscar_empleado.Click, AddressOf buscador_empleados.input_Click
-        AddHandler tb_buscar_empleado.GotFocus, AddressOf buscador_empleados.input_Click
-        AddHandler lbx_buscar_empleado.KeyUp, AddressOf buscador_empleados.lista_autocomplete_KeyUp
+        Me.Invoke(New MethodInvoker(Sub()
+                                        AddHandler tb_buscar_empleado.TextChanged, AddressOf buscador_empleados.tb_TextChanged
+                                        AddHandler tb_buscar_empleado.Click, AddressOf buscador_empleados.input_Click
+                                        AddHandler tb_buscar_empleado.GotFocus, AddressOf buscador_empleados.input_Click
+                                        AddHandler lbx_buscar_empleado.KeyUp, AddressOf buscador_empleados.lista_autocomplete_KeyUp
 
 
-        '''abierta por
-        AddHandler tb_abierta_por.TextChanged, AddressOf buscador_empleados.tb_TextChanged
-        AddHandler tb_abierta_por.Click, AddressOf buscador_empleados.input_Click
-        AddHandler tb_abierta_por.GotFocus, AddressOf buscador_empleados.input_Click
-        AddHandler lbx_abierta_por.KeyUp, AddressOf buscador_empleados.lista_autocomplete_KeyUp
+                                        '''abierta por
+                                        AddHandler tb_abierta_por.TextChanged, AddressOf buscador_empleados.tb_TextChanged
+                                        AddHandler tb_abierta_por.Click, AddressOf buscador_empleados.input_Click
+                                        AddHandler tb_abierta_por.GotFocus, AddressOf buscador_empleados.input_Click
+                                        AddHandler lbx_abierta_por.KeyUp, AddressOf buscador_empleados.lista_autocomplete_KeyUp
 
-        AddHandler tb_levantar.TextChanged, AddressOf buscador_empleados.tb_TextChanged
-        AddHandler tb_levantar.Click, AddressOf buscador_empleados.input_Click
-        AddHandler tb_levantar.GotFocus, AddressOf buscador_empleados.input_Click
-        AddHandler lbx_levantar.KeyUp, AddressOf buscador_empleados.lista_autocomplete_KeyUp
+                                        AddHandler tb_levantar.TextChanged, AddressOf buscador_empleados.tb_TextChanged
+                                        AddHandler tb_levantar.Click, AddressOf buscador_empleados.input_Click
+                                        AddHandler tb_levantar.GotFocus, AddressOf buscador_empleados.input_Click
+                                        AddHandler lbx_levantar.KeyUp, AddressOf buscador_empleados.lista_autocomplete_KeyUp
+                                    End Sub))
 
         '''consulta y carga de centros incidencia
         Dim _consulta9 = "SELECT d.id_delegacion as id, d.delegacion as cod FROM delegaciones as d WHERE not d.id_empresa = 2 and d.cod_tipo = 'Delegacion'"
@@ -144,10 +146,12 @@ Public Class Incidencias
         Dim dat As New Empleado(id_asunto_, _auth_id, todos_datos)
 
 
-        AddHandler tb_centro_incidencia.TextChanged, AddressOf dat.tb_TextChanged
-        AddHandler tb_centro_incidencia.Click, AddressOf dat.input_Click
-        AddHandler tb_centro_incidencia.GotFocus, AddressOf dat.input_Click
-        AddHandler lbx_centro_incidencia.KeyUp, AddressOf dat.lista_autocomplete_KeyUp
+        Me.Invoke(New MethodInvoker(Sub()
+                                        AddHandler tb_centro_incidencia.TextChanged, AddressOf dat.tb_TextChanged
+                                        AddHandler tb_centro_incidencia.Click, AddressOf dat.input_Click
+                                        AddHandler tb_centro_incidencia.GotFocus, AddressOf dat.input_Click
+                                        AddHandler lbx_centro_incidencia.KeyUp, AddressOf dat.lista_autocomplete_KeyUp
+                                    End Sub))
 
         '''consulto y cargo los clientes
         _consulta9 = "SELECT c.id_cliente as id, c.cliente as cod FROM clientes as c"
@@ -156,10 +160,12 @@ Public Class Incidencias
         ' Same pattern for the client list.
         Dim dat1 As New Empleado(id_asunto_, _auth_id, todos_datos)
 
-        AddHandler tb_cliente.TextChanged, AddressOf dat1.tb_TextChanged
-        AddHandler tb_cliente.Click, AddressOf dat1.input_Click
-        AddHandler tb_cliente.GotFocus, AddressOf dat1.input_Click
-        AddHandler lbx_cliente.KeyUp, AddressOf dat1.lista_autocomplete_KeyUp
+        Me.Invoke(New MethodInvoker(Sub()
+                                        AddHandler tb_cliente.TextChanged, AddressOf dat1.tb_TextChanged
+                                        AddHandler tb_cliente.Click, AddressOf dat1.input_Click
+                                        AddHandler tb_cliente.GotFocus, AddressOf dat1.input_Click
+                                        AddHandler lbx_cliente.KeyUp, AddressOf dat1.lista_autocomplete_KeyUp
+                                    End Sub))
 
 
         _consulta9 = "SELECT c.id_centro_trabajo as id, c.centro_trabajo as cod FROM centros_trabajo as c WHERE c.cod_empresa IN (100,110)"
@@ -168,10 +174,12 @@ Public Class Incidencias
         ' Same pattern for the work-site list.
         Dim dat2 As New Empleado(id_asunto_, _auth_id, todos_datos)
 
-        AddHandler tb_centro_trabajo.TextChanged, AddressOf dat2.tb_TextChanged
-        AddHandler tb_centro_trabajo.Click, AddressOf dat2.input_Click
-        AddHandler tb_centro_trabajo.GotFocus, AddressOf dat2.input_Click
-        AddHandler lbx_centro_trabajo.KeyUp, AddressOf dat2.lista_autocomplete_KeyUp
+        Me.Invoke(New MethodInvoker(Sub()
+                                        AddHandler tb_centro_trabajo.TextChanged, AddressOf dat2.tb_TextChanged
+                                        AddHandler tb_centro_trabajo.Click, AddressOf dat2.input_Click
+                                        AddHandler tb_centro_trabajo.GotFocus, AddressOf dat2.input_Click
+                                        AddHandler lbx_centro_trabajo.KeyUp, AddressOf dat2.lista_autocomplete_KeyUp
+                                    End Sub))
 
     End Sub
 
