@@ -38,7 +38,7 @@ Partial Public Class SeleccionPersonal
             Dim _subcapitulo_name As String = ""
             _subcapitulo_name = InputBox("Introduce un nombre válido", "SUBCAPITULO", "Introduce nombre subcapitulo")
 
-            If _subcapitulo_name = "" Then
+            If _subcapitulo_name = "" Or _subcapitulo_name = "Introduce nombre subcapitulo" Then
 
                 MsgBox("El nombre introducido o el asunto no es válido, proceso cancelado", MsgBoxStyle.OkOnly, "SUBCAPITULO")
                 Exit Sub
