@@ -560,8 +560,11 @@ Public Class Configuracion_generica_cursos
         End If
         Dim adapter As MySqlDataAdapter = New MySqlDataAdapter(sql, conex.conexion)
         tabla.Clear()
-        adapter.Fill(tabla)
-        conex.cerrarConexion()
+        Try
+            adapter.Fill(tabla)
+        Finally
+            conex.cerrarConexion()
+        End Try
         Return tabla
     End Function
 

@@ -178,8 +178,11 @@ Partial Public Class ConsultasCaptador
 
         ' datoestado is shared in the same way as datocaracteristica.
         datoestado.Clear()
-        da.Fill(datoestado)
-        conn.cerrarConexion()
+        Try
+            da.Fill(datoestado)
+        Finally
+            conn.cerrarConexion()
+        End Try
 
         Return datoestado
 
@@ -230,8 +233,11 @@ FIRST_VALUE(e1.cod_estado_activo) over w2 AS est_activo, d.delegacion, "
         Dim da As New MySqlDataAdapter(sql, conn.conexion)
 
         array_caracteristicas_elemento_secundario.Clear()
-        da.Fill(array_caracteristicas_elemento_secundario)
-        conn.cerrarConexion()
+        Try
+            da.Fill(array_caracteristicas_elemento_secundario)
+        Finally
+            conn.cerrarConexion()
+        End Try
 
         Dim z As Integer = 1
         For Each registro As Object In array_caracteristicas_elemento_secundario.Rows
@@ -268,8 +274,11 @@ FIRST_VALUE(e1.cod_estado_activo) over w2 AS est_activo, d.delegacion, "
         Dim da As New MySqlDataAdapter("SELECT cod_empleado FROM cptcn_bajasdefinitivas WHERE f_eliminar IS NULL", conn.conexion)
 
         dt.Clear()
-        da.Fill(dt)
-        conn.cerrarConexion()
+        Try
+            da.Fill(dt)
+        Finally
+            conn.cerrarConexion()
+        End Try
 
         If dt.Rows.Count <> 0 Then
             ' Each code is prepended, so the list comes out in reverse read order with a trailing
@@ -298,8 +307,11 @@ FIRST_VALUE(e1.cod_estado_activo) over w2 AS est_activo, d.delegacion, "
         Dim da As New MySqlDataAdapter("SELECT DISTINCT cod_empleado FROM cptcn_bajasdefinitivas WHERE f_eliminar IS NULL", conn.conexion)
 
         dt.Clear()
-        da.Fill(dt)
-        conn.cerrarConexion()
+        Try
+            da.Fill(dt)
+        Finally
+            conn.cerrarConexion()
+        End Try
 
         If dt.Rows.Count <> 0 Then
             For Each registro As Object In dt.Rows
@@ -437,8 +449,11 @@ FROM
         ' The same table instance is cleared and refilled on every call, so a table returned
         ' earlier changes too.
         todosEmpleadosListado.Clear()
-        da.Fill(todosEmpleadosListado)
-        conn.cerrarConexion()
+        Try
+            da.Fill(todosEmpleadosListado)
+        Finally
+            conn.cerrarConexion()
+        End Try
 
         Return todosEmpleadosListado
 

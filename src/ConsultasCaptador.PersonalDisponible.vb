@@ -158,8 +158,11 @@ WHERE l.f_eliminar IS NULL " & check & " ORDER BY l.cod_empleado ASC, l.checkin 
         ' instance is returned every time, so a table a caller kept from an earlier call is
         ' overwritten.
         todosEmpleadosListado.Clear()
-        da.Fill(todosEmpleadosListado)
-        conn.cerrarConexion()
+        Try
+            da.Fill(todosEmpleadosListado)
+        Finally
+            conn.cerrarConexion()
+        End Try
         Return todosEmpleadosListado
     End Function
 
@@ -298,8 +301,11 @@ on c.id_proceso_seleccion=p.id_proceso_seleccion GROUP BY p.id_proceso_seleccion
 LEFT JOIN empleados as e on e.cod_empleado=IFNULL(cod_empleado5, IFNULL(cod_empleado4, IFNULL(cod_empleado3, IFNULL(cod_empleado2, IFNULL(cod_empleado1, ''))))) ORDER BY inicio ASC) as x GROUP BY cod_proceso_seleccion, cod_empleado;"
         Dim da As New MySqlDataAdapter(mySql, conn.conexion)
         todos_personal_disponible.Clear()
-        da.Fill(todos_personal_disponible)
-        conn.cerrarConexion()
+        Try
+            da.Fill(todos_personal_disponible)
+        Finally
+            conn.cerrarConexion()
+        End Try
         Return todos_personal_disponible
     End Function
 

@@ -45,8 +45,11 @@ estado_asunto_libro ='Abierto' or estado_asunto_libro ='Gastos Delegación' or e
         Dim adaptador As New MySqlDataAdapter(sqlTexto, cn.conexion)
 
         TodosAsuntos.Clear()
-        adaptador.Fill(TodosAsuntos)
-        cn.cerrarConexion()
+        Try
+            adaptador.Fill(TodosAsuntos)
+        Finally
+            cn.cerrarConexion()
+        End Try
 
         Return TodosAsuntos
     End Function
@@ -61,8 +64,11 @@ estado_asunto_libro ='Abierto' or estado_asunto_libro ='Gastos Delegación' or e
         Dim adaptador As New MySqlDataAdapter(sqlTexto, cn.conexion)
 
         todosmenu.Clear()
-        adaptador.Fill(todosmenu)
-        cn.cerrarConexion()
+        Try
+            adaptador.Fill(todosmenu)
+        Finally
+            cn.cerrarConexion()
+        End Try
 
         Return todosmenu
     End Function
@@ -77,8 +83,11 @@ estado_asunto_libro ='Abierto' or estado_asunto_libro ='Gastos Delegación' or e
         Dim adaptador As New MySqlDataAdapter(sqlTexto, cn.conexion)
 
         todossubmenu.Clear()
-        adaptador.Fill(todossubmenu)
-        cn.cerrarConexion()
+        Try
+            adaptador.Fill(todossubmenu)
+        Finally
+            cn.cerrarConexion()
+        End Try
 
         Return todossubmenu
     End Function
@@ -93,8 +102,11 @@ estado_asunto_libro ='Abierto' or estado_asunto_libro ='Gastos Delegación' or e
         Dim adaptador As New MySqlDataAdapter(sqlTexto, cn.conexion)
 
         todoscaracteristicas.Clear()
-        adaptador.Fill(todoscaracteristicas)
-        cn.cerrarConexion()
+        Try
+            adaptador.Fill(todoscaracteristicas)
+        Finally
+            cn.cerrarConexion()
+        End Try
 
         Return todoscaracteristicas
     End Function
@@ -109,8 +121,11 @@ estado_asunto_libro ='Abierto' or estado_asunto_libro ='Gastos Delegación' or e
         Dim adaptador As New MySqlDataAdapter(sqlTexto, cn.conexion)
 
         todoscaracteristicas.Clear()
-        adaptador.Fill(todoscaracteristicas)
-        cn.cerrarConexion()
+        Try
+            adaptador.Fill(todoscaracteristicas)
+        Finally
+            cn.cerrarConexion()
+        End Try
 
         Return todoscaracteristicas
     End Function
@@ -189,8 +204,11 @@ INNER JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_coti
         adaptador.SelectCommand.Parameters.AddWithValue("@fecha", fecha)
 
         todosEmpleados1.Clear()
-        adaptador.Fill(todosEmpleados1)
-        cn.cerrarConexion()
+        Try
+            adaptador.Fill(todosEmpleados1)
+        Finally
+            cn.cerrarConexion()
+        End Try
         GetEmpleadosAlta = todosEmpleados1
     End Function
     Public Function GetDirectivos(ByVal fecha As String) As DataTable
@@ -231,8 +249,11 @@ INNER JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_coti
         adaptador.SelectCommand.Parameters.AddWithValue("@fecha", fecha)
 
         todosDirectivos.Clear()
-        adaptador.Fill(todosDirectivos)
-        cn.cerrarConexion()
+        Try
+            adaptador.Fill(todosDirectivos)
+        Finally
+            cn.cerrarConexion()
+        End Try
         GetDirectivos = todosDirectivos
     End Function
     Public Function GetEmpleadosPortugal(ByVal fecha As String) As DataTable
@@ -277,8 +298,11 @@ INNER JOIN centros_cotizacion as cc on cc.id_centro_cotizacion=hc.id_centro_coti
         adaptador.SelectCommand.Parameters.AddWithValue("@fecha", fecha)
 
         todosEmpleadosPortugal.Clear()
-        adaptador.Fill(todosEmpleadosPortugal)
-        cn.cerrarConexion()
+        Try
+            adaptador.Fill(todosEmpleadosPortugal)
+        Finally
+            cn.cerrarConexion()
+        End Try
         GetEmpleadosPortugal = todosEmpleadosPortugal
     End Function
     Public Function wm_anadir_elemento(ByVal id_elemento As Integer, ByVal codigo_elemento As String, ByVal id_asunto As Integer) As Integer

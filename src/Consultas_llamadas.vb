@@ -493,8 +493,11 @@ GROUP BY c.id_conversacion " & condicion & ";"
         End If
         Dim Adaptador As New MySqlDataAdapter(sql, con.conexion)
         miTabla.Clear()
-        Adaptador.Fill(miTabla)
-        con.cerrarConexion()
+        Try
+            Adaptador.Fill(miTabla)
+        Finally
+            con.cerrarConexion()
+        End Try
         Return miTabla
     End Function
     ''' <summary>

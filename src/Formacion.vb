@@ -1509,8 +1509,11 @@ FROM cursos AS c LEFT JOIN delegaciones as d ON d.id_delegacion=c.id_delegacion 
         'Creamos el objeto DataAdapter y le pasamos los dos parámetros necesarios
         Dim data As New MySqlConnector.MySqlDataAdapter(sql, conex.conexion)
         'Finalmente con el método Fill del DataAdapter llenamos el DataTable
-        data.Fill(tabla)
-        conex.cerrarConexion()
+        Try
+            data.Fill(tabla)
+        Finally
+            conex.cerrarConexion()
+        End Try
         Return tabla
     End Function
     ''' <summary>

@@ -814,8 +814,11 @@ ORDER BY nombre")
         End If
         Dim da As New MySqlDataAdapter("SELECT cod_empleado FROM cptcn_bajasdefinitivas WHERE f_eliminar IS NULL", conexion.conexion)
         dt.Clear() 'borramos lo que existiera antes, si existiera
-        da.Fill(dt)
-        conexion.cerrarConexion()
+        Try
+            da.Fill(dt)
+        Finally
+            conexion.cerrarConexion()
+        End Try
         If dt.Rows.Count <> 0 Then
             For Each row In dt.Rows
                 condicion = row("cod_empleado") & ", " & condicion

@@ -36,8 +36,11 @@ Partial Public Class SeleccionPersonal
         Dim da As New MySqlDataAdapter("SELECT e.id_estructura, n.nombre FROM cptcn_nodo_estructura AS e LEFT JOIN cptcn_nodos AS n ON n.id_nodo = e.id_nodo 
 WHERE e.id_padre IS NULL AND e.f_eliminar IS NULL AND e.id_proceso_seleccion = @id_proceso_seleccion", cnx.conexion)
         da.SelectCommand.Parameters.AddWithValue("@id_proceso_seleccion", trw.Name)
-        da.Fill(dt_raiz)
-        cnx.cerrarConexion()
+        Try
+            da.Fill(dt_raiz)
+        Finally
+            cnx.cerrarConexion()
+        End Try
 
         trw.Nodes.Clear()
         For Each dr As DataRow In dt_raiz.Rows
