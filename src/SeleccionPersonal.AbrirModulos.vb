@@ -70,8 +70,7 @@ Partial Public Class SeleccionPersonal
                 ' the first match.
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Formacion" Then
-                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
-                        tabcontrol.SelectedIndex = indice
+                        tabcontrol.SelectedTab = tp
                     End If
                 Next
             End If
@@ -130,8 +129,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Configurador_cursos" Then
-                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
-                        tabcontrol.SelectedIndex = indice
+                        tabcontrol.SelectedTab = tp
                     End If
                 Next
             End If
@@ -185,8 +183,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Alojamientos" Then
-                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
-                        tabcontrol.SelectedIndex = indice
+                        tabcontrol.SelectedTab = tp
                     End If
                 Next
             End If
@@ -233,8 +230,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Vehiculos" Then
-                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
-                        tabcontrol.SelectedIndex = indice
+                        tabcontrol.SelectedTab = tp
                     End If
                 Next
             End If
@@ -288,8 +284,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Altas" Then
-                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
-                        tabcontrol.SelectedIndex = indice
+                        tabcontrol.SelectedTab = tp
                     End If
                 Next
             End If
@@ -340,8 +335,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Bajas" Then
-                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
-                        tabcontrol.SelectedIndex = indice
+                        tabcontrol.SelectedTab = tp
                     End If
                 Next
             End If
@@ -393,8 +387,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Incidencias" Then
-                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
-                        tabcontrol.SelectedIndex = indice
+                        tabcontrol.SelectedTab = tp
                     End If
                 Next
             End If
@@ -445,8 +438,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Consultas_llamadas" Then
-                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
-                        tabcontrol.SelectedIndex = indice
+                        tabcontrol.SelectedTab = tp
                     End If
                 Next
             End If
@@ -498,8 +490,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "blockNotas" Then
-                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
-                        tabcontrol.SelectedIndex = indice
+                        tabcontrol.SelectedTab = tp
                     End If
                 Next
             End If
@@ -550,8 +541,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Consultar Personal Disponible" Then
-                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
-                        tabcontrol.SelectedIndex = indice
+                        tabcontrol.SelectedTab = tp
                     End If
                 Next
             End If
@@ -602,8 +592,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Puntuaciones" Then
-                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
-                        tabcontrol.SelectedIndex = indice
+                        tabcontrol.SelectedTab = tp
                     End If
                 Next
             End If
@@ -655,8 +644,7 @@ Partial Public Class SeleccionPersonal
             Else
                 For Each tp As TabPage In tabcontrol.TabPages
                     If tp.Text = "Permisos" Then
-                        Dim indice As String = tabcontrol.TabPages.IndexOf(tp)
-                        tabcontrol.SelectedIndex = indice
+                        tabcontrol.SelectedTab = tp
                     End If
                 Next
             End If

@@ -197,8 +197,7 @@ Partial Public Class SeleccionPersonal
         Else
             For Each tp_tabcontrol As TabPage In tc_gestion_seleccionado.TabPages
                 If tp_tabcontrol.Text = text_tabpage Then
-                    Dim indice_tab = tc_gestion_seleccionado.TabPages.IndexOf(tp_tabcontrol)
-                    tc_gestion_seleccionado.SelectedIndex = indice_tab
+                    tc_gestion_seleccionado.SelectedTab = tp_tabcontrol
                     If sc_tabpage.Panel1Collapsed = True Then
                         Exit Sub
                     End If

@@ -288,8 +288,7 @@ Partial Public Class SeleccionPersonal
                 ' when the tab was created.
                 For Each tagpage As TabPage In spc_gestion_principal.TabPages
                     If tagpage.Text = nombre Then
-                        Dim indice_pestaña As String = spc_gestion_principal.TabPages.IndexOf(tagpage)
-                        spc_gestion_principal.SelectedIndex = indice_pestaña
+                        spc_gestion_principal.SelectedTab = tagpage
                         If spc_candidato.Panel1Collapsed = True Then
                             Exit Sub
                         End If

@@ -171,8 +171,7 @@ Partial Public Class SeleccionPersonal
         Else
             For Each tb As TabPage In tbc_datos.TabPages
                 If tb.Name = tag_elemento_general & "#" & cod_proceso_seleccion Then
-                    Dim tbc_idx As String = tbc_datos.TabPages.IndexOf(tb)
-                    tbc_datos.SelectedIndex = tbc_idx
+                    tbc_datos.SelectedTab = tb
                 End If
             Next
         End If
