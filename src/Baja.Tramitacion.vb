@@ -256,14 +256,10 @@ WHERE f_eliminar IS NULL AND id_solicitud_altabaja = " & Integer.Parse(cod_vb), 
             myBind.DataSource = actualizar_solicitud_baja(_auth_id)
             dtg_solicitudes.DataSource = myBind
         Else
-            ' Two messages are sent, types 4 and 3, both with -1 as the centre. The result of
-            ' each send is checked.
+            ' Two messages are sent, types 4 and 3, both with -1 as the centre. The second goes
+            ' only when the first went out, and either failure stops here.
             Dim id As Long = enviarEmail.enviar(4, -1, id_solicitud_altabaja, "", archivo, 0, list_cc) 'envio email al gestor
-            If id = 0 Then
-                logUI.Aviso("No se ha podido enviar la comunicación por email, puede haber un problema de servidor de correo, pongase en contacto con el departamento de desarrollo. Proceso cancelado")
-                Return
-            End If
-            id = enviarEmail.enviar(3, -1, id_solicitud_altabaja, "", archivo, 0, list_cc)
+            If id <> 0 Then id = enviarEmail.enviar(3, -1, id_solicitud_altabaja, "", archivo, 0, list_cc)
             If id = 0 Then
                 logUI.Aviso("No se ha podido enviar la comunicación por email, puede haber un problema de servidor de correo, pongase en contacto con el departamento de desarrollo. Proceso cancelado")
                 Return
