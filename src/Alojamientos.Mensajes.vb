@@ -10,20 +10,20 @@ Partial Public Class Alojamientos
 
         Dim mail As New MailMessage()
         Try
-        ' A malformed destinatario makes MailAddress throw FormatException before anything is
-        ' sent.
-        Dim address As New System.Net.Mail.MailAddress(destinatario)
-        mail.To.Add(address)
-        mail.CC.Add("reservas.uno@empresa.example,reservas.dos@empresa.example")
-        mail.From = New System.Net.Mail.MailAddress("viajes@empresa.example")
-        mail.IsBodyHtml = True
-        mail.Subject = asunto
-        ' The AlternateView supplied by the caller is the only body content.
-        mail.AlternateViews.Add(mensaje)
-        SmtpServer.Credentials = New Net.NetworkCredential("notificaciones@empresa.example", "<SMTP_PASSWORD>")
-        SmtpServer.EnableSsl = True
-        SmtpServer.Send(mail)
-        mail.Attachments.Dispose()
+            ' A malformed destinatario makes MailAddress throw FormatException before anything is
+            ' sent.
+            Dim address As New System.Net.Mail.MailAddress(destinatario)
+            mail.To.Add(address)
+            mail.CC.Add("reservas.uno@empresa.example,reservas.dos@empresa.example")
+            mail.From = New System.Net.Mail.MailAddress("viajes@empresa.example")
+            mail.IsBodyHtml = True
+            mail.Subject = asunto
+            ' The AlternateView supplied by the caller is the only body content.
+            mail.AlternateViews.Add(mensaje)
+            SmtpServer.Credentials = New Net.NetworkCredential("notificaciones@empresa.example", "<SMTP_PASSWORD>")
+            SmtpServer.EnableSsl = True
+            SmtpServer.Send(mail)
+            mail.Attachments.Dispose()
         Finally
             mail.Dispose()
             mensaje.Dispose()

@@ -136,26 +136,26 @@ Partial Public Class ConsultasCaptador
 
         Dim data As MySqlDataReader = Nothing
         Try
-        data = bd_con.consulta(sql)
+            data = bd_con.consulta(sql)
 
-        While data.Read
+            While data.Read
 
-            Dim resultado As String = ""
+                Dim resultado As String = ""
 
-            resultado = data.Item(campo)
+                resultado = data.Item(campo)
 
-            ' This keeps the first occurrence of each value in reading order; Contains is a linear
-            ' search.
-            If Not lista.Contains(resultado) Then
-                lista.Add(resultado)
-            End If
+                ' This keeps the first occurrence of each value in reading order; Contains is a linear
+                ' search.
+                If Not lista.Contains(resultado) Then
+                    lista.Add(resultado)
+                End If
 
-        End While
+            End While
 
         Finally
-        If data IsNot Nothing Then data.Close()
+            If data IsNot Nothing Then data.Close()
 
-        bd_con.cerrarConexion()
+            bd_con.cerrarConexion()
         End Try
 
         Return lista
@@ -410,8 +410,7 @@ WHERE " & sql_periodicidad & ";"
         boton = sender
 
         If tootip_botones Is Nothing Then tootip_botones = New ToolTip
-        Dim tootip As ToolTip = tootip_botones
-        tootip.SetToolTip(boton, boton.Text)
+        tootip_botones.SetToolTip(boton, boton.Text)
 
     End Sub
 

@@ -234,17 +234,17 @@ Partial Public Class SeleccionPersonal
         End If
 
         Try
-        For Each row In Datagridview_principal.SelectedRows
-            Dim codigo As Integer = Datagridview_principal.Rows(row.Index).Cells(cod_dtg).Value
-            ' The code cell as currently shown in the grid is written back for the row keyed by
-            ' its id; a null cell is stored as an empty string.
-            Dim id As String = Convert.ToString(Datagridview_principal.Rows(row.Index).Cells(cod_tabla_principal).Value)
-            Using comando As New MySqlCommand("UPDATE " & tabla_principal & " SET " & cod_tabla_principal & " = @valor WHERE " & cod_dtg & " = @codigo", conexion.conexion)
-                comando.Parameters.AddWithValue("@valor", If(id, ""))
-                comando.Parameters.AddWithValue("@codigo", codigo)
-                comando.ExecuteNonQuery()
-            End Using
-        Next
+            For Each row In Datagridview_principal.SelectedRows
+                Dim codigo As Integer = Datagridview_principal.Rows(row.Index).Cells(cod_dtg).Value
+                ' The code cell as currently shown in the grid is written back for the row keyed by
+                ' its id; a null cell is stored as an empty string.
+                Dim id As String = Convert.ToString(Datagridview_principal.Rows(row.Index).Cells(cod_tabla_principal).Value)
+                Using comando As New MySqlCommand("UPDATE " & tabla_principal & " SET " & cod_tabla_principal & " = @valor WHERE " & cod_dtg & " = @codigo", conexion.conexion)
+                    comando.Parameters.AddWithValue("@valor", If(id, ""))
+                    comando.Parameters.AddWithValue("@codigo", codigo)
+                    comando.ExecuteNonQuery()
+                End Using
+            Next
 
         Finally
             conexion.cerrarConexion()
