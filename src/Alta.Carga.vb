@@ -296,13 +296,13 @@ LEFT JOIN cuentas_cotizacion as ccc on ccc.id_cuenta_cotizacion=cc.id_cuenta_cot
                     If Not IsDBNull(row("f_nacimiento")) Then dtp_f_nacimiento.Text = row("f_nacimiento") Else dtp_f_nacimiento.ResetText()
                     tb_puestos.ResetText()
                     ' The superior category is formatted as "puesto (007)" so id_dato can read the
-                    ' id back. categoria_doraemon is only overwritten when a category is found.
+                    ' id back. Without a category, categoria_doraemon goes back to -1.
                     Dim puesto_solvirel As String = cb.consulta_string("SELECT concat(puesto_solvirel, ' (', LPAD(id_puesto, 3, '0'), ')') as puesto_solvirel FROM excel_empleados_categoria_superior WHERE id_empleado = " & id_empleado, "puesto_solvirel")
                     Dim categoria_candidato As Integer = -1
                     If puesto_solvirel <> "" Then
                         categoria_candidato = cb.id_dato(puesto_solvirel)
-                        categoria_doraemon = categoria_candidato
                     End If
+                    categoria_doraemon = categoria_candidato
                 Next
                 ' Fields loaded from the employee record are locked against editing.
                 tb_nombre_empleado.Enabled = False

@@ -352,8 +352,12 @@ Partial Public Class Baja
                     'Poner los datos de categoria profesional de los empleados
                     Dim puesto_solvirel As String = consultasCaptador.consulta_string("SELECT concat(puesto_solvirel, ' (', id_puesto, ')') as puesto_solvirel FROM excel_empleados_categoria_superior WHERE id_empleado = " & id_empleado, "puesto_solvirel")
                     ' -1 remains only when the employee has no superior-category row. In that case
-                    ' rama, especialidad and puesto are not touched.
+                    ' rama, especialidad, puesto and categoria stay blank.
                     Dim id_puesto As Integer = -1
+                    tb_rama.ResetText()
+                    tb_especialidad.ResetText()
+                    tb_puesto.ResetText()
+                    tb_categoria.ResetText()
 
                     If puesto_solvirel <> "" Then
 

@@ -435,6 +435,21 @@ Public Class AltasTests
     End Sub
 
     <Fact>
+    Public Sub Elegido_despues_un_empleado_sin_categoria_registrada_no_se_queda_con_la_del_anterior()
+        Cerrar()
+        Dim alta = AbrirAltas()
+        Dim id = NuevaSolicitud(alta)
+        ' 96001 tiene registrada la categoría de soldador; 96002, ninguna: se pide confirmación
+        alta.tb_buscar_empleado.Focus()
+        alta.tb_buscar_empleado.Text = "096001"
+        alta.bt_seleccionar_empleado.PerformClick()
+        Dim textos = AñadirConCodigo(alta, 96002, "soldador", respuesta:=DialogResult.No)
+        Assert.Contains(textos, Function(t) t.Contains("Está seguro de la categoria"))
+        Assert.Equal(0, Lineas(id).Rows.Count)
+        Cerrar()
+    End Sub
+
+    <Fact>
     Public Sub Sin_gestor_central_solo_se_ven_las_propias_y_pedido_el_VB_ya_no_se_modifican()
         Cerrar()
         Dim del_gestor = NuevaSolicitud(AbrirAltas())

@@ -153,6 +153,19 @@ Public Class BajasTests
     End Sub
 
     <Fact>
+    Public Sub Elegido_despues_un_trabajador_sin_categoria_registrada_no_se_queda_con_la_del_anterior()
+        CerrarVentanas()
+        Dim b = Abrir(ADMIN)
+        Dim id = NuevaSolicitud(b)
+        ' 97001 tiene registrada la categoría de soldador; 97000, ninguna
+        b.tb_buscar_empleado.Text = Consulta("SELECT CONCAT('(', LPAD(cod_empleado, 6, '0'), ') ', UPPER(CONCAT(apellidos, ', ', nombre))) FROM empleados WHERE cod_empleado = 97001").Rows(0)(0)
+        b.bt_seleccionar_empleado.PerformClick()
+        AñadirLinea(b, 97000)
+        Assert.Equal("", Filas(id).Rows.Cast(Of DataRow).Single()("categoria").ToString)
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
     Public Sub Con_copia_hasta_cuatro_se_guardan_se_recargan_al_reabrir_y_se_quitan_con_doble_clic()
         CerrarVentanas()
         Dim b = Abrir(ADMIN)
