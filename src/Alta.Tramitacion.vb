@@ -57,10 +57,9 @@ Partial Public Class Alta
                         Dim id_envio_repetido As Long = enviar_email.enviar(2, -1, id_solicitud_altabaja, codigo_vb, ruta_excel, 0, list_cc)
 
                         'Correo interno, para CONTROL
-                        id_envio_repetido = enviar_email.enviar(4, -1, id_solicitud_altabaja, codigo_vb, ruta_excel, 0, list_cc)
+                        If enviar_email.enviar(4, -1, id_solicitud_altabaja, codigo_vb, ruta_excel, 0, list_cc) = 0 Then id_envio_repetido = 0
 
-                        ' The variable holds only the result of the second send (type 4), so that
-                        ' is the one checked here.
+                        ' Both sends go out, and a failure of either (type 2 or 4) leaves 0 here.
                         If id_envio_repetido = 0 Then
                             logUI.Aviso("No se ha podido enviar la comunicación por email, puede haber un problema de servidor de correo, pongase en contacto con el departamento de desarrollo. Proceso cancelado")
 

@@ -585,6 +585,23 @@ Public Class AltasTests
     End Sub
 
     <Fact>
+    Public Sub Sin_el_correo_a_direccion_la_autorizacion_no_se_da_por_pedida()
+        Cerrar()
+        Dim alta = AbrirAltas()
+        Dim id = SolicitudConVB(alta)
+        ' Sin responsable de dirección (tipo 2) su correo no sale; el de control (4) sí
+        Consulta("UPDATE cptcn_altasbajas_responsables SET f_eliminar = '2000-01-01' WHERE f_eliminar IS NULL AND id_tipodeautorizacion = 2; SELECT 1")
+        Try
+            Respondiendo(Sub() alta.bt_solicitar_autorizacion.PerformClick())
+        Finally
+            Consulta("UPDATE cptcn_altasbajas_responsables SET f_eliminar = NULL WHERE f_eliminar = '2000-01-01' AND id_tipodeautorizacion = 2; SELECT 1")
+        End Try
+        Assert.Contains("No se ha podido enviar la comunicación por email", Log(alta))
+        Assert.Equal(3, Estado(id))
+        Cerrar()
+    End Sub
+
+    <Fact>
     Public Sub Codigos_erroneos_se_rechazan_y_abren_una_revision()
         Cerrar()
         Dim alta = AbrirAltas()
