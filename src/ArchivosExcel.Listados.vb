@@ -324,17 +324,17 @@ Partial Public Class ArchivosExcel
                     With CType(xlSheet.Cells(irow, 16), Excel.Range)
                         'confirmado
                         If confirmado1 = "CONFIRMADO" Then
-                            .Interior.Color = System.Drawing.Color.PaleGreen
-                            .Font.Color = System.Drawing.Color.DarkGreen
+                            .Interior.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.PaleGreen)
+                            .Font.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.DarkGreen)
                         ElseIf confirmado1 = "PENDIENTE" Then
-                            .Interior.Color = System.Drawing.Color.PaleTurquoise
-                            .Font.Color = System.Drawing.Color.DodgerBlue
+                            .Interior.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.PaleTurquoise)
+                            .Font.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.DodgerBlue)
                         ElseIf confirmado1 = "NO DISPONIBLE" Then
-                            .Interior.Color = System.Drawing.Color.PaleGoldenrod
-                            .Font.Color = System.Drawing.Color.DarkGoldenrod
+                            .Interior.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.PaleGoldenrod)
+                            .Font.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.DarkGoldenrod)
                         ElseIf confirmado1 = "BAJA LISTADO" Then
-                            .Interior.Color = System.Drawing.Color.LightPink
-                            .Font.Color = System.Drawing.Color.DarkRed
+                            .Interior.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.LightPink)
+                            .Font.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.DarkRed)
                         End If
                     End With
 

@@ -480,11 +480,11 @@ Partial Public Class ArchivosExcel
                                         ' green. Text that matches none of them keeps the default
                                         ' fill.
                                         If frange.Value.ToString.Contains("OK") Then
-                                            frange.Interior.Color = Drawing.Color.PaleGreen
+                                            frange.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleGreen)
                                         ElseIf frange.Value.ToString.Contains("PENDIENTE") Then
-                                            frange.Interior.Color = Drawing.Color.LightPink
+                                            frange.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.LightPink)
                                         ElseIf frange.Value.ToString.Contains("RENOVAR") Then
-                                            frange.Interior.Color = Drawing.Color.PaleGoldenrod
+                                            frange.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleGoldenrod)
                                         End If
                                     End If
                                     columna_letras = columna_letras + 1
@@ -548,17 +548,17 @@ Partial Public Class ArchivosExcel
                             ' the cell as it is. NO DISPONIBLE rows have also received ND in
                             ' column A above.
                             If confirmado = "CONFIRMADO" Then
-                                cel.Interior.Color = Drawing.Color.PaleGreen
-                                cel.Font.Color = Drawing.Color.DarkGreen
+                                cel.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleGreen)
+                                cel.Font.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.DarkGreen)
                             ElseIf confirmado = "PENDIENTE" Then
-                                cel.Interior.Color = Drawing.Color.PaleTurquoise
-                                cel.Font.Color = Drawing.Color.DodgerBlue
+                                cel.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleTurquoise)
+                                cel.Font.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.DodgerBlue)
                             ElseIf confirmado = "NO DISPONIBLE" Then
-                                cel.Interior.Color = Drawing.Color.PaleGoldenrod
-                                cel.Font.Color = Drawing.Color.DarkGoldenrod
+                                cel.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleGoldenrod)
+                                cel.Font.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.DarkGoldenrod)
                             ElseIf confirmado = "BAJA LISTADO" Then
-                                cel.Interior.Color = Drawing.Color.LightPink
-                                cel.Font.Color = Drawing.Color.DarkRed
+                                cel.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.LightPink)
+                                cel.Font.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.DarkRed)
                             End If
 
                             ' The sheet row advances only when a worker row was written; a level-3
@@ -688,10 +688,10 @@ Partial Public Class ArchivosExcel
 
                                     If Not IsNothing(frange.Value) Then
                                         If frange.Value.ToString.Contains("OK") Then
-                                            frange.Interior.Color = Drawing.Color.PaleGreen
+                                            frange.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleGreen)
                                         ElseIf frange.Value.ToString.Contains("PENDIENTE") Then
                                         ElseIf frange.Value.ToString.Contains("RENOVAR") Then
-                                            frange.Interior.Color = Drawing.Color.PaleGoldenrod
+                                            frange.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleGoldenrod)
                                         End If
                                     End If
 
@@ -746,17 +746,17 @@ Partial Public Class ArchivosExcel
                             End If
 
                             If confirmado = "CONFIRMADO" Then
-                                cel.Interior.Color = Drawing.Color.PaleGreen
-                                cel.Font.Color = Drawing.Color.DarkGreen
+                                cel.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleGreen)
+                                cel.Font.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.DarkGreen)
                             ElseIf confirmado = "PENDIENTE" Then
-                                cel.Interior.Color = Drawing.Color.PaleTurquoise
-                                cel.Font.Color = Drawing.Color.DodgerBlue
+                                cel.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleTurquoise)
+                                cel.Font.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.DodgerBlue)
                             ElseIf confirmado = "NO DISPONIBLE" Then
-                                cel.Interior.Color = Drawing.Color.PaleGoldenrod
-                                cel.Font.Color = Drawing.Color.DarkGoldenrod
+                                cel.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleGoldenrod)
+                                cel.Font.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.DarkGoldenrod)
                             ElseIf confirmado = "BAJA LISTADO" Then
-                                cel.Interior.Color = Drawing.Color.LightPink
-                                cel.Font.Color = Drawing.Color.DarkRed
+                                cel.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.LightPink)
+                                cel.Font.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.DarkRed)
                             End If
                             ii = ii + 1
                         End If
@@ -886,11 +886,11 @@ Partial Public Class ArchivosExcel
 
                                         If Not IsNothing(frange.Value) Then
                                             If frange.Value.ToString.Contains("OK") Then
-                                                frange.Interior.Color = Drawing.Color.PaleGreen
+                                                frange.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleGreen)
                                             ElseIf frange.Value.ToString.Contains("PENDIENTE") Then
-                                                frange.Interior.Color = Drawing.Color.LightPink
+                                                frange.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.LightPink)
                                             ElseIf frange.Value.ToString.Contains("RENOVAR") Then
-                                                frange.Interior.Color = Drawing.Color.PaleGoldenrod
+                                                frange.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleGoldenrod)
                                             End If
                                         End If
                                         columna_letras = columna_letras + 1
@@ -945,17 +945,17 @@ Partial Public Class ArchivosExcel
 
 
                                 If confirmado = "CONFIRMADO" Then
-                                    cel.Interior.Color = Drawing.Color.PaleGreen
-                                    cel.Font.Color = Drawing.Color.DarkGreen
+                                    cel.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleGreen)
+                                    cel.Font.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.DarkGreen)
                                 ElseIf confirmado = "PENDIENTE" Then
-                                    cel.Interior.Color = Drawing.Color.PaleTurquoise
-                                    cel.Font.Color = Drawing.Color.DodgerBlue
+                                    cel.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleTurquoise)
+                                    cel.Font.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.DodgerBlue)
                                 ElseIf confirmado = "NO DISPONIBLE" Then
-                                    cel.Interior.Color = Drawing.Color.PaleGoldenrod
-                                    cel.Font.Color = Drawing.Color.DarkGoldenrod
+                                    cel.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.PaleGoldenrod)
+                                    cel.Font.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.DarkGoldenrod)
                                 ElseIf confirmado = "BAJA LISTADO" Then
-                                    cel.Interior.Color = Drawing.Color.LightPink
-                                    cel.Font.Color = Drawing.Color.DarkRed
+                                    cel.Interior.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.LightPink)
+                                    cel.Font.Color = Drawing.ColorTranslator.ToOle(Drawing.Color.DarkRed)
                                 End If
                                 ii = ii + 1
                             End If
