@@ -236,7 +236,7 @@ Partial Public Class ArchivosExcel
                             xlSheet.Cells(irow, 1).value = "B"
                         ElseIf _h("RESERVA") = 1 Then
                             xlSheet.Cells(irow, 1).value = "RSV"
-                        ElseIf _h("CONFIRMADO") = "NO DISPONIBLE" Then
+                        ElseIf confirmado1 = "NO DISPONIBLE" Then
                             xlSheet.Cells(irow, 1).value = "ND"
                         ElseIf _h("NOMBRE") = "R" Then 'casos especiales
                             xlSheet.Cells(irow, 1).value = "R"

@@ -407,7 +407,7 @@ Partial Public Class ArchivosExcel
                                         _hoja.Cells(ii, 1).value = "B"
                                     ElseIf filadt("RESERVA") = 1 Then 'si es una reseva
                                         _hoja.Cells(ii, 1).value = "RSV"
-                                    ElseIf filadt("CONFIRMADO") = "NO DISPONIBLE" Then 'si es una nd
+                                    ElseIf confirmado = "NO DISPONIBLE" Then 'si es una nd
                                         _hoja.Cells(ii, 1).value = "ND"
                                     Else
                                         contador_trabajadores = contador_trabajadores + 1
@@ -632,7 +632,7 @@ Partial Public Class ArchivosExcel
                                         _hoja.Cells(ii, 1).value = "B"
                                     ElseIf filadt("RESERVA") = 1 Then 'si es una reseva
                                         _hoja.Cells(ii, 1).value = "RSV"
-                                    ElseIf filadt("CONFIRMADO") = "NO DISPONIBLE" Then 'si es una nd
+                                    ElseIf confirmado = "NO DISPONIBLE" Then 'si es una nd
                                         _hoja.Cells(ii, 1).value = "ND"
                                     Else
                                         contador_trabajadores = contador_trabajadores + 1
@@ -831,7 +831,7 @@ Partial Public Class ArchivosExcel
                                             _hoja.Cells(ii, 1).value = "B"
                                         ElseIf filadt("RESERVA") = 1 Then 'si es una reseva
                                             _hoja.Cells(ii, 1).value = "RSV"
-                                        ElseIf filadt("CONFIRMADO") = "NO DISPONIBLE" Then 'si es una nd
+                                        ElseIf confirmado = "NO DISPONIBLE" Then 'si es una nd
                                             _hoja.Cells(ii, 1).value = "ND"
                                         Else
                                             contador_trabajadores = contador_trabajadores + 1
