@@ -353,9 +353,6 @@ Partial Public Class ArchivosExcel
             xlSheet.Range("M:M").Columns.Hidden = True
             xlSheet.Range("R:S").Columns.Hidden = True
 
-            ' Deletes the whole row found above, shifting anything below it up.
-            xlSheet.Range(ultima_fila & ":" & ultima_fila).Rows.Delete()
-
             If xlBook IsNot Nothing Then
                 ' Saved as .xlsx. With alerts off, an existing file at that path is replaced.
                 xlBook.SaveAs(ruta + nombre_archivo, XlFileFormat.xlOpenXMLWorkbook, , , False, False, XlSaveAsAccessMode.xlNoChange, XlSaveConflictResolution.xlLocalSessionChanges)

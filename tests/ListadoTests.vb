@@ -157,6 +157,21 @@ Public Class ListadoTests
         CerrarVentanas()
     End Sub
 
+    <Fact>
+    Public Sub Listado_a_Excel_guarda_todos_los_candidatos_tambien_el_ultimo_sin_confirmado()
+        Dim ruta = IO.Directory.GetCurrentDirectory() & IO.Path.DirectorySeparatorChar
+        Dim candidato = Function(cod As Integer, confirmado As Object) New Hashtable From {
+            {"COD_RRHH", cod}, {"NOMBRE", "CANDIDATO " & cod}, {"CONFIRMADO", confirmado}, {"BAJA", 0}, {"RESERVA", 0}, {"VISIBLE_EXCEL", 0}}
+        Dim lista As New ArrayList From {New Hashtable From {{"Nº", "TARDE"}, {"tag", 2}}, candidato(92001, "CONFIRMADO"), candidato(92002, DBNull.Value)}
+        Dim textos = Contestando(Sub() Call New ArchivosExcel(0, DEMO, 0).excel_listados(ruta, "listado.xlsx", lista))
+        Assert.Contains(textos, Function(t) t.Contains("Excel generado correctamente"))
+        Using libro As New XLWorkbook(ruta & "listado.xlsx")
+            Dim hoja = libro.Worksheet("Hoja1")
+            Assert.Equal({"92001", "92002"}, {hoja.Cell(3, 2).GetString, hoja.Cell(4, 2).GetString})
+            Assert.Equal({1.0, 2.0}, {hoja.Cell(3, 1).GetDouble, hoja.Cell(4, 1).GetDouble})
+        End Using
+    End Sub
+
     Private Shared Sub Ejecutar(sql As String)
         Consulta(sql)
     End Sub
