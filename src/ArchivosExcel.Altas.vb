@@ -104,9 +104,8 @@ Partial Public Class ArchivosExcel
                 hoja_excel.Cells(cont_trab_alta, 3).value = nif
 
 
-                ' A null birth date leaves an empty string, and CDate then throws. The Catch ends
-                ' the run, so nothing is saved.
-                hoja_excel.Cells(cont_trab_alta, 4).value = CDate(fecha_nacimiento)
+                ' A null birth date leaves an empty string, and the cell is left blank.
+                If fecha_nacimiento <> "" Then hoja_excel.Cells(cont_trab_alta, 4).value = CDate(fecha_nacimiento)
 
                 ' A non-numeric code leaves column E untouched, and a code above 100000 is written
                 ' as blank. Either way the row counts as a new hire below.
@@ -114,7 +113,7 @@ Partial Public Class ArchivosExcel
 
                 hoja_excel.Cells(cont_trab_alta, 6).value = nombre_completo
 
-                hoja_excel.Cells(cont_trab_alta, 7).value = CDate(fecha_alta_rlab)
+                If fecha_alta_rlab <> "" Then hoja_excel.Cells(cont_trab_alta, 7).value = CDate(fecha_alta_rlab)
 
                 hoja_excel.Cells(cont_trab_alta, 8).value = (categoria_profesional)
                 hoja_excel.Cells(cont_trab_alta, 8).WrapText = True

@@ -525,6 +525,28 @@ Public Class AltasTests
     End Sub
 
     <Fact>
+    Public Sub Pedir_el_VB_con_una_linea_sin_fecha_de_nacimiento_ni_de_alta_escribe_el_libro()
+        Cerrar()
+        Dim alta = AbrirAltas()
+        Dim id = NuevaSolicitud(alta)
+        AñadirConCodigo(alta, 96001, "soldador")
+        Dim cifras = CifrasNuevas()
+        AñadirSinCodigo(alta, cifras, "NUEVO ALTAS " & cifras & ", PERSONA", "ayudante")
+        ' El empleado nuevo queda sin fecha de nacimiento y su línea sin ella ni fecha de alta
+        Consulta("UPDATE empleados SET f_nacimiento = NULL WHERE apellidos = 'NUEVO ALTAS " & cifras & "'")
+        Consulta("UPDATE cptcn_altasbajas_solicitud_datos SET f_nacimiento = NULL, f_alta_baja = NULL WHERE id_solicitud_altabaja = " & id & " AND cod_empleado <> 96001")
+        Dim textos = Respondiendo(Sub() alta.bt_solicitar_vb.PerformClick())
+        Assert.Contains(textos, Function(t) t.Contains("Excel generado correctamente"))
+        Using libro As New XLWorkbook(Me.Libro(id).Replace(Today.AddDays(3).ToString("dd-MM-yyyy"), "VARIOS"))
+            Dim hoja = libro.Worksheet("Altas")
+            Assert.Contains("NUEVO ALTAS " & cifras, hoja.Cell("F7").GetString())
+            Assert.Equal("", hoja.Cell("D7").GetString() & hoja.Cell("G7").GetString())
+            Assert.Equal(Today.AddDays(3), hoja.Cell("G8").GetDateTime())
+        End Using
+        Cerrar()
+    End Sub
+
+    <Fact>
     Public Sub Gestor_central_autoriza_con_el_codigo_del_correo_la_manda_a_la_gestoria_y_la_tramita()
         Cerrar()
         Dim alta = AbrirAltas()
