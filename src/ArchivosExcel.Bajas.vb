@@ -103,14 +103,13 @@ Partial Public Class ArchivosExcel
                 worksheet.Cells(fila_inicial, 2).value = naf
                 worksheet.Cells(fila_inicial, 3).value = nif
 
-                ' A null date arrives as an empty string, which CDate cannot convert. The
-                ' exception skips to the Catch, and no file is saved.
-                worksheet.Cells(fila_inicial, 4).value = CDate(f_nacimiento)
+                ' A null date arrives as an empty string, and its cell is left blank.
+                If f_nacimiento <> "" Then worksheet.Cells(fila_inicial, 4).value = CDate(f_nacimiento)
                 worksheet.Cells(fila_inicial, 5).value = id_empleado
                 worksheet.Cells(fila_inicial, 6).value = nombre_completo
 
                 worksheet.Cells(fila_inicial, 7).value = causa_baja
-                worksheet.Cells(fila_inicial, 8).value = CDate(f_alta_baja)
+                If f_alta_baja <> "" Then worksheet.Cells(fila_inicial, 8).value = CDate(f_alta_baja)
                 worksheet.Cells(fila_inicial, 9).value = categoria
                 worksheet.Cells(fila_inicial, 9).WrapText = True
                 worksheet.Cells(fila_inicial, 10).value = oficio

@@ -268,6 +268,23 @@ Public Class BajasTests
     End Sub
 
     <Fact>
+    Public Sub Enviar_con_una_linea_sin_fecha_de_baja_escribe_el_libro_BAJAS()
+        CerrarVentanas()
+        Dim b = Abrir(ADMIN)
+        Dim id = SolicitudConDos(b)
+        Consulta("UPDATE cptcn_altasbajas_solicitud_datos SET f_alta_baja = NULL WHERE id_solicitud_altabaja = " & id & " AND cod_empleado = 97002")
+        Dim textos = Contestando(Sub() b.bt_solicitar_baja.PerformClick())
+        Assert.Contains(textos, Function(t) t.Contains("Excel generado correctamente"))
+        Using wb As New XLWorkbook(Libro(id).Replace(Today.AddDays(10).ToString("dd-MM-yyyy"), "VARIOS"))
+            Dim hoja = wb.Worksheet("Bajas")
+            Assert.Equal("97002", hoja.Cell(7, 5).GetString())
+            Assert.Equal("", hoja.Cell(7, 8).GetString())
+            Assert.Equal(Today.AddDays(10), hoja.Cell(8, 8).GetDateTime())
+        End Using
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
     Public Sub Gestor_central_la_manda_a_la_gestoria_la_tramita_y_el_administrativo_anula_una_linea()
         CerrarVentanas()
         Dim b = Abrir(ADMIN)
