@@ -228,6 +228,7 @@ Partial Public Class ArchivosExcel
         Catch ex As Exception
             Console.WriteLine("Excepcion: " & ex.Message)
             MsgBox("Excepcion: " & ex.Message & " ")
+            Throw
         Finally
             hoja_excel = Nothing
             If Not IsNothing(libro) Then

@@ -157,9 +157,10 @@ Partial Public Class ArchivosExcel
             End If
         Catch ex As Exception
             Console.WriteLine("Excepcion: " & ex.Message)
-            ' Errors are only shown to the user and not rethrown, so the caller cannot tell the
-            ' file was not produced.
+            ' Errors are shown to the user and rethrown, so the caller knows the file was not
+            ' produced.
             MsgBox("Excepcion: " & ex.Message & " ")
+            Throw
         Finally
             'Limpiamos los objetos
             worksheet = Nothing
