@@ -236,7 +236,7 @@ Partial Public Class ArchivosExcel
                             xlSheet.Cells(irow, 1).value = "B"
                         ElseIf _h("RESERVA") = 1 Then
                             xlSheet.Cells(irow, 1).value = "RSV"
-                        ElseIf _h("CONFIRMADO") = "NO DISPONIBLE" Then
+                        ElseIf confirmado1 = "NO DISPONIBLE" Then
                             xlSheet.Cells(irow, 1).value = "ND"
                         ElseIf _h("NOMBRE") = "R" Then 'casos especiales
                             xlSheet.Cells(irow, 1).value = "R"
@@ -324,17 +324,17 @@ Partial Public Class ArchivosExcel
                     With CType(xlSheet.Cells(irow, 16), Excel.Range)
                         'confirmado
                         If confirmado1 = "CONFIRMADO" Then
-                            .Interior.Color = System.Drawing.Color.PaleGreen
-                            .Font.Color = System.Drawing.Color.DarkGreen
+                            .Interior.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.PaleGreen)
+                            .Font.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.DarkGreen)
                         ElseIf confirmado1 = "PENDIENTE" Then
-                            .Interior.Color = System.Drawing.Color.PaleTurquoise
-                            .Font.Color = System.Drawing.Color.DodgerBlue
+                            .Interior.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.PaleTurquoise)
+                            .Font.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.DodgerBlue)
                         ElseIf confirmado1 = "NO DISPONIBLE" Then
-                            .Interior.Color = System.Drawing.Color.PaleGoldenrod
-                            .Font.Color = System.Drawing.Color.DarkGoldenrod
+                            .Interior.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.PaleGoldenrod)
+                            .Font.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.DarkGoldenrod)
                         ElseIf confirmado1 = "BAJA LISTADO" Then
-                            .Interior.Color = System.Drawing.Color.LightPink
-                            .Font.Color = System.Drawing.Color.DarkRed
+                            .Interior.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.LightPink)
+                            .Font.Color = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.DarkRed)
                         End If
                     End With
 
@@ -352,9 +352,6 @@ Partial Public Class ArchivosExcel
             xlSheet.Range("M:M").Columns.Hidden = True
             xlSheet.Range("M:M").Columns.Hidden = True
             xlSheet.Range("R:S").Columns.Hidden = True
-
-            ' Deletes the whole row found above, shifting anything below it up.
-            xlSheet.Range(ultima_fila & ":" & ultima_fila).Rows.Delete()
 
             If xlBook IsNot Nothing Then
                 ' Saved as .xlsx. With alerts off, an existing file at that path is replaced.
