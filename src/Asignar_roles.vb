@@ -411,8 +411,7 @@ WHERE
             ' Name holds id_formacion_rol, Text holds cod_formacion_rol, and Tag starts at 0
             ' (unselected).
             bt = nuevo_objeto(5, row("id_formacion_rol"), row("cod_formacion_rol"), 0)
-            ' MouseClick: seleccionar_boton reads MouseEventArgs, and Mono raises Click with EventArgs.Empty.
-            AddHandler bt.MouseClick, AddressOf seleccionar_boton
+            AddHandler bt.Click, AddressOf seleccionar_boton
             bt.BackColor = SystemColors.Control
             tlp.Controls.Add(bt, col, fila)
             If col < (columnas - 1) Then
@@ -520,11 +519,12 @@ WHERE
     End Sub
 
     ''' <summary>
-    ''' Only a left click toggles. Selected means PaleGreen with Tag 1, unselected means Control
+    ''' Only a left click, Space or Enter toggles (the keyboard, and Mono also for the mouse, raise
+    ''' Click with a plain EventArgs). Selected means PaleGreen with Tag 1, unselected means Control
     ''' colour with Tag 0.
     ''' </summary>
-    Private Sub seleccionar_boton(ByVal sender As Button, ByVal e As MouseEventArgs)
-        If e.Button = MouseButtons.Left Then 'con clic click
+    Private Sub seleccionar_boton(ByVal sender As Button, ByVal e As EventArgs)
+        If TypeOf e IsNot MouseEventArgs OrElse CType(e, MouseEventArgs).Button = MouseButtons.Left Then 'con clic click
             If sender.BackColor = Color.PaleGreen Then
                 sender.BackColor = SystemColors.Control
                 sender.Tag = 0

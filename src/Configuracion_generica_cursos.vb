@@ -161,8 +161,7 @@ Public Class Configuracion_generica_cursos
             ' The button Name carries the category id and is later concatenated into the SQL as
             ' the id value. Tag starts as "0" and becomes 1 when the button is marked.
             btm_test = nuevo_objeto(5, dr("id_categoria"), dr("descripcion"), 0)
-            ' MouseClick: seleccionar_boton reads MouseEventArgs, and Mono raises Click with EventArgs.Empty.
-            AddHandler btm_test.MouseClick, AddressOf seleccionar_boton
+            AddHandler btm_test.Click, AddressOf seleccionar_boton
             btm_test.BackColor = System.Drawing.SystemColors.Control
             tlp_botones_categorias.Controls.Add(btm_test, col, row)
             If col < columnas - 1 Then
@@ -245,8 +244,7 @@ Public Class Configuracion_generica_cursos
             ' The button Name carries the role id and is used as the id value in the SQL. Tag
             ' starts as "0" and becomes 1 when the button is marked.
             btm_test = nuevo_objeto(5, dr("id_formacion_rol"), dr("cod_formacion_rol"), 0)
-            ' MouseClick: seleccionar_boton reads MouseEventArgs, and Mono raises Click with EventArgs.Empty.
-            AddHandler btm_test.MouseClick, AddressOf seleccionar_boton
+            AddHandler btm_test.Click, AddressOf seleccionar_boton
             btm_test.BackColor = System.Drawing.SystemColors.Control
             tlp_botones_categorias.Controls.Add(btm_test, col, row)
             If col < columnas - 1 Then
@@ -533,11 +531,12 @@ Public Class Configuracion_generica_cursos
     End Function
 
     ''' <summary>
-    ''' Colour and Tag are toggled together, and only a left click toggles them. anadir_aplica_a and
+    ''' Colour and Tag are toggled together, and only a left click, Space or Enter toggles them (the
+    ''' keyboard, and Mono also for the mouse, raise Click with a plain EventArgs). anadir_aplica_a and
     ''' eliminar_aplica_a read only Tag, with 1 meaning marked.
     ''' </summary>
-    Private Sub seleccionar_boton(sender As Button, e As MouseEventArgs)
-        If e.Button = MouseButtons.Left Then
+    Private Sub seleccionar_boton(sender As Button, e As EventArgs)
+        If TypeOf e IsNot MouseEventArgs OrElse CType(e, MouseEventArgs).Button = MouseButtons.Left Then
             If sender.BackColor = System.Drawing.Color.PaleGreen Then
                 sender.BackColor = System.Drawing.SystemColors.Control
                 sender.Tag = 0

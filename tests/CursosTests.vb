@@ -299,9 +299,11 @@ Public Class CursosTests
         CerrarVentanas()
     End Sub
 
-    ''' <summary>Clic de ratón con el botón izquierdo (MouseClick, con su MouseEventArgs).</summary>
+    ''' <summary>Clic de ratón con el botón izquierdo como lo lanza Mono: Click con un EventArgs simple y luego MouseClick con su MouseEventArgs.</summary>
     Private Sub ClicRaton(boton As Button)
-        GetType(Control).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boton, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+        Dim banderas = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(Control).GetMethod("OnClick", banderas).Invoke(boton, {EventArgs.Empty})
+        GetType(Control).GetMethod("OnMouseClick", banderas).Invoke(boton, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
     End Sub
 
     Private Function BotonDe(f As Form, grupo As String, nombre As String) As Button
@@ -419,6 +421,27 @@ Public Class CursosTests
         cb.SelectedValue = PROCESO
         Dim tig = FilaRequerida(f, 94000)
         Assert.Equal({2, 1, 2, 1}, {"total_requeridos", "OK", "PENDIENTE", "RENOVAR"}.Select(Function(c) CInt(tig.Cells(c).Value)))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Espacio_o_Intro_sobre_una_categoria_o_un_rol_los_marca()
+        CerrarVentanas()
+        Dim f = Formacion_(Principal())
+        Control_(Of ComboBox)(f, "cb_proceso").SelectedValue = PROCESO
+        ' PerformClick lanza Click con un EventArgs simple, como Espacio o Intro sobre el botón.
+        Seleccionar(RejillaDe(f, "configuracion_generica"), "id", 94000)
+        Pulsar(Control_(Of Button)(Panel(f, "tlp_botonera_conf_generica"), "bt_aplica_a"))
+        Dim aplica = Ventana(Of Configuracion_generica_cursos)()
+        Dim categoria = BotonDe(aplica, "gb_categorias", "1")
+        Dim rol = BotonDe(aplica, "gb_roles", "94000")
+        Pulsar(categoria)
+        Pulsar(rol)
+        Assert.Equal({"1", "1"}, {CStr(categoria.Tag), CStr(rol.Tag)})
+        Pulsar(Control_(Of Button)(f, "bt_rol"))
+        Dim rol_asignar = BotonDe(Ventana(Of Asignar_roles)(), "gb_roles", "94000")
+        Pulsar(rol_asignar)
+        Assert.Equal("1", CStr(rol_asignar.Tag))
         CerrarVentanas()
     End Sub
 End Class
