@@ -361,7 +361,8 @@ Public Class Configuracion_generica_cursos
     End Sub
     Function anadir_aplica_a() As String
         Dim mensaje As String = "No hay datos que añadir"
-        ' With no selection, SelectedValue is Nothing and converts to 0.
+        ' With no selection (an empty combo) SelectedValue is Nothing and there is nothing to link.
+        If cb_aplica.SelectedValue Is Nothing Then Return mensaje
         Dim id_conf_generica As Integer = cb_aplica.SelectedValue
         Dim campo_aplica As String = ""
         Dim campo As String = ""
@@ -432,6 +433,7 @@ Public Class Configuracion_generica_cursos
 
     Function eliminar_aplica_a() As String
         Dim mensaje As String = "No hay datos que eliminar"
+        If cb_aplica.SelectedValue Is Nothing Then Return mensaje
         Dim id_conf_generica As Integer = cb_aplica.SelectedValue
         Dim campo_aplica As String = ""
         Dim campo As String = ""

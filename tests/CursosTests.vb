@@ -444,4 +444,19 @@ Public Class CursosTests
         Assert.Equal("1", CStr(rol_asignar.Tag))
         CerrarVentanas()
     End Sub
+
+    <Fact>
+    Public Sub Aplica_a_de_un_proceso_sin_cursos_requeridos_no_liga_nada()
+        CerrarVentanas()
+        LimpiarProceso()
+        Consulta("DELETE FROM cptcn_formacion_aplica_a WHERE id_formacion_requerida = 0")
+        Dim aplica As New Configuracion_generica_cursos With {._auth_id = DEMO, .aplica = 1, .id_proceso_seleccion = PROCESO, .id_aplica = -1}
+        Contestando(Sub() aplica.Show())
+        Assert.Equal(0, aplica.cb_aplica.Items.Count)
+        ClicRaton(BotonDe(aplica, "gb_categorias", "1"))
+        Dim textos = Pulsar(Control_(Of Button)(aplica, "bt_mas"))
+        Assert.Contains(textos, Function(t) t.Contains("No hay datos que añadir"))
+        Assert.Equal(0L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_formacion_aplica_a WHERE id_formacion_requerida = 0")))
+        CerrarVentanas()
+    End Sub
 End Class
