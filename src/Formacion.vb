@@ -533,7 +533,9 @@ FROM cursos AS c LEFT JOIN delegaciones as d ON d.id_delegacion=c.id_delegacion 
                         For Each c As Control In Me.ObtenerControles(Of DataGridView)(dgv_pg)
                             Dim dgv_conf_gen As New DataGridView
                             dgv_conf_gen = c
-                            nombre_conf_generica = dgv_conf_gen.Rows(0).Cells("nombre").Value
+                            If dgv_conf_gen.RowCount > 0 Then
+                                nombre_conf_generica = dgv_conf_gen.Rows(0).Cells("nombre").Value
+                            End If
                         Next
                     End If
                 Next

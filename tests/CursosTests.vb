@@ -459,4 +459,19 @@ Public Class CursosTests
         Assert.Equal(0L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_formacion_aplica_a WHERE id_formacion_requerida = 0")))
         CerrarVentanas()
     End Sub
+
+    <Fact>
+    Public Sub Formacion_se_abre_sin_configuraciones_genericas_visibles()
+        CerrarVentanas()
+        Dim visibles = String.Join(",", Consulta("SELECT id_formacion_configuracion_generica FROM cptcn_formacion_configuracion_generica WHERE f_eliminar IS NULL AND visible = '1'").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+        Consulta("UPDATE cptcn_formacion_configuracion_generica SET visible = '0' WHERE id_formacion_configuracion_generica IN (" & visibles & ")")
+        Try
+            Dim f = Formacion_(Principal())
+            Assert.Equal(0, RejillaDe(f, "configuracion_generica").Rows.Count)
+            Assert.Equal("Desglose Configuración Generica ", Control_(Of Button)(Panel(f, "tlp_botonera_desglose_conf_generica"), "bt_titulo").Text)
+        Finally
+            Consulta("UPDATE cptcn_formacion_configuracion_generica SET visible = '1' WHERE id_formacion_configuracion_generica IN (" & visibles & ")")
+        End Try
+        CerrarVentanas()
+    End Sub
 End Class
