@@ -846,7 +846,7 @@ FROM cursos AS c LEFT JOIN delegaciones as d ON d.id_delegacion=c.id_delegacion 
             Next
 
             Dim id_asunto As String = consulta_string("SELECT id_asunto FROM cptcn_proceso_seleccion WHERE f_eliminar IS NULL AND id_proceso_seleccion = " & id_proceso_seleccion, "id_asunto")
-            Dim consulta As String = consulta_formacion_requerida(id_proceso_seleccion, Integer.Parse(id_asunto))
+            Dim consulta As String = consulta_formacion_requerida(id_proceso_seleccion, Val(id_asunto))
 
             For Each t As TableLayoutPanel In Me.ObtenerControles(Of TableLayoutPanel)(Me.tlp_formacion)
                 If t.Name = "formacion_requerida" Then
@@ -922,7 +922,7 @@ FROM cursos AS c LEFT JOIN delegaciones as d ON d.id_delegacion=c.id_delegacion 
                     End If
                 Next
                 Dim id_asunto As String = consulta_string("SELECT id_asunto FROM cptcn_proceso_seleccion WHERE f_eliminar IS NULL AND id_proceso_seleccion = " & id_proceso_seleccion, "id_asunto")
-                Dim consulta As String = consulta_formacion_requerida(id_proceso_seleccion, Integer.Parse(id_asunto))
+                Dim consulta As String = consulta_formacion_requerida(id_proceso_seleccion, Val(id_asunto))
 
                 For Each t As TableLayoutPanel In Me.ObtenerControles(Of TableLayoutPanel)(Me.tlp_formacion)
                     If t.Name = "formacion_requerida" Then
@@ -1219,7 +1219,7 @@ FROM cursos AS c LEFT JOIN delegaciones as d ON d.id_delegacion=c.id_delegacion 
             Dim cb_proceso_seleccion_ As New ComboBox
             cb_proceso_seleccion_ = sender
             ' CInt(Nothing) gives 0 when no process is selected, and process 0 matches no row in
-            ' consulta_string.
+            ' consulta_string, whose "" Val turns into id_asunto 0, so the grid comes out empty.
             Dim id_proceso_seleccion As Integer = CInt(cb_proceso_seleccion_.SelectedValue)
             Dim nuevo_tlp As New TableLayoutPanel
             For Each t As TableLayoutPanel In Me.ObtenerControles(Of TableLayoutPanel)(Me.tlp_formacion)
@@ -1233,7 +1233,7 @@ FROM cursos AS c LEFT JOIN delegaciones as d ON d.id_delegacion=c.id_delegacion 
                 End If
             Next
             Dim id_asunto As String = consulta_string("SELECT id_asunto FROM cptcn_proceso_seleccion WHERE f_eliminar IS NULL AND id_proceso_seleccion = " & id_proceso_seleccion, "id_asunto")
-            Dim consulta As String = consulta_formacion_requerida(id_proceso_seleccion, Integer.Parse(id_asunto))
+            Dim consulta As String = consulta_formacion_requerida(id_proceso_seleccion, Val(id_asunto))
 
             Dim paginador_form_requerida As New dgv_paginado(consulta_datatable(consulta), 5, 0)
             paginador_form_requerida.Name = "formacion_requerida"
@@ -1638,8 +1638,9 @@ FROM cursos AS c LEFT JOIN delegaciones as d ON d.id_delegacion=c.id_delegacion 
         Return dtg
     End Function
     ''' <summary>
-    ''' Returns "" when there is no row or the field is NULL. Callers pass the result to
-    ''' Integer.Parse, which throws FormatException on "", for example for a deleted process.
+    ''' Returns "" when there is no row or the field is NULL. The grid refreshes pass the id_asunto
+    ''' read here to Val, which gives 0 for "" (a process without asunto); only
+    ''' anadir_tlp_formacion_formacion_requerida passes it to Integer.Parse, which throws on "".
     ''' </summary>
     Public Function consulta_string(ByVal sql As String, ByVal campo As String) As String
         Dim devolver As String = ""

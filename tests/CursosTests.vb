@@ -474,4 +474,18 @@ Public Class CursosTests
         End Try
         CerrarVentanas()
     End Sub
+
+    <Fact>
+    Public Sub Un_proceso_sin_asunto_muestra_su_formacion_requerida()
+        CerrarVentanas()
+        Consulta("UPDATE cptcn_proceso_seleccion SET id_asunto = NULL WHERE id_proceso_seleccion = " & PROCESO)
+        Try
+            Dim f = Formacion_(Principal())
+            Control_(Of ComboBox)(f, "cb_proceso").SelectedValue = PROCESO
+            Assert.Equal("Formación Requerida en Proceso PROCESO PRUEBA CURSOS", Control_(Of Button)(Panel(f, "tlp_botonera_formacion_requerida"), "bt_titulo").Text)
+        Finally
+            Consulta("UPDATE cptcn_proceso_seleccion SET id_asunto = 1 WHERE id_proceso_seleccion = " & PROCESO)
+        End Try
+        CerrarVentanas()
+    End Sub
 End Class
