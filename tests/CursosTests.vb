@@ -299,9 +299,11 @@ Public Class CursosTests
         CerrarVentanas()
     End Sub
 
-    ''' <summary>Clic de ratón con el botón izquierdo (MouseClick, con su MouseEventArgs).</summary>
+    ''' <summary>Clic de ratón con el botón izquierdo como lo lanza Mono: Click con un EventArgs simple y luego MouseClick con su MouseEventArgs.</summary>
     Private Sub ClicRaton(boton As Button)
-        GetType(Control).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boton, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+        Dim banderas = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(Control).GetMethod("OnClick", banderas).Invoke(boton, {EventArgs.Empty})
+        GetType(Control).GetMethod("OnMouseClick", banderas).Invoke(boton, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
     End Sub
 
     Private Function BotonDe(f As Form, grupo As String, nombre As String) As Button
@@ -419,6 +421,71 @@ Public Class CursosTests
         cb.SelectedValue = PROCESO
         Dim tig = FilaRequerida(f, 94000)
         Assert.Equal({2, 1, 2, 1}, {"total_requeridos", "OK", "PENDIENTE", "RENOVAR"}.Select(Function(c) CInt(tig.Cells(c).Value)))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Espacio_o_Intro_sobre_una_categoria_o_un_rol_los_marca()
+        CerrarVentanas()
+        Dim f = Formacion_(Principal())
+        Control_(Of ComboBox)(f, "cb_proceso").SelectedValue = PROCESO
+        ' PerformClick lanza Click con un EventArgs simple, como Espacio o Intro sobre el botón.
+        Seleccionar(RejillaDe(f, "configuracion_generica"), "id", 94000)
+        Pulsar(Control_(Of Button)(Panel(f, "tlp_botonera_conf_generica"), "bt_aplica_a"))
+        Dim aplica = Ventana(Of Configuracion_generica_cursos)()
+        Dim categoria = BotonDe(aplica, "gb_categorias", "1")
+        Dim rol = BotonDe(aplica, "gb_roles", "94000")
+        Pulsar(categoria)
+        Pulsar(rol)
+        Assert.Equal({"1", "1"}, {CStr(categoria.Tag), CStr(rol.Tag)})
+        Pulsar(Control_(Of Button)(f, "bt_rol"))
+        Dim rol_asignar = BotonDe(Ventana(Of Asignar_roles)(), "gb_roles", "94000")
+        Pulsar(rol_asignar)
+        Assert.Equal("1", CStr(rol_asignar.Tag))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Aplica_a_de_un_proceso_sin_cursos_requeridos_no_liga_nada()
+        CerrarVentanas()
+        LimpiarProceso()
+        Consulta("DELETE FROM cptcn_formacion_aplica_a WHERE id_formacion_requerida = 0")
+        Dim aplica As New Configuracion_generica_cursos With {._auth_id = DEMO, .aplica = 1, .id_proceso_seleccion = PROCESO, .id_aplica = -1}
+        Contestando(Sub() aplica.Show())
+        Assert.Equal(0, aplica.cb_aplica.Items.Count)
+        ClicRaton(BotonDe(aplica, "gb_categorias", "1"))
+        Dim textos = Pulsar(Control_(Of Button)(aplica, "bt_mas"))
+        Assert.Contains(textos, Function(t) t.Contains("No hay datos que añadir"))
+        Assert.Equal(0L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_formacion_aplica_a WHERE id_formacion_requerida = 0")))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Formacion_se_abre_sin_configuraciones_genericas_visibles()
+        CerrarVentanas()
+        Dim visibles = String.Join(",", Consulta("SELECT id_formacion_configuracion_generica FROM cptcn_formacion_configuracion_generica WHERE f_eliminar IS NULL AND visible = '1'").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+        Consulta("UPDATE cptcn_formacion_configuracion_generica SET visible = '0' WHERE id_formacion_configuracion_generica IN (" & visibles & ")")
+        Try
+            Dim f = Formacion_(Principal())
+            Assert.Equal(0, RejillaDe(f, "configuracion_generica").Rows.Count)
+            Assert.Equal("Desglose Configuración Generica ", Control_(Of Button)(Panel(f, "tlp_botonera_desglose_conf_generica"), "bt_titulo").Text)
+        Finally
+            Consulta("UPDATE cptcn_formacion_configuracion_generica SET visible = '1' WHERE id_formacion_configuracion_generica IN (" & visibles & ")")
+        End Try
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Un_proceso_sin_asunto_muestra_su_formacion_requerida()
+        CerrarVentanas()
+        Consulta("UPDATE cptcn_proceso_seleccion SET id_asunto = NULL WHERE id_proceso_seleccion = " & PROCESO)
+        Try
+            Dim f = Formacion_(Principal())
+            Control_(Of ComboBox)(f, "cb_proceso").SelectedValue = PROCESO
+            Assert.Equal("Formación Requerida en Proceso PROCESO PRUEBA CURSOS", Control_(Of Button)(Panel(f, "tlp_botonera_formacion_requerida"), "bt_titulo").Text)
+        Finally
+            Consulta("UPDATE cptcn_proceso_seleccion SET id_asunto = 1 WHERE id_proceso_seleccion = " & PROCESO)
+        End Try
         CerrarVentanas()
     End Sub
 End Class
