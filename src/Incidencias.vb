@@ -852,9 +852,9 @@ WHERE e.cod_empleado = " & valor_numerico_sql(cod_empleado) & " LIMIT 1")
 
             For Each fila In tabla_empleado.Rows
                 If Not IsDBNull(fila.Item("nombre_completo")) Then
-                    ' Replaces the search text with surname and name only, without the bracketed
-                    ' code.
-                    Me.tb_buscar_empleado.Text = fila.Item("nombre_completo")
+                    ' Replaces the search text with "(code) SURNAME, NAME", the form id_dato reads
+                    ' the employee code back from.
+                    Me.tb_buscar_empleado.Text = "(" & fila.Item("cod_empleado") & ") " & fila.Item("nombre_completo")
                 End If
                 If Not IsDBNull(fila.Item("puesto_solvirel")) Then
                     Me.tb_categoria.Text = fila.Item("puesto_solvirel")

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Incidencias (abrir_incidencias): abrir, recargar y levantar una incidencia con "No contratar", y
-''' una incidencia sin valoración. Empleada 95001 de db/seed_incidencias.sql.
+''' Incidencias (abrir_incidencias): abrir, recargar y levantar una incidencia con "No contratar", una
+''' incidencia sin valoración y la de una empleada con tocaya. Empleada 95001 de db/seed_incidencias.sql.
 ''' </summary>
 Public Class IncidenciasTests
 
@@ -150,6 +150,28 @@ Public Class IncidenciasTests
             Assert.False(frm.ck_no_contratar.Checked)
         Finally
             CerrarVentanas()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Elegida_la_empleada_con_una_tocaya_la_incidencia_se_guarda_con_su_codigo()
+        BorrarMisFilas()
+        Consulta("INSERT IGNORE INTO empleados (cod_empleado, apellidos, nombre, dni_num, dni_letra) VALUES (95009, 'PRUEBAS INCIDENCIAS', 'EVA MARIA', '95009009', 'J')")
+        Dim frm = Abrir()
+        Try
+            ' Tras seleccionarla, su nombre solo también es el comienzo del de la tocaya.
+            frm.tb_buscar_empleado.Text = "(095001) PRUEBAS INCIDENCIAS, EVA"
+            frm.bt_seleccionar_empleado.PerformClick()
+            frm.tb_abierta_por.Text = "demo usuario"
+            frm.tb_centro_incidencia.Text = "sevilla"
+            frm.tb_titulo.Text = "Retraso"
+            frm.tb_incidencia.Text = "Llegó tarde"
+            Dim textos = ContestandoSi(Sub() frm.bt_añadir_incidencia.PerformClick())
+            Assert.Contains(textos, Function(t) t.Contains("Incidencia generada"))
+            Assert.Equal(1L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_incidencias WHERE cod_empleado = " & EMPLEADA)))
+        Finally
+            CerrarVentanas()
+            Consulta("DELETE FROM empleados WHERE cod_empleado = 95009")
         End Try
     End Sub
 
