@@ -746,17 +746,17 @@ WHERE i.f_eliminar IS NULL AND i.id_incidencia = " & id_incidencia & " LIMIT 1")
         Dim cod_empleado_bajadefinitiva = ""
         Dim id_incidencia = 0
         'recuperamos el cod_empleado dela incidencia que tiene baja_definitiva en si levantada = 0
-        If Me.ck_no_contratar.Checked Then
-            ' The incident id is taken only when "No contratar" is checked and exactly one grid
-            ' row is selected. Otherwise id_incidencia stays 0 and cod_empleado_bajadefinitiva
-            ' stays empty.
-            For Each row In dtg_incidencias.SelectedRows
-                If dtg_incidencias.SelectedRows.Count = 1 Then
-                    id_incidencia = CInt(dtg_incidencias.Rows(row.Index).Cells("id_incidencia").Value)
+        ' The incident id is taken only when exactly one grid row is selected, otherwise it stays
+        ' 0. The employee code for the baja definitiva is taken only when "No contratar" is also
+        ' checked, otherwise it stays empty.
+        For Each row In dtg_incidencias.SelectedRows
+            If dtg_incidencias.SelectedRows.Count = 1 Then
+                id_incidencia = CInt(dtg_incidencias.Rows(row.Index).Cells("id_incidencia").Value)
+                If Me.ck_no_contratar.Checked Then
                     cod_empleado_bajadefinitiva = dtg_incidencias.Rows(row.Index).Cells("cod_empleado").Value
                 End If
-            Next
-        End If
+            End If
+        Next
 
 
         Dim f_levantar As String = dtp_f_levantar.Value.ToString("yyyy-MM-dd")

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' Incidencias (abrir_incidencias): abrir, recargar y levantar una incidencia con "No contratar", una
-''' incidencia sin valoración y la de una empleada con tocaya. Empleada 95001 de db/seed_incidencias.sql.
+''' incidencia sin valoración, la de una empleada con tocaya y levantar una sin "No contratar".
+''' Empleada 95001 de db/seed_incidencias.sql.
 ''' </summary>
 Public Class IncidenciasTests
 
@@ -172,6 +173,24 @@ Public Class IncidenciasTests
         Finally
             CerrarVentanas()
             Consulta("DELETE FROM empleados WHERE cod_empleado = 95009")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Incidencia_sin_No_contratar_se_levanta()
+        BorrarMisFilas()
+        Consulta("INSERT INTO cptcn_incidencias (cod_empleado, abierta_por, centro_incidencia, f_incidencia, titulo, descripcion, no_contratar, e_crear, f_crear) VALUES (" & EMPLEADA & ", 1, 3, '2025-03-14', 'Retraso', 'Llegó tarde', 0, 1, NOW())")
+        Dim frm = Abrir()
+        Try
+            frm.tb_buscar_empleado.Text = "pruebas incidencias"
+            frm.bt_seleccionar_empleado.PerformClick()
+            frm.tb_levantar.Text = "demo usuario"
+            frm.dtg_incidencias.Rows(0).Selected = True
+            Dim textos = Contestando(Sub() frm.bt_levantar.PerformClick())
+            Assert.Contains(textos, Function(t) t.Contains("Proceso terminado"))
+            Assert.Equal(0L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_incidencias WHERE f_eliminar IS NULL AND cod_empleado = " & EMPLEADA)))
+        Finally
+            CerrarVentanas()
         End Try
     End Sub
 
