@@ -1,6 +1,7 @@
 ''' <summary>
-''' Incidencias (abrir_incidencias): abrir, recargar y levantar una incidencia con "No contratar", y
-''' una incidencia sin valoración. Empleada 95001 de db/seed_incidencias.sql.
+''' Incidencias (abrir_incidencias): abrir, recargar y levantar una incidencia con "No contratar", una
+''' incidencia sin valoración, la de una empleada con tocaya y levantar una sin "No contratar".
+''' Empleada 95001 de db/seed_incidencias.sql.
 ''' </summary>
 Public Class IncidenciasTests
 
@@ -148,6 +149,46 @@ Public Class IncidenciasTests
             Assert.Equal("RETRASO", frm.tb_titulo.Text)
             Assert.False(frm.rb_1a.Checked Or frm.rb_2a.Checked Or frm.rb_3a.Checked)
             Assert.False(frm.ck_no_contratar.Checked)
+        Finally
+            CerrarVentanas()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Elegida_la_empleada_con_una_tocaya_la_incidencia_se_guarda_con_su_codigo()
+        BorrarMisFilas()
+        Consulta("INSERT IGNORE INTO empleados (cod_empleado, apellidos, nombre, dni_num, dni_letra) VALUES (95009, 'PRUEBAS INCIDENCIAS', 'EVA MARIA', '95009009', 'J')")
+        Dim frm = Abrir()
+        Try
+            ' Tras seleccionarla, su nombre solo también es el comienzo del de la tocaya.
+            frm.tb_buscar_empleado.Text = "(095001) PRUEBAS INCIDENCIAS, EVA"
+            frm.bt_seleccionar_empleado.PerformClick()
+            frm.tb_abierta_por.Text = "demo usuario"
+            frm.tb_centro_incidencia.Text = "sevilla"
+            frm.tb_titulo.Text = "Retraso"
+            frm.tb_incidencia.Text = "Llegó tarde"
+            Dim textos = ContestandoSi(Sub() frm.bt_añadir_incidencia.PerformClick())
+            Assert.Contains(textos, Function(t) t.Contains("Incidencia generada"))
+            Assert.Equal(1L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_incidencias WHERE cod_empleado = " & EMPLEADA)))
+        Finally
+            CerrarVentanas()
+            Consulta("DELETE FROM empleados WHERE cod_empleado = 95009")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Incidencia_sin_No_contratar_se_levanta()
+        BorrarMisFilas()
+        Consulta("INSERT INTO cptcn_incidencias (cod_empleado, abierta_por, centro_incidencia, f_incidencia, titulo, descripcion, no_contratar, e_crear, f_crear) VALUES (" & EMPLEADA & ", 1, 3, '2025-03-14', 'Retraso', 'Llegó tarde', 0, 1, NOW())")
+        Dim frm = Abrir()
+        Try
+            frm.tb_buscar_empleado.Text = "pruebas incidencias"
+            frm.bt_seleccionar_empleado.PerformClick()
+            frm.tb_levantar.Text = "demo usuario"
+            frm.dtg_incidencias.Rows(0).Selected = True
+            Dim textos = Contestando(Sub() frm.bt_levantar.PerformClick())
+            Assert.Contains(textos, Function(t) t.Contains("Proceso terminado"))
+            Assert.Equal(0L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_incidencias WHERE f_eliminar IS NULL AND cod_empleado = " & EMPLEADA)))
         Finally
             CerrarVentanas()
         End Try
