@@ -33,7 +33,7 @@ Partial Public Class Nuevo_Alojamiento
 
         ' Either name sets dtg_compartido, which sends the save through the per-employee loop
         ' below.
-        For Each ctrl As Control In consulta.ObtenerControles(Of DateTimePicker)(gb_multiple)
+        For Each ctrl As Control In consulta.ObtenerControles(Of DataGridView)(gb_multiple)
             dtg_multiple = ctrl
             If dtg_multiple.Name = "dtg_multiple" Then
                 dtg_compartido = 1
@@ -173,7 +173,7 @@ Partial Public Class Nuevo_Alojamiento
                 Dim reserva_preexistente As Boolean = False
 
                 If Not reserva_preexistente Then
-                    id_viaje = consulta.insert_tabla(dt_reservas_1, "cptcn_hotel_reservas")
+                    id_viaje = consulta.insert_tabla(dt_reservas_1, "cptcn_viajes_reservas")
 
                 Else
                     reservas_pendientes.Add(nombre)
@@ -212,10 +212,10 @@ Partial Public Class Nuevo_Alojamiento
 
         End If
 
-        ' The pickers in gb_multiple are removed after saving, so the next click no longer finds
-        ' them and takes the single-employee path.
-        For Each ctrl In consulta.ObtenerControles(Of DateTimePicker)(gb_multiple)
-            gb_multiple.Name = "Multiple / Compartido"
+        ' The employee list in gb_multiple is removed after saving, so the next click no longer
+        ' finds its grid and takes the single-employee path.
+        For Each ctrl In consulta.ObtenerControles(Of TableLayoutPanel)(gb_multiple)
+            gb_multiple.Text = "Multiple / Compartido"
             gb_multiple.Controls.Remove(ctrl)
 
         Next

@@ -462,6 +462,28 @@ Public Class AlojamientosTests
         CerrarVentanas()
     End Sub
 
+    <Fact>
+    Public Sub Viaje_multiple_guarda_un_viaje_por_empleado_y_vacia_la_rejilla()
+        Dim f = Abrir()
+        For Each nombre In {"GARCIA LOPEZ", "MARTINEZ RUIZ"}
+            Elegir(f.gb_empleado, "tb_empleado", nombre)
+            Pulsar(f.gb_empleado, "bt_multiple")
+        Next
+        Elegir(f.gb_transporte, "tb_medio_transporte", "TREN")
+        Elegir(f.gb_transporte, "tb_compañia", "VIAJES DEMO")
+        Buscar(Of TextBox)(f.gb_datos_transporte, "tb_origen_ida").Text = "SEVILLA"
+        Buscar(Of TextBox)(f.gb_datos_transporte, "tb_destino_ida").Text = "MADRID"
+        Buscar(Of DateTimePicker)(f.gb_datos_transporte, "dtp_ida").Value = #12/1/2031#
+        Buscar(Of TextBox)(f.gb_observaciones, "tb_observaciones_internas").Text = MARCA & " viaje multiple"
+        Dim textos = Responder(Sub() Pulsar(f.gb_datos_transporte, "bt_generar_viaje"))
+        Assert.Contains("Reserva guardada", textos)
+        Dim v = Consulta("SELECT cod_empleado FROM cptcn_viajes_reservas WHERE f_eliminar IS NULL AND observaciones = '" & MARCA & " viaje multiple' ORDER BY cod_empleado")
+        Assert.Equal({1001, 1002}, v.Rows.Cast(Of DataRow).Select(Function(x) CInt(x("cod_empleado"))).ToArray)
+        Assert.Equal(0, Reservas("observaciones LIKE '%viaje multiple'").Rows.Count)
+        Assert.Empty(ControlesDe(Of DataGridView)(f.gb_multiple))
+        CerrarVentanas()
+    End Sub
+
     'Lista completa del buscador de empleados, como la enseña un clic en la caja
     Private Function ListaEmpleados(f As Nuevo_Alojamiento) As List(Of String)
         Dim tb = Buscar(Of TextBox)(f.gb_empleado, "tb_empleado")
