@@ -215,11 +215,12 @@ Partial Public Class Alojamientos
         tabla_alojamiento = crear_dt_alojamientos()
 
         Try
-            ' The returned value becomes the shown reservation number. Any exception is caught
-            ' with no message, leaving the text box unchanged.
+            ' The returned value becomes the shown reservation number. Any exception shows its
+            ' message and leaves the text box unchanged.
             tbN_reserva.Text = f.update_insert_select_tabla(tabla_alojamiento, "cptcn_hotel_reservas", "id_hotel_reserva", CInt(tbN_reserva.Text))
             MsgBox("Se han modificado los datos indicados")
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 

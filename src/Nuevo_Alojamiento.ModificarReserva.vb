@@ -330,6 +330,7 @@ Partial Public Class Nuevo_Alojamiento
         Dim dt As New DataTable
         ' This shows the checkout-cause dialog, so the update waits on the user's choice.
         dt = crear_dt_alojamientos()
+        If dt Is Nothing Then Exit Sub
         Dim consulta As String
         Try
             ' The reservation number is used as the key value for id_hotel_reserva, and the
@@ -338,7 +339,7 @@ Partial Public Class Nuevo_Alojamiento
             tb_num_reserva.Text = consulta
             MsgBox("Se han modificado los datos indicados")
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 

@@ -213,6 +213,20 @@ Public Class AlojamientosTests
         CerrarVentanas()
     End Sub
 
+    <Fact>
+    Public Sub Modificar_una_reserva_eliminada_avisa_y_cancelar_la_causa_no_avisa_mas()
+        Dim id = NuevaReserva(1003, "2031-12-01", "2031-12-05", "eliminada")
+        Consulta("UPDATE cptcn_hotel_reservas SET f_eliminar = NOW() WHERE id_hotel_reserva = " & id)
+        Dim f = Abrir()
+        Buscar(Of TextBox)(f.gb_regimen_alojamiento, "tb_num_reserva").Text = CStr(id)
+        Dim textos = Responder(Sub() Pulsar(f.gb_regimen_alojamiento, "bt_modificar_alojamiento"))
+        Assert.Equal(2, textos.Count)
+        Assert.DoesNotContain("Se han modificado los datos indicados", textos)
+        textos = Responder(Sub() Pulsar(f.gb_regimen_alojamiento, "bt_modificar_alojamiento"), cancelar:=True)
+        Assert.Equal({"Causas_checkout", "Operación cancelada."}, textos.ToArray)
+        CerrarVentanas()
+    End Sub
+
     'Abre la lista (botón del panel de hoteles) y devuelve su rejilla
     Private Function ListaReservas(f As Nuevo_Alojamiento) As DataGridView
         Pulsar(f.gb_hotel, "bt_listado_reservas")
