@@ -213,6 +213,20 @@ Public Class AlojamientosTests
         CerrarVentanas()
     End Sub
 
+    <Fact>
+    Public Sub Modificar_una_reserva_eliminada_avisa_y_cancelar_la_causa_no_avisa_mas()
+        Dim id = NuevaReserva(1003, "2031-12-01", "2031-12-05", "eliminada")
+        Consulta("UPDATE cptcn_hotel_reservas SET f_eliminar = NOW() WHERE id_hotel_reserva = " & id)
+        Dim f = Abrir()
+        Buscar(Of TextBox)(f.gb_regimen_alojamiento, "tb_num_reserva").Text = CStr(id)
+        Dim textos = Responder(Sub() Pulsar(f.gb_regimen_alojamiento, "bt_modificar_alojamiento"))
+        Assert.Equal(2, textos.Count)
+        Assert.DoesNotContain("Se han modificado los datos indicados", textos)
+        textos = Responder(Sub() Pulsar(f.gb_regimen_alojamiento, "bt_modificar_alojamiento"), cancelar:=True)
+        Assert.Equal({"Causas_checkout", "Operación cancelada."}, textos.ToArray)
+        CerrarVentanas()
+    End Sub
+
     'Abre la lista (botón del panel de hoteles) y devuelve su rejilla
     Private Function ListaReservas(f As Nuevo_Alojamiento) As DataGridView
         Pulsar(f.gb_hotel, "bt_listado_reservas")
@@ -459,6 +473,28 @@ Public Class AlojamientosTests
         Buscar(Of TextBox)(gb, "tb_buscar").Text = MARCA & " VIAJE"
         rejilla = ControlesDe(Of DataGridView)(gb).Last
         Assert.Equal({id_viaje}, rejilla.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("Numero").Value)).ToArray)
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Viaje_multiple_guarda_un_viaje_por_empleado_y_vacia_la_rejilla()
+        Dim f = Abrir()
+        For Each nombre In {"GARCIA LOPEZ", "MARTINEZ RUIZ"}
+            Elegir(f.gb_empleado, "tb_empleado", nombre)
+            Pulsar(f.gb_empleado, "bt_multiple")
+        Next
+        Elegir(f.gb_transporte, "tb_medio_transporte", "TREN")
+        Elegir(f.gb_transporte, "tb_compañia", "VIAJES DEMO")
+        Buscar(Of TextBox)(f.gb_datos_transporte, "tb_origen_ida").Text = "SEVILLA"
+        Buscar(Of TextBox)(f.gb_datos_transporte, "tb_destino_ida").Text = "MADRID"
+        Buscar(Of DateTimePicker)(f.gb_datos_transporte, "dtp_ida").Value = #12/1/2031#
+        Buscar(Of TextBox)(f.gb_observaciones, "tb_observaciones_internas").Text = MARCA & " viaje multiple"
+        Dim textos = Responder(Sub() Pulsar(f.gb_datos_transporte, "bt_generar_viaje"))
+        Assert.Contains("Reserva guardada", textos)
+        Dim v = Consulta("SELECT cod_empleado FROM cptcn_viajes_reservas WHERE f_eliminar IS NULL AND observaciones = '" & MARCA & " viaje multiple' ORDER BY cod_empleado")
+        Assert.Equal({1001, 1002}, v.Rows.Cast(Of DataRow).Select(Function(x) CInt(x("cod_empleado"))).ToArray)
+        Assert.Equal(0, Reservas("observaciones LIKE '%viaje multiple'").Rows.Count)
+        Assert.Empty(ControlesDe(Of DataGridView)(f.gb_multiple))
         CerrarVentanas()
     End Sub
 
