@@ -2,7 +2,8 @@
 # Starts the program's two MariaDB servers on 127.0.0.1 and loads db/schema.sql and db/seed.sql:
 #   production      port 23306  datadir /var/lib/mysql-23306
 #   pre-production  port 43306  datadir /var/lib/mysql-43306
-# Needs root and Debian's mariadb-server. Server settings come from db/mariadb.cnf.
+# Needs root, Debian's mariadb-server and the certificate that scripts/correo.sh makes. Server
+# settings come from db/mariadb.cnf.
 # Usage: db/start.sh          start what is not running, then recreate and load `intranet` on both
 #        db/start.sh --data   only recreate and load `intranet` (servers must be up)
 #        db/start.sh --stop   stop both servers
@@ -12,7 +13,7 @@ DB_DIR="$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)"
 CNF="$DB_DIR/mariadb.cnf"
 PORTS=(23306 43306)
 APP_USER='app.usuario'
-APP_PASS='<DB_PASSWORD>'   # as in src/Conexion.vb
+APP_PASS='<DB_PASSWORD>'   # as ClaveBD in src/app.config
 RUN_DIR=/run/mysqld
 
 sock() { echo "$RUN_DIR/mysqld-$1.sock"; }
@@ -32,7 +33,13 @@ start_server() {
             || { cat "$dd.install.log"; exit 1; }
     fi
     echo "MariaDB $port: starting"
+    # TLS (Conexion asks for SslMode=Required) with the localhost certificate of scripts/correo.sh,
+    # copied where the mysql user can read it
+    install -d -o mysql -m 700 /etc/mysql/tls
+    install -o mysql -m 600 /etc/ssl/private/correo-localhost.key /etc/mysql/tls/clave.pem
+    install -o mysql -m 644 /etc/ssl/certs/correo-localhost.pem /etc/mysql/tls/cert.pem
     setsid mariadbd --defaults-file="$CNF" --user=mysql --datadir="$dd" --port="$port" \
+        --ssl-cert=/etc/mysql/tls/cert.pem --ssl-key=/etc/mysql/tls/clave.pem \
         --socket="$(sock "$port")" --pid-file="$RUN_DIR/mysqld-$port.pid" \
         --log-error="$dd/error.log" </dev/null >/dev/null 2>&1 &
     for _ in $(seq 1 60); do

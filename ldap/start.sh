@@ -7,7 +7,9 @@
 #      cn=admin,dc=empresa,dc=example) through a debconf preseed and
 #      dpkg-reconfigure -f noninteractive slapd, unless slapd already serves that base with
 #      the admin password below;
-#   2. starts slapd on ldap://127.0.0.1:389/ (plus ldapi:///), unless it already answers there;
+#   2. starts slapd on ldap://127.0.0.1:389/ and ldaps://127.0.0.1:636/ (plus ldapi:///), with
+#      the localhost certificate of scripts/correo.sh (autenticarLDAP binds over LDAPS), unless
+#      it already answers there;
 #   3. (re)loads ldap/people.ldif: ou=people with the demo users
 #        demo@empresa.example       uid=demo       password demo1234
 #        sinacceso@empresa.example  uid=sinacceso  password sinacceso1234
@@ -25,10 +27,12 @@ BASE=dc=empresa,dc=example
 ADMIN_DN=cn=admin,$BASE
 ADMIN_PW=${LDAP_ADMIN_PASSWORD:-admin}
 URI=ldap://127.0.0.1:389/
+URI_SSL=ldaps://127.0.0.1:636/
+TLS_DIR=/etc/ldap/tls
 PIDFILE=/var/run/slapd/slapd.pid
 
 answers() {
-    ldapsearch -x -H "$URI" -b "" -s base -LLL namingContexts >/dev/null 2>&1
+    ldapsearch -x -H "${1:-$URI}" -b "" -s base -LLL namingContexts >/dev/null 2>&1
 }
 
 admin_ok() {
@@ -48,7 +52,7 @@ stop_slapd() {
 start_slapd() {
     mkdir -p /var/run/slapd
     chown openldap:openldap /var/run/slapd
-    slapd -h "$URI ldapi:///" -u openldap -g openldap
+    slapd -h "$URI $URI_SSL ldapi:///" -u openldap -g openldap
     i=0
     until answers; do
         i=$((i + 1))
@@ -94,8 +98,27 @@ if ! admin_ok; then
     fi
 fi
 
+# 2b. LDAPS on 127.0.0.1:636 with the localhost certificate of scripts/correo.sh.
+install -d -o openldap -m 700 "$TLS_DIR"
+install -o openldap -m 600 /etc/ssl/private/correo-localhost.key "$TLS_DIR/clave.pem"
+install -o openldap -m 644 /etc/ssl/certs/correo-localhost.pem "$TLS_DIR/cert.pem"
+ldapmodify -Q -Y EXTERNAL -H ldapi:/// >/dev/null <<EOF
+dn: cn=config
+changetype: modify
+replace: olcTLSCertificateFile
+olcTLSCertificateFile: $TLS_DIR/cert.pem
+-
+replace: olcTLSCertificateKeyFile
+olcTLSCertificateKeyFile: $TLS_DIR/clave.pem
+EOF
+if ! answers "$URI_SSL"; then
+    stop_slapd
+    start_slapd
+    answers "$URI_SSL" || { echo "ldap/start.sh: slapd does not answer on $URI_SSL" >&2; exit 1; }
+fi
+
 # 3. Demo users: replace ou=people with the contents of people.ldif.
 ldapdelete -x -H "$URI" -D "$ADMIN_DN" -w "$ADMIN_PW" -r "ou=people,$BASE" >/dev/null 2>&1 || true
 ldapadd -x -H "$URI" -D "$ADMIN_DN" -w "$ADMIN_PW" -f "$DIR/people.ldif" >/dev/null
 
-echo "ldap/start.sh: slapd serves $BASE on $URI (users: demo/demo1234, sinacceso/sinacceso1234, administrativo/administrativo1234)"
+echo "ldap/start.sh: slapd serves $BASE on $URI and $URI_SSL (users: demo/demo1234, sinacceso/sinacceso1234, administrativo/administrativo1234)"

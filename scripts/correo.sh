@@ -1,7 +1,8 @@
 #!/bin/bash
 # SMTP local para el programa: postfix de Debian en 127.0.0.1, puerto 587 (submission) con STARTTLS
 # y autenticación SASL (dovecot) con las cuentas que nombra el código, y un certificado para
-# "localhost" (el ServidorSMTP de app.config) en el que confían la máquina y Mono.
+# "localhost" (el ServidorSMTP de app.config) en el que confían la máquina y Mono; MariaDB y slapd
+# usan el mismo.
 # Todo mensaje, sea cual sea el dominio del destinatario, se entrega en un único buzón Maildir:
 #   /var/mail/buzon/new/   (un fichero por mensaje, con sus cabeceras To/Cc/Subject originales)
 # Requiere los paquetes postfix (preconfigurado con debconf: "Local only"), dovecot-core, openssl
@@ -13,11 +14,10 @@ CERT=/etc/ssl/certs/correo-localhost.pem
 CLAVE=/etc/ssl/private/correo-localhost.key
 DOVECOT_CONF=/etc/dovecot/correo-sasl.conf
 
-# Cuentas SMTP (usuario, contraseña) tal y como las escribe el código
+# Cuentas SMTP (usuario, contraseña) como las nombran el código y app.config
 cuentas() {
   cat <<'EOF'
 notificaciones@empresa.example:SMTP_PASSWORD
-notificaciones@empresa.example:<SMTP_PASSWORD>
 avisos@empresa.example:<EMAIL_PASSWORD>
 EOF
 }
@@ -39,8 +39,7 @@ if ! cmp -s "$CERT" /usr/local/share/ca-certificates/correo-localhost.crt; then
   cert-sync --quiet /etc/ssl/certs/ca-certificates.crt >/dev/null 2>&1 || true
 fi
 
-# SASL con dovecot: una base passwd-file por contraseña (la misma cuenta tiene dos en el código);
-# dovecot prueba la siguiente si la primera no acepta.
+# SASL con dovecot: una base passwd-file por cuenta; dovecot prueba la siguiente si la primera no acepta.
 n=0; passdbs=""
 while IFS=: read -r usuario clave; do
   n=$((n + 1))

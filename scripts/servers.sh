@@ -6,11 +6,12 @@
 set -e
 cd "$(dirname "$0")/.."
 
+# El certificado de localhost que hace correo.sh sirve también a MariaDB (TLS) y a slapd (LDAPS)
+bash scripts/correo.sh
 bash db/start.sh
 # La base recién cargada vuelve a contar los id_upload desde la semilla: fuera los ficheros subidos antes
 [ -d /srv/documentos ] && find /srv/documentos -mindepth 2 -type f ! -path '*/.*' -delete
 bash ldap/start.sh
 
-# SFTP (openssh en el puerto 222) y SMTP (postfix en el 587 con STARTTLS; buzón /var/mail/buzon)
+# SFTP (openssh en el puerto 222)
 bash scripts/sftp.sh
-bash scripts/correo.sh

@@ -20,7 +20,7 @@ Partial Public Class Alojamientos
             mail.Subject = asunto
             ' The AlternateView supplied by the caller is the only body content.
             mail.AlternateViews.Add(mensaje)
-            SmtpServer.Credentials = New Net.NetworkCredential("notificaciones@empresa.example", "<SMTP_PASSWORD>")
+            SmtpServer.Credentials = New Net.NetworkCredential("notificaciones@empresa.example", My.Settings.ClaveSMTP)
             SmtpServer.EnableSsl = True
             SmtpServer.Send(mail)
             mail.Attachments.Dispose()

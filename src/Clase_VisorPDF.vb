@@ -108,7 +108,7 @@ Public Class Clase_VisorPDF
             'insertamos registro y recogemos el id del documento guardado en tabla uploads
             Dim id_upload As Integer = registro_tabla_uploads(ruta_origen, 68, tamano, hash)
             'subirmos el archivo con el nombre que es el id_archivo que le ha asignado tabla uploads
-            Dim sftpClient = New Renci.SshNet.SftpClient(My.Settings.ServidorSFTP, 222, "usuario_sftp", "<SFTP_PASSWORD>")
+            Dim sftpClient = New Renci.SshNet.SftpClient(My.Settings.ServidorSFTP, 222, "usuario_sftp", My.Settings.ClaveSFTP)
 
             ' The row is inserted before connecting because its id names the remote file. If the
             ' upload fails after this, the row stays, and the same file is then reported as
@@ -221,7 +221,7 @@ Public Class Clase_VisorPDF
     End Function
     Public Function Subir_archivo_sftp(nombre_sin_extension As String, extension As String, ruta_destino As String, ruta_origen As String, id_upload As Integer) As Integer
         'subirmos el archivo con el nombre que es el id_archivo que le ha asignado tabla uploads
-        Dim sftpClient = New Renci.SshNet.SftpClient(My.Settings.ServidorSFTP, 222, "usuario_sftp", "<SFTP_PASSWORD>")
+        Dim sftpClient = New Renci.SshNet.SftpClient(My.Settings.ServidorSFTP, 222, "usuario_sftp", My.Settings.ClaveSFTP)
 
         sftpClient.Connect()
         If Not sftpClient.Exists(ruta_destino) Then

@@ -26,10 +26,10 @@ Public Class Conexion
         ' An entorno of 1 selects Preproduccion on port 43306. Any other value selects Produccion
         ' on port 23306.
         If Entorno_form.entorno = 1 Then
-            conexion.ConnectionString = "server=" & My.Settings.ServidorBD & ";port=43306;database=intranet;user id=app.usuario;password=<DB_PASSWORD>;SslMode = none;UseCompression=True;Allow User Variables=True"
+            conexion.ConnectionString = "server=" & My.Settings.ServidorBD & ";port=43306;database=intranet;user id=app.usuario;password=" & My.Settings.ClaveBD & ";SslMode = Required;UseCompression=True;Allow User Variables=True"
             db = "Preproduccion"
         Else
-            conexion.ConnectionString = "server=" & My.Settings.ServidorBD & ";port=23306;database=intranet;user id=app.usuario;password=<DB_PASSWORD>;SslMode = none;UseCompression=True;Allow User Variables=True"
+            conexion.ConnectionString = "server=" & My.Settings.ServidorBD & ";port=23306;database=intranet;user id=app.usuario;password=" & My.Settings.ClaveBD & ";SslMode = Required;UseCompression=True;Allow User Variables=True"
             db = "Produccion"
         End If
 

@@ -658,7 +658,7 @@ GROUP BY c.id_conversacion " & condicion & ";"
             cco.Add("supervision1@empresa.example")
             cco.Add("supervision2@empresa.example")
 
-            envi_emai.enviar_volver_a_llamar("avisos@empresa.example", "<EMAIL_PASSWORD>", "Recordatorio: Volver a llamar a posibles candidatos", para, cco, cc, "", dt)
+            envi_emai.enviar_volver_a_llamar("avisos@empresa.example", My.Settings.ClaveAvisos, "Recordatorio: Volver a llamar a posibles candidatos", para, cco, cc, "", dt)
         End If
 
     End Sub

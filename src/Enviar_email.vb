@@ -152,7 +152,7 @@ LEFT JOIN lineas_telefonicas AS lt ON lt.id_linea = hle.id_linea LEFT JOIN email
                 End If
 
                 mensaje.ReplyToList.Add("responsable.altas@empresa.example")
-                SmtpServer.Credentials = New NetworkCredential("notificaciones@empresa.example", "SMTP_PASSWORD")
+                SmtpServer.Credentials = New NetworkCredential("notificaciones@empresa.example", My.Settings.ClaveSMTP)
                 SmtpServer.EnableSsl = True
                 SmtpServer.Send(mensaje)
                 resultado = 1
@@ -248,7 +248,7 @@ WHERE a.id_solicitud_altabaja = " & id_solicitud_altabaja & " AND a.f_eliminar I
                 Dim nombre_fichero As String = ""
 
                 Dim ruta_servidor As String = consultas.consulta_string("SELECT ruta FROM rutas WHERE id_ruta = " & ruta, "ruta")
-                Dim cliente_sftp As New SftpClient(My.Settings.ServidorSFTP, 222, "SFTP_USER", "SFTP_PASSWORD")
+                Dim cliente_sftp As New SftpClient(My.Settings.ServidorSFTP, 222, "SFTP_USER", My.Settings.ClaveSFTPEnvios)
                 cliente_sftp.Connect()
                 Dim files As IEnumerable(Of Sftp.ISftpFile) = cliente_sftp.ListDirectory(ruta_servidor)
                 For Each fichero_remoto As Sftp.ISftpFile In files

@@ -63,7 +63,7 @@ Public Class Visor
             Me.Controls.Remove(control)
         Next
         'hacemos la descarga y recogemos el nombre del archivo y la extension para poderlo abrir
-        Dim sftpClient = New Renci.SshNet.SftpClient(My.Settings.ServidorSFTP, 222, "usuario_sftp", "<SFTP_PASSWORD>")
+        Dim sftpClient = New Renci.SshNet.SftpClient(My.Settings.ServidorSFTP, 222, "usuario_sftp", My.Settings.ClaveSFTP)
         sftpClient.Connect()
         ' The first file whose name before the first dot equals id_upload is used. For
         ' "125.tar.gz" the extension taken is "tar". It is saved with Path.Combine inside

@@ -37,7 +37,7 @@ Public Class autenticarLDAP
 
         If String.IsNullOrEmpty(contrasena) Then Return False
 
-        Dim entry = New DirectoryEntry("LDAP://" & dominio, usuario, contrasena, AuthenticationTypes.None)
+        Dim entry = New DirectoryEntry("LDAP://" & dominio, usuario, contrasena, AuthenticationTypes.SecureSocketsLayer)
 
         Try
 

@@ -20,6 +20,10 @@ Public Class AccesoTests
         Assert.NotNull(principal)
         Assert.Contains("Acceso", principal._permisos_cptcn.Cast(Of String))
         Assert.Equal(1L, CLng(Escalar("SELECT COUNT(*) FROM gstpr_acceso WHERE usuario = 1 AND fecha_salida IS NULL")))
+        ' La conexión del programa con la base va cifrada
+        Dim lect = New Conexion().consulta("SHOW SESSION STATUS LIKE 'Ssl_version'")
+        Assert.True(lect.Read() AndAlso lect.GetString(1) <> "")
+        lect.Close()
 
         Dim siguiente As New Panel_Inicio
         siguiente.Show()
@@ -133,8 +137,8 @@ Public Class AccesoTests
     <Fact>
     Public Sub El_bind_LDAP_acepta_la_clave_buena_y_rechaza_la_mala()
         Dim ldap As New autenticarLDAP
-        Assert.True(ldap.autenticarUsuarioLDAP("LDAP://", "127.0.0.1", "demo@empresa.example", "demo1234"))
+        Assert.True(ldap.autenticarUsuarioLDAP("LDAP://", "localhost", "demo@empresa.example", "demo1234"))
         Assert.Equal(DEMO, ldap.id_empleado_auth)
-        Assert.False(New autenticarLDAP().autenticarUsuarioLDAP("LDAP://", "127.0.0.1", "demo@empresa.example", "otra"))
+        Assert.False(New autenticarLDAP().autenticarUsuarioLDAP("LDAP://", "localhost", "demo@empresa.example", "otra"))
     End Sub
 End Class

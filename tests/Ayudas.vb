@@ -1,4 +1,30 @@
 Imports MySqlConnector
+Imports System.Configuration
+
+<Assembly: TestFramework("SeleccionPersonal.Tests.Arranque", "SeleccionPersonal.Tests")>
+
+''' <summary>
+''' Antes de las pruebas: los ajustes del programa (servidores y claves) desde su app.config, que es
+''' el de este ensamblado; el proveedor de ajustes de Mono no lo lee fuera del ejecutable de entrada
+''' (aquí el runner).
+''' </summary>
+Public Class Arranque
+    Inherits Sdk.XunitTestFramework
+
+    Public Sub New(sink As Abstractions.IMessageSink)
+        MyBase.New(sink)
+        Dim ajustes = CType(GetType(Conexion).Assembly.GetType("SeleccionPersonal.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+        Dim seccion = CType(ConfigurationManager.GetSection("applicationSettings/SeleccionPersonal.My.MySettings"), ClientSettingsSection)
+        Dim poner = Sub()
+                        For Each ajuste As SettingElement In seccion.Settings
+                            ajustes(ajuste.Name) = ajuste.Value.ValueXml.InnerText
+                        Next
+                    End Sub
+        poner()
+        ' Panel_Inicio vuelve a leerlos (My.Settings.Reload) tras guardar el usuario
+        AddHandler ajustes.SettingsLoaded, Sub() poner()
+    End Sub
+End Class
 
 ''' <summary>Ayudas de las pruebas: consultas directas a la base de datos y cierre de los mensajes modales.</summary>
 Public Module Ayudas
