@@ -55,7 +55,7 @@ Public Class Enviar_email
             dt = consultas.consulta_datatable("SELECT r.id_tipodeautorizacion, r.cod_empleado, c.texto_envio, c.asunto_envio, c.destinatarios_copy, c.modo_envio, e.nombre 
 FROM cptcn_altasbajas_responsables as r 
 LEFT JOIN empleados as e on e.cod_empleado=r.cod_empleado
-LEFT JOIN cptcn_altasbajas_configurar_email as c on c.id_tipodeautorizacion=r.id_tipodeautorizacion and c.modo_envio = 'Email' 
+LEFT JOIN cptcn_altasbajas_configurar_email as c on c.id_tipodeautorizacion=r.id_tipodeautorizacion 
 WHERE r.f_eliminar IS NULL AND r.id_tipodeautorizacion = " & id_tipodeautorizacion & textoSql)
 
             Dim modo_de_envio As String = ""
@@ -67,7 +67,7 @@ WHERE r.f_eliminar IS NULL AND r.id_tipodeautorizacion = " & id_tipodeautorizaci
             Dim cod_responsable As Integer = -1
             For Each row In dt.Rows
                 cod_responsable = IIf(IsDBNull(row("cod_empleado")), -1, row("cod_empleado"))
-                modo_de_envio = row("modo_envio")
+                modo_de_envio = IIf(IsDBNull(row("modo_envio")), "", row("modo_envio"))
                 copiados = IIf(IsDBNull(row("destinatarios_copy")), "", row("destinatarios_copy"))
                 asunto_email = IIf(IsDBNull(row("asunto_envio")), "", IIf(adjunto = "", row("asunto_envio"), adjunto.Split(".")(0)))
                 texto_email = IIf(IsDBNull(row("texto_envio")), "", row("texto_envio"))

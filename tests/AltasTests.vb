@@ -525,6 +525,24 @@ Public Class AltasTests
     End Sub
 
     <Fact>
+    Public Sub Con_el_aviso_del_VB_por_SMS_pedirlo_no_manda_correo_y_sigue()
+        Cerrar()
+        Consulta("UPDATE cptcn_altasbajas_configurar_email SET modo_envio = 'SMS' WHERE id_tipodeautorizacion = 1")
+        Try
+            Dim alta = AbrirAltas()
+            Dim previos = YaRecibidos()
+            Dim id = SolicitudConDos(alta)
+            Dim textos = Respondiendo(Sub() alta.bt_solicitar_vb.PerformClick())
+            Assert.DoesNotContain(textos, Function(t) t.Contains("Excepcion"))
+            Assert.Equal(2, Estado(id))
+            Assert.Empty(Correos(previos, id))
+        Finally
+            Consulta("UPDATE cptcn_altasbajas_configurar_email SET modo_envio = 'Email' WHERE id_tipodeautorizacion = 1")
+            Cerrar()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Gestor_central_autoriza_con_el_codigo_del_correo_la_manda_a_la_gestoria_y_la_tramita()
         Cerrar()
         Dim alta = AbrirAltas()
