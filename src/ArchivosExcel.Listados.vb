@@ -353,6 +353,9 @@ Partial Public Class ArchivosExcel
             xlSheet.Range("M:M").Columns.Hidden = True
             xlSheet.Range("R:S").Columns.Hidden = True
 
+            ' Deletes the row below the last one found, shifting anything below it up.
+            xlSheet.Range(ultima_fila + 1 & ":" & ultima_fila + 1).Rows.Delete()
+
             If xlBook IsNot Nothing Then
                 ' Saved as .xlsx. With alerts off, an existing file at that path is replaced.
                 xlBook.SaveAs(ruta + nombre_archivo, XlFileFormat.xlOpenXMLWorkbook, , , False, False, XlSaveAsAccessMode.xlNoChange, XlSaveConflictResolution.xlLocalSessionChanges)
