@@ -52,7 +52,10 @@ stop_slapd() {
 start_slapd() {
     mkdir -p /var/run/slapd
     chown openldap:openldap /var/run/slapd
-    slapd -h "$URI $URI_SSL ldapi:///" -u openldap -g openldap
+    # LDAPS only once cn=config names the certificate (step 2b): without it slapd does not start
+    uris="$URI ldapi:///"
+    if grep -rqs "^olcTLSCertificateFile:" /etc/ldap/slapd.d; then uris="$URI $URI_SSL ldapi:///"; fi
+    slapd -h "$uris" -u openldap -g openldap
     i=0
     until answers; do
         i=$((i + 1))
@@ -85,7 +88,11 @@ if ! grep -rqsx "olcSuffix: $BASE" /etc/ldap/slapd.d; then
     reconfigure
 fi
 
-# 2. Server on 127.0.0.1:389, with the admin password expected above.
+# 2. Server on 127.0.0.1:389, with the admin password expected above (and the certificate for 2b
+#    where slapd reads it).
+install -d -o openldap -m 700 "$TLS_DIR"
+install -o openldap -m 600 /etc/ssl/private/correo-localhost.key "$TLS_DIR/clave.pem"
+install -o openldap -m 644 /etc/ssl/certs/correo-localhost.pem "$TLS_DIR/cert.pem"
 if ! answers; then
     start_slapd
 fi
@@ -99,10 +106,8 @@ if ! admin_ok; then
 fi
 
 # 2b. LDAPS on 127.0.0.1:636 with the localhost certificate of scripts/correo.sh.
-install -d -o openldap -m 700 "$TLS_DIR"
-install -o openldap -m 600 /etc/ssl/private/correo-localhost.key "$TLS_DIR/clave.pem"
-install -o openldap -m 644 /etc/ssl/certs/correo-localhost.pem "$TLS_DIR/cert.pem"
-ldapmodify -Q -Y EXTERNAL -H ldapi:/// >/dev/null <<EOF
+if ! grep -rqsx "olcTLSCertificateFile: $TLS_DIR/cert.pem" /etc/ldap/slapd.d; then
+    ldapmodify -Q -Y EXTERNAL -H ldapi:/// >/dev/null <<EOF
 dn: cn=config
 changetype: modify
 replace: olcTLSCertificateFile
@@ -111,6 +116,7 @@ olcTLSCertificateFile: $TLS_DIR/cert.pem
 replace: olcTLSCertificateKeyFile
 olcTLSCertificateKeyFile: $TLS_DIR/clave.pem
 EOF
+fi
 if ! answers "$URI_SSL"; then
     stop_slapd
     start_slapd
