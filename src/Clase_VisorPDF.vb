@@ -241,7 +241,7 @@ Public Class Clase_VisorPDF
 
     Public Function registro_tabla_uploads_especifica(dt As DataTable, tabla As String) As Integer
         Dim consultas_captador = New ConsultasCaptador(id_asunto, _auth_id, id_cliente)
-        Dim resul = consultas_captador.insert_tabla(dt, "documentos_altasbajas_uploads")
+        Dim resul = consultas_captador.insert_tabla(dt, tabla)
         Return resul
     End Function
     'ejecuta un insert y retorna el ID generado

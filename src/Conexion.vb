@@ -139,7 +139,7 @@ Public Class Conexion
         Dim tabla As String
 
         Dim varResultado As System.Data.IDataReader
-        varResultado = consulta("SELECT table_name FROM information_schema.`TABLES` WHERE LAST_INSERT_ID()")
+        varResultado = consulta("SELECT table_name FROM information_schema.`TABLES` WHERE table_schema = DATABASE() ORDER BY update_time DESC LIMIT 1")
 
         While varResultado.Read()
             tabla = CStr(varResultado.Item("table_name"))

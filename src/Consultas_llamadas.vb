@@ -99,13 +99,12 @@ Public Class Consultas_llamadas
         Dim bt_cliente As New Button
 
         ' Tag 0 marks the button as not selected. seleccionar_boton toggles it between 0 and 1.
-        ' MouseClick: seleccionar_boton reads MouseEventArgs, and Mono raises Click with EventArgs.Empty.
         bt_asunto = nuevo_objeto(5, "bt_asunto", "Asunto", 0)
-        AddHandler bt_asunto.MouseClick, AddressOf seleccionar_boton
+        AddHandler bt_asunto.Click, AddressOf seleccionar_boton
         bt_proceso = nuevo_objeto(5, "bt_proceso", "Proceso Sel", 0)
-        AddHandler bt_proceso.MouseClick, AddressOf seleccionar_boton
+        AddHandler bt_proceso.Click, AddressOf seleccionar_boton
         bt_cliente = nuevo_objeto(5, "bt_cliente", "Cliente", 0)
-        AddHandler bt_cliente.MouseClick, AddressOf seleccionar_boton
+        AddHandler bt_cliente.Click, AddressOf seleccionar_boton
 
         Dim cb_asunto As New ComboBox
         Dim cb_proceso As New ComboBox
@@ -516,9 +515,9 @@ GROUP BY c.id_conversacion " & condicion & ";"
         Next
         Return lista
     End Function
-    Private Sub seleccionar_boton(sender As Button, e As MouseEventArgs)
+    Private Sub seleccionar_boton(sender As Button, e As EventArgs)
         'Si es pulsado con el izquierdo cambia de color
-        If e.Button = MouseButtons.Left Then
+        If TypeOf e IsNot MouseEventArgs OrElse CType(e, MouseEventArgs).Button = MouseButtons.Left Then
             If sender.BackColor = Color.PaleGreen Then
                 sender.BackColor = SystemColors.Control
                 sender.Tag = 0

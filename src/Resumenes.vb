@@ -13,7 +13,7 @@ Public Class Resumenes
     Public spc_activo As New SplitContainer
     Public id_proceso_activo As Integer
 #End Region
-    Sub New(id_asunto As String, _auth_id As String, id_proceso_activo As String, formllamador As Form)
+    Sub New(id_asunto As String, _auth_id As String, id_cliente As String, id_proceso_activo As String, formllamador As Form)
         Me.id_asunto = id_asunto
         Me._auth_id = _auth_id
         Me.id_proceso_activo = id_proceso_activo

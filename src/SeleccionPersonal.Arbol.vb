@@ -114,7 +114,7 @@ Partial Public Class SeleccionPersonal
         trn_nvl_3 = Nothing
         trn_nvl_4 = Nothing
         trn_nvl_5 = Nothing
-        Dim res As New Resumenes(id_asunto_, Me._auth_id, id_proceso_seleccion, Me)
+        Dim res As New Resumenes(id_asunto_, Me._auth_id, id_cliente_, id_proceso_seleccion, Me)
 
     End Sub
     ''' <summary>

@@ -656,6 +656,11 @@ window w as (PARTITION BY e.cod_empleado ORDER BY hc.f_alta DESC)) SELECT d.* FR
             End If
         Next
 
+        If impr_tb_empleado.TextLength = 0 Or Not impr_tb_empleado.Text.Contains("(") Then
+            MsgBox("Empleado no identificado. Proceso cancelado")
+            Exit Sub
+        End If
+
         Dim id_empleado = Integer.Parse(preguntas.id_dato(impr_tb_empleado.Text))
 
         'recuperamos la fecha

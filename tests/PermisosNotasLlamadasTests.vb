@@ -239,12 +239,14 @@ DELETE FROM uploads WHERE id_upload = " & id_upload & " AND id_tipo_fichero = 8"
             textos = Contestando(Sub() Control(Of Button)(bloc, "bt_subir_documento").PerformClick())
             Assert.Contains(textos, Function(t) t.Contains("firma digital"))
 
-            ' Sin empleado: los dos botones de documento avisan y no siguen.
+            ' Sin empleado: los dos botones de documento y guardar nota avisan y no siguen.
             Control(Of TextBox)(bloc, "tb_empleado").Text = ""
-            For Each boton In {"bt_ver", "bt_subir_documento"}
+            Control(Of TextBox)(bloc, "tb_blocknotas").Text = "Nota sin empleado"
+            For Each boton In {"bt_ver", "bt_subir_documento", "bt_guardar_notas"}
                 textos = Contestando(Sub() Control(Of Button)(bloc, boton).PerformClick())
                 Assert.Contains(textos, Function(t) t.Contains("Empleado no identificado"))
             Next
+            Assert.Equal(antes, Notas())
         Finally
             CerrarVentanas()
         End Try
@@ -252,18 +254,18 @@ DELETE FROM uploads WHERE id_upload = " & id_upload & " AND id_tipo_fichero = 8"
 
     ''' <summary>
     ''' Con el arranque del programa (My.Application) un error en un manejador, aquí el clic de ratón
-    ''' en guardar nota sin empleado, sale en un mensaje y la ventana principal sigue abierta.
+    ''' en un botón que falla, sale en un mensaje y la ventana principal sigue abierta.
     ''' </summary>
     <Fact>
-    Public Sub Sin_empleado_guardar_nota_muestra_el_error_y_el_programa_sigue()
+    Public Sub Un_error_en_un_manejador_muestra_el_error_y_el_programa_sigue()
         Dim app As New Global.SeleccionPersonal.My.MyApplication
         Dim evento = app.GetType().GetEvent("UnhandledException")
         Dim bloc = AbrirBlocNotas()
         Try
-            Control(Of TextBox)(bloc, "tb_empleado").Text = ""
-            Control(Of TextBox)(bloc, "tb_blocknotas").Text = "Nota sin empleado"
+            Dim boton As New Button With {.Name = "bt_falla"}
+            AddHandler boton.Click, Sub() Integer.Parse("")
+            bloc.Controls.Add(boton)
             ' El clic como lo entrega el bucle de mensajes de Mono (NativeWindow.WndProc)
-            Dim boton = Control(Of Button)(bloc, "bt_guardar_notas")
             Dim wndproc = GetType(NativeWindow).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Static)
             Dim tipo = wndproc.GetParameters()(1).ParameterType
             Dim textos = Contestando(Sub()
@@ -349,7 +351,7 @@ DELETE FROM cptcn_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DIS
     End Sub
 
     <Fact>
-    Public Sub Asunto_Proceso_y_Cliente_cambian_de_color_con_un_clic()
+    Public Sub Asunto_Proceso_y_Cliente_cambian_de_color_con_un_clic_o_con_el_teclado()
         Dim llamadas = AbrirLlamadas()
         Try
             For Each nombre In {"bt_asunto", "bt_proceso", "bt_cliente"}
@@ -358,6 +360,9 @@ DELETE FROM cptcn_conversacion WHERE id_conversacion IN (" & VOLVER & ", " & DIS
                 Assert.Equal(Color.PaleGreen, boton.BackColor)
                 ProcesosTests.Pulsar(boton)
                 Assert.Equal(SystemColors.Control, boton.BackColor)
+                ' Espacio o Intro: Click con un EventArgs simple
+                boton.PerformClick()
+                Assert.Equal(Color.PaleGreen, boton.BackColor)
             Next
         Finally
             CerrarVentanas()
