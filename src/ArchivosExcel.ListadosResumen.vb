@@ -115,10 +115,10 @@ Partial Public Class ArchivosExcel
 
             'escribimos los nombres de las fechas de incorporación correspondientes y definimos sus anchos            
             Dim columna_letras As Integer = 27
-            ' If trabajador is the second-to-last column, columna_inicio_fechas equals ncolumnas
-            ' and no date column is written. Example: trabajador at index 30 with ncolumnas 32
+            ' If trabajador is the last column, columna_inicio_fechas exceeds ncolumnas and no
+            ' date column is written. Example: trabajador at index 30 with ncolumnas 32
             ' writes indexes 31 and 32 to sheet columns 27 and 28 (AA and AB).
-            If ncolumnas > columna_inicio_fechas Then
+            If ncolumnas >= columna_inicio_fechas Then
                 For columna = columna_inicio_fechas To ncolumnas
                     _hoja.Cells(1, columna_letras).Value = dt.Columns(columna).ColumnName
                     ' Range("A:AAA").Columns(n) is sheet column n, so each date column is widened
@@ -462,7 +462,7 @@ Partial Public Class ArchivosExcel
 
                             'escribir fechas de incorporacion de los trabajadores
                             columna_letras = 27
-                            If ncolumnas > columna_inicio_fechas Then
+                            If ncolumnas >= columna_inicio_fechas Then
                                 For columna = columna_inicio_fechas To ncolumnas
                                     Dim frange As Excel.Range = Nothing
                                     frange = _hoja.Cells(ii, columna_letras)
@@ -680,7 +680,7 @@ Partial Public Class ArchivosExcel
 
                             'escribir fechas de incorporacion de los trabajadores
                             columna_letras = 27
-                            If ncolumnas > columna_inicio_fechas Then
+                            If ncolumnas >= columna_inicio_fechas Then
                                 For columna = columna_inicio_fechas To ncolumnas
                                     Dim frange As Excel.Range = Nothing
                                     frange = _hoja.Cells(ii, columna_letras)
@@ -878,7 +878,7 @@ Partial Public Class ArchivosExcel
 
                                 'escribir fechas de incorporacion de los trabajadores
                                 columna_letras = 27
-                                If ncolumnas > columna_inicio_fechas Then
+                                If ncolumnas >= columna_inicio_fechas Then
                                     For columna = columna_inicio_fechas To ncolumnas
                                         Dim frange As Excel.Range = Nothing
                                         frange = _hoja.Cells(ii, columna_letras)

@@ -182,9 +182,9 @@ WHERE l.f_eliminar IS NULL " & check & " ORDER BY l.cod_empleado ASC, l.checkin 
         ' current fr post found in excel_puestos_solvirel reach jr, because that join is INNER.
         ' turno comes from the tag 4 level and categoria from the tag 3 level. personal_pendiente
         ' is the deepest tag 3 label, and only when no level is a person (tag 1000). cod_empleado
-        ' falls back to the deepest structure id when no employee code exists. inicio takes the
-        ' first 10 characters of the concatenation, and fin starts at character 2, so both depend
-        ' on the order GROUP_CONCAT returns the characteristic values in. The final GROUP BY keeps
+        ' falls back to the deepest structure id when no employee code exists. inicio and fin take
+        ' the first 10 characters of the concatenated active dates of characteristic 1 and 2;
+        ' GROUP_CONCAT skips the NULLs of other characteristics. The final GROUP BY keeps
         ' one row per process and employee or slot, which needs ONLY_FULL_GROUP_BY off.
         Dim mySql = "select x.* FROM (
 WITH base as(
@@ -295,9 +295,9 @@ SELECT
 	UCASE(base.puesto) as puesto, 
 	UCASE(base.delegacion) as delegacion
 FROM base
-LEFT JOIN (SELECT p.id_proceso_seleccion, p.cod_proceso_seleccion, SUBSTRING(GROUP_CONCAT(if(c.id_caracteristica=1, DATE(c.valor), '')),1,10) as inicio, 
-SUBSTRING(GROUP_CONCAT(if(c.id_caracteristica=2, DATE(c.valor), '')),2,10) as fin FROM cptcn_proceso_seleccion as p LEFT JOIN cptcn_datos_caracteristicas_proceso_seleccion as c 
-on c.id_proceso_seleccion=p.id_proceso_seleccion GROUP BY p.id_proceso_seleccion ) as p on p.id_proceso_seleccion=base.id_proceso_seleccion 
+LEFT JOIN (SELECT p.id_proceso_seleccion, p.cod_proceso_seleccion, SUBSTRING(GROUP_CONCAT(if(c.id_caracteristica=1, DATE(c.valor), NULL)),1,10) as inicio, 
+SUBSTRING(GROUP_CONCAT(if(c.id_caracteristica=2, DATE(c.valor), NULL)),1,10) as fin FROM cptcn_proceso_seleccion as p LEFT JOIN cptcn_datos_caracteristicas_proceso_seleccion as c 
+on c.id_proceso_seleccion=p.id_proceso_seleccion AND c.f_eliminar IS NULL GROUP BY p.id_proceso_seleccion ) as p on p.id_proceso_seleccion=base.id_proceso_seleccion 
 LEFT JOIN empleados as e on e.cod_empleado=IFNULL(cod_empleado5, IFNULL(cod_empleado4, IFNULL(cod_empleado3, IFNULL(cod_empleado2, IFNULL(cod_empleado1, ''))))) ORDER BY inicio ASC) as x GROUP BY cod_proceso_seleccion, cod_empleado;"
         Dim da As New MySqlDataAdapter(mySql, conn.conexion)
         todos_personal_disponible.Clear()

@@ -137,11 +137,11 @@ Partial Public Class empleados_para_proceso
             "e as (SELECT e.cod_empleado, e.dni_sf as DNI, e.num_seg_soc as SS, e.apellidos, e.nombre AS nombre_pila, concat(e.apellidos, ', ', e.nombre) AS nombre, e.categoria_tipo, e.delegacion_domicilio, e.delegacion_por_defecto, e.tlf_personal_1 FROM empleados as e), " & vbCrLf &
             "tlf as (SELECT DISTINCT e.cod_empleado, IFNULL(l.num_largo, IFNULL(e.tlf_personal_1, e.tlf_personal_2)) as telefono FROM empleados AS e LEFT JOIN historico_lineas_empleados AS hl ON e.cod_empleado = hl.id_empleado AND (hl.f_fin IS NULL OR hl.f_fin > NOW() or hl.f_fin=0) AND hl.f_inicio <= NOW() LEFT JOIN lineas_telefonicas AS l ON hl.id_linea = l.id_linea )," & vbCrLf &
             "aa as (SELECT LPAD(e.cod_empleado, 6, '0') as cod_empleado, " & vbCrLf &
-            "da.cod_triple_a, cb.cod_causa_bajadefinitiva, bd.e_levantar_bajadefinitiva, inc.f_incidencia, ct.centro_trabajo, e_inc.nombre_completo as abierta_por, count(IF(ISNULL(inc.f_eliminar),1,0)) as cuenta_inc FROM empleados as e " & vbCrLf &
+            "da.cod_triple_a, cb.cod_causa_bajadefinitiva, bd.e_levantar_bajadefinitiva, inc.f_incidencia, ct.centro_trabajo, e_inc.nombre_completo as abierta_por, count(DISTINCT inc.id_incidencia) as cuenta_inc FROM empleados as e " & vbCrLf &
             "LEFT JOIN excel_empleados_categoria_superior AS c ON c.id_empleado=e.cod_empleado" & vbCrLf &
             "LEFT JOIN empleados_dlg_gestion AS g ON g.id_empleado=e.cod_empleado AND g.f_fin IS NULL " & vbCrLf &
             "LEFT JOIN delegaciones AS d ON d.id_delegacion=g.id_delegacion" & vbCrLf &
-            "LEFT JOIN cptcn_incidencias as inc ON inc.cod_empleado=e.cod_empleado" & vbCrLf &
+            "LEFT JOIN cptcn_incidencias as inc ON inc.cod_empleado=e.cod_empleado AND inc.f_eliminar IS NULL" & vbCrLf &
             "LEFT JOIN empleados as e_inc ON e_inc.cod_empleado=inc.abierta_por" & vbCrLf &
             "LEFT JOIN centros_trabajo as ct ON ct.id_centro_trabajo=inc.id_centro_trabajo" & vbCrLf &
             "LEFT JOIN cptcn_incidencias_triple_AAA AS a ON a.cod_empleado=e.cod_empleado and a.f_eliminar IS NULL" & vbCrLf &
@@ -212,14 +212,15 @@ Partial Public Class empleados_para_proceso
     Public Function datos_empleado_llamadas(cod_empleado As String) As DataTable
         Dim consultas As New ConsultasCaptador(CStr(id_asunto_), _auth_id, CStr(id_cliente_))
         Dim dt As New DataTable
-        ' detalle_llamada is filled only from characteristic rows whose id_caracteristica is 8,
-        ' and is NULL otherwise. GROUP BY id_conversacion collapses the joined characteristic rows
-        ' to one row per conversation. CONCAT_WS skips NULL parts, so a caller with no nombre
+        ' detalle_llamada is the value of the active characteristic row whose id_caracteristica
+        ' is 8, or NULL if there is none. GROUP BY id_conversacion collapses the joined
+        ' characteristic rows to one row per conversation; MAX keeps the type 8 value whichever
+        ' row comes first. CONCAT_WS skips NULL parts, so a caller with no nombre
         ' shows only apellidos, with no trailing comma.
         dt = consultas.consulta_datatable("SET @cod_empleado:=" & numero_sql(cod_empleado) & ";" & vbCrLf &
             "SELECT " & vbCrLf &
             "c.f_crear AS fecha_llamada," & vbCrLf &
-            "IF( d.id_caracteristica = 8, d.valor, NULL ) AS detalle_llamada, " & vbCrLf &
+            "MAX(IF( d.id_caracteristica = 8, d.valor, NULL )) AS detalle_llamada, " & vbCrLf &
             "CONCAT_WS(',', e.apellidos, e.nombre) as llamado_por, " & vbCrLf &
             "c.id_conversacion " & vbCrLf &
             "FROM cptcn_conversacion AS c" & vbCrLf &

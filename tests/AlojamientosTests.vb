@@ -550,4 +550,26 @@ Public Class AlojamientosTests
         CerrarVentanas()
     End Sub
 
+    <Fact>
+    Public Sub Consultar_personal_disponible_da_inicio_y_fin_del_proceso_en_cualquier_orden_de_caracteristicas()
+        'Proceso 93010 con un hueco vacío; su turno va antes que las fechas y el inicio se cambió una vez
+        Consulta("INSERT IGNORE INTO cptcn_proceso_seleccion (id_proceso_seleccion, cod_proceso_seleccion, id_asunto, visible, e_crear) VALUES (93010, 'PRUEBA DISPONIBLE 93010', 1, '0', 1)")
+        Consulta("DELETE FROM cptcn_datos_caracteristicas_proceso_seleccion WHERE id_proceso_seleccion = 93010")
+        Consulta("DELETE n FROM cptcn_nodos AS n JOIN cptcn_nodo_estructura AS e ON e.id_nodo = n.id_nodo WHERE e.id_proceso_seleccion = 93010")
+        Consulta("DELETE FROM cptcn_nodo_estructura WHERE id_proceso_seleccion = 93010")
+        Consulta("INSERT INTO cptcn_datos_caracteristicas_proceso_seleccion (id_proceso_seleccion, id_caracteristica, id_valor, valor, e_crear, f_eliminar) VALUES
+                  (93010, 3, 0, 'NOCHE', 1, NULL), (93010, 2, 0, '2031-06-30', 1, NULL), (93010, 1, 0, '2031-01-01', 1, NOW()), (93010, 1, 0, '2031-02-01', 1, NULL)")
+        Consulta("INSERT INTO cptcn_nodos (tabla, campo_id, tag, nombre, id_proceso_seleccion, e_crear) VALUES ('cptcn_proceso_seleccion', 'id_proceso_seleccion', '0', 'PRUEBA DISPONIBLE 93010', 93010, 1);
+                  INSERT INTO cptcn_nodo_estructura (id_proceso_seleccion, id_nodo, id_padre, orden, e_crear) VALUES (93010, LAST_INSERT_ID(), NULL, 0, 1);
+                  SET @raiz = LAST_INSERT_ID();
+                  INSERT INTO cptcn_nodos (tabla, campo_id, tag, nombre, e_crear) VALUES ('empleados', 'cod_empleado', '1001', 'HUECO', 1);
+                  INSERT INTO cptcn_nodo_estructura (id_proceso_seleccion, id_nodo, id_padre, orden, e_crear) VALUES (93010, LAST_INSERT_ID(), @raiz, 1, 1)")
+        Dim principal As New SeleccionPersonal With {._auth_id = DEMO}
+        Contestando(Sub() principal.Show())
+        principal.abrir_consulta_reservas(Nothing, EventArgs.Empty)
+        Dim fila = ControlesDe(Of dgv_paginado)(Ventana(Of Consultas_reservas)()).Single.dt_copy.Rows.Cast(Of DataRow).Single(Function(r) r("cod_proceso_seleccion").ToString = "PRUEBA DISPONIBLE 93010")
+        Assert.Equal({"2031-02-01", "2031-06-30"}, {CStr(fila("inicio")), CStr(fila("fin"))})
+        CerrarVentanas()
+    End Sub
+
 End Class

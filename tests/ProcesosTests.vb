@@ -552,6 +552,39 @@ Public Class ProcesosTests
         CerrarVentanas()
     End Sub
 
+    'Panel del candidato del proceso con el empleado escrito en su buscador y "Seleccionar" pulsado
+    Private Function PanelConEmpleado(cod As Integer) As empleados_para_proceso
+        ProcesoConRaiz(ESTRUCTURA, "PRUEBA PROCESOS ESTRUCTURA")
+        Dim p = Principal()
+        AbrirProceso(p, ESTRUCTURA)
+        Dim candidatos = ControlesDe(Of empleados_para_proceso)(Panel(p).Panel2).Single
+        candidatos.tb_buscar_empleado.Text = $"({cod:000000}) EMPLEADO"
+        Contestando(Sub() candidatos.bt_seleccionar_empleado.PerformClick())
+        Return candidatos
+    End Function
+
+    <Fact>
+    Public Sub Panel_del_candidato_no_cuenta_las_incidencias_eliminadas()
+        Ejecutar("DELETE FROM cptcn_incidencias WHERE titulo = 'PRUEBA CUENTA' AND cod_empleado = 92001")
+        Ejecutar("INSERT INTO cptcn_incidencias (cod_empleado, abierta_por, f_incidencia, titulo, e_crear, f_eliminar) VALUES
+                  (92001, 1, '2025-03-14', 'PRUEBA CUENTA', 1, NULL), (92001, 1, '2025-04-14', 'PRUEBA CUENTA', 1, NOW())")
+        Dim activas = CLng(Escalar("SELECT COUNT(*) FROM cptcn_incidencias WHERE f_eliminar IS NULL AND cod_empleado = 92001"))
+        Assert.Equal(CStr(activas), PanelConEmpleado(92001).lb_cuenta_incidencias.Text)
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Panel_del_candidato_muestra_el_detalle_de_la_llamada_aunque_no_sea_su_primera_caracteristica()
+        Ejecutar("DELETE c, d FROM cptcn_conversacion AS c JOIN cptcn_datos_caracteristicas_conversacion AS d ON d.id_conversacion = c.id_conversacion WHERE c.cod_empleado = 92001 AND d.valor = 'DETALLE PRUEBA'")
+        Dim id = CInt(Consulta($"INSERT INTO cptcn_conversacion (cod_empleado, id_proceso_seleccion, id_asunto, e_crear) VALUES (92001, {ESTRUCTURA}, 1, 1);
+                               SET @c = LAST_INSERT_ID();
+                               INSERT INTO cptcn_datos_caracteristicas_conversacion (id_conversacion, id_caracteristica, id_valor, valor, e_crear) VALUES (@c, 11, 0, 'no_contesta', 1), (@c, 8, 0, 'DETALLE PRUEBA', 1);
+                               SELECT @c").Rows(0)(0))
+        Dim llamadas = CType(CType(PanelConEmpleado(92001).dtg_llamadas.DataSource, BindingSource).DataSource, DataTable)
+        Assert.Equal("DETALLE PRUEBA", CStr(llamadas.Rows.Cast(Of DataRow).Single(Function(r) CInt(r("id_conversacion")) = id)("detalle_llamada")))
+        CerrarVentanas()
+    End Sub
+
     'Botón verde del panel del candidato: la rueda lo lleva a la entrada "(id) ..." y el clic lo marca
     Private Shared Sub ElegirVerde(bt As Button, id As Integer)
         Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
