@@ -988,6 +988,11 @@ Public Class Configurador_cursos
         dt = datos_curso(1)
 
         Dim id_curso = tb_id_curso.Text
+        ' An empty id box (no course chosen, e.g. after Limpiar) has no course to update.
+        If id_curso = "" Then
+            MsgBox("Seleccione primero un curso. Proceso cancelado")
+            Exit Sub
+        End If
 
         Dim resultado As String
         resultado = c.update_tabla(dt, "cursos", "id_curso", id_curso)
@@ -1038,6 +1043,11 @@ Public Class Configurador_cursos
         dt = datos_curso(2)
 
         Dim id_curso = tb_id_curso.Text
+        ' An empty id box (no course chosen, e.g. after Limpiar) has no course to update.
+        If id_curso = "" Then
+            MsgBox("Seleccione primero un curso. Proceso cancelado")
+            Exit Sub
+        End If
 
         Dim resultado As String
         resultado = c.update_tabla(dt, "cursos", "id_curso", id_curso)
@@ -1851,7 +1861,8 @@ DEALLOCATE PREPARE stmt;"
             End Select
         Next
         Dim id_curso = tb_id_curso.Text
-        Dim nombre_archivo As String = crear_fichero(id_curso)
+        ' Val turns an empty id box (no course chosen) into 0, so the check below still runs.
+        Dim nombre_archivo As String = crear_fichero(Val(id_curso))
 
 
         ' Export needs a bound grid. Both search handlers bind a BindingSource over a DataTable,

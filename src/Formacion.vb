@@ -815,6 +815,10 @@ FROM cursos AS c LEFT JOIN delegaciones as d ON d.id_delegacion=c.id_delegacion 
                 Exit For
             End If
         Next
+        ' CInt(Nothing) gives 0 when no process is selected; nothing is added then.
+        If id_proceso_seleccion = 0 Then
+            Return MsgBox("No hay proceso seleccionado", , "FORMACION REQUERIDA")
+        End If
 
         Dim contador_añadidos As Integer = 0
         If dtg_select_curso.SelectedRows.Count = 0 Then
@@ -1180,6 +1184,14 @@ FROM cursos AS c LEFT JOIN delegaciones as d ON d.id_delegacion=c.id_delegacion 
         Dim dtg_conf_generica As DataGridView
         dtg_conf_generica = seleccionar_datagrid_en_dgv_paginado(paginador_conf_generica)
         formato_dtg(1, dtg_conf_generica)
+        ' The chosen configuration is selected again in the new grid, since adding and removing
+        ' courses read the configuration from its selected row.
+        For Each fila As DataGridViewRow In dtg_conf_generica.Rows
+            If fila.Cells("id").Value = id_configuracion_generica Then
+                dtg_conf_generica.CurrentCell = fila.Cells(0)
+                fila.Selected = True
+            End If
+        Next
 
         'Se carga el dtg derecho con las lineas dependientes todos los cursos que dependen de la conf_generica seleccinada
         Dim consulta2 As String = consulta_desglose_conf_generica(id_configuracion_generica)

@@ -187,6 +187,19 @@ Public Class CursosTests
         CerrarVentanas()
     End Sub
 
+    <Fact>
+    Public Sub Sin_curso_elegido_exportar_y_modificar_se_cancelan_sin_fallar()
+        CerrarVentanas()
+        Dim conf = Configurador(Principal())
+        Control_(Of Button)(conf.gb_botones, "bt_limpiar").PerformClick()
+        Assert.Equal("", Control_(Of TextBox)(conf.gb_datos_principales, "tb_id_curso").Text)
+        Assert.Contains(Pulsar(Control_(Of Button)(conf.gb_botones, "bt_excel")), Function(t) t.Contains("Busque primero los empleados"))
+        Assert.Contains(Pulsar(Control_(Of Button)(conf.gb_botones, "bt_actualizar")), Function(t) t.Contains("Seleccione primero un curso"))
+        Control_(Of CheckBox)(conf.gb_datos_principales, "ck_f_fin_vigencia").Checked = True
+        Assert.Contains(Pulsar(Control_(Of Button)(conf.gb_botones, "bt_f_fin_vigencia")), Function(t) t.Contains("Seleccione primero un curso"))
+        CerrarVentanas()
+    End Sub
+
     Private Const PROCESO As Integer = 94000
 
     Private Function Formacion_(p As SeleccionPersonal) As Formacion
@@ -486,6 +499,37 @@ Public Class CursosTests
         Finally
             Consulta("UPDATE cptcn_proceso_seleccion SET id_asunto = 1 WHERE id_proceso_seleccion = " & PROCESO)
         End Try
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Sin_proceso_elegido_no_se_anaden_cursos_requeridos()
+        CerrarVentanas()
+        Consulta("DELETE FROM cptcn_formacion_requerida WHERE id_proceso_seleccion = 0")
+        Dim f = Formacion_(Principal())
+        Control_(Of ComboBox)(f, "cb_proceso").SelectedIndex = -1
+        Seleccionar(RejillaDe(f, "cursos"), "id_curso", 94000)
+        Dim textos = Pulsar(Control_(Of Button)(Panel(f, "tlp_anadir_curso_ind"), "bt_mas"))
+        Assert.Contains(textos, Function(t) t.Contains("No hay proceso seleccionado"))
+        Assert.Equal(0L, CLng(Escalar("SELECT COUNT(*) FROM cptcn_formacion_requerida WHERE id_proceso_seleccion = 0")))
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Tras_desglosar_otra_configuracion_el_curso_se_anade_a_esa()
+        CerrarVentanas()
+        Dim limpiar = "DELETE FROM cptcn_formacion_configuracion_generica_cursos WHERE id_curso = 94000 AND id_formacion_configuracion_generica IN (1, 94001)"
+        Consulta(limpiar)
+        Dim f = Formacion_(Principal())
+        ' Doble clic sobre la configuración vacía 94001, que no es la primera de la rejilla.
+        Dim confs = RejillaDe(f, "configuracion_generica")
+        Seleccionar(confs, "id", 94001)
+        f.dobleclick_configuracion_generica(confs, New DataGridViewCellEventArgs(1, confs.CurrentRow.Index))
+        Seleccionar(RejillaDe(f, "cursos"), "id_curso", 94000)
+        Dim textos = Pulsar(Control_(Of Button)(Panel(f, "tlp_botonera_desglose_conf_generica"), "bt_mas"))
+        Assert.Contains(textos, Function(t) t.Contains("Se han añadido 1 cursos"))
+        Assert.Equal({94001}, Consulta("SELECT id_formacion_configuracion_generica FROM cptcn_formacion_configuracion_generica_cursos WHERE f_eliminar IS NULL AND id_curso = 94000 AND id_formacion_configuracion_generica IN (1, 94001)").Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))))
+        Consulta(limpiar)
         CerrarVentanas()
     End Sub
 End Class
