@@ -377,9 +377,9 @@ WHERE id_dato_solicitud_altabaja = " & id_dato_solicitud_altabaja)
         If (Not cadenaDeCaracteresValidos.Contains(caracter_pulsado)) Or e.KeyChar = Convert.ToChar(Keys.Clear) Then
             e.Handled = True
         End If
-        ' The "." key itself was suppressed above. This branch only rewrites the text already
-        ' typed, and CDec parses it with the current culture.
-        If caracter_pulsado = "." Then
+        ' The "." key itself was suppressed above. With text in the box, this branch only
+        ' rewrites the text already typed, and CDec parses it with the current culture.
+        If caracter_pulsado = "." And tb.TextLength > 0 Then
 
             Dim numero As String = tb.Text.ToString
             numero = numero.Replace(".", ",")

@@ -50,7 +50,11 @@ Partial Public Class Alta
         ' shows as a date only.
         dtp_f_alta.Format = DateTimePickerFormat.Short
         dtp_f_alta.CustomFormat = False
-        dtp_f_alta.Value = f_alta_baja
+        If f_alta_baja = "" Then
+            dtp_f_alta.ResetText()
+        Else
+            dtp_f_alta.Value = f_alta_baja
+        End If
         tb_puestos.ResetText()
         tb_puestos.Text = puestos
         tb_gc.Text = GC

@@ -40,7 +40,11 @@ Partial Public Class Baja
         ' The date picker is set back to the short format before the new date is shown.
         dtp_f_baja.Format = DateTimePickerFormat.Short
         dtp_f_baja.CustomFormat = False
-        dtp_f_baja.Value = f_baja
+        If f_baja = "" Then
+            dtp_f_baja.ResetText()
+        Else
+            dtp_f_baja.Value = f_baja
+        End If
         tb_categoria.Text = categoria_
         tb_tc.Text = tipo_contrato
         tb_f_fin_contrato.Text = f_fin_contrato

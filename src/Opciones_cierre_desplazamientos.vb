@@ -364,11 +364,11 @@ Public Class Opciones_cierre_desplazamientos
                     txt = ctrl
 
                     If txt.Name = "txt_sal_local" Then
-                        ' Both wage boxes must hold numbers in the current culture's format before
-                        ' they are converted to Double.
-                        sal_local = txt.Text
+                        ' Both wage boxes are read in the current culture's format; an empty or
+                        ' non-numeric box gives 0.
+                        Double.TryParse(txt.Text, sal_local)
                     ElseIf txt.Name = "txt_sal_desplazado" Then
-                        sal_desplazado = txt.Text
+                        Double.TryParse(txt.Text, sal_desplazado)
                     End If
 
                 Next

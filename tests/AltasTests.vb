@@ -558,6 +558,22 @@ Public Class AltasTests
             Assert.Equal("", hoja.Cell("D7").GetString() & hoja.Cell("G7").GetString())
             Assert.Equal(Today.AddDays(3), hoja.Cell("G8").GetDateTime())
         End Using
+        ' Doble clic en la línea sin fecha de alta: se abre sin fallar
+        Reabrir(alta, id)
+        Dim f = alta.dtg_empleados.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("cod_empleado").Value) <> "096001")
+        DobleClic(alta.dtg_empleados, f.Index)
+        Assert.Equal(CStr(f.Cells("cod_empleado").Value), alta.tb_codigo_empleado.Text)
+        Cerrar()
+    End Sub
+
+    <Fact>
+    Public Sub Pulsar_el_punto_con_el_porcentaje_de_jornada_vacio_no_falla()
+        Cerrar()
+        Dim alta = AbrirAltas()
+        alta.tb_porcentaje_jornada.Text = ""
+        Dim m = GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        m.Invoke(alta.tb_porcentaje_jornada, {New KeyPressEventArgs("."c)})
+        Assert.Equal("", alta.tb_porcentaje_jornada.Text)
         Cerrar()
     End Sub
 

@@ -294,6 +294,10 @@ Public Class BajasTests
             Assert.Equal("", hoja.Cell(7, 8).GetString())
             Assert.Equal(Today.AddDays(10), hoja.Cell(8, 8).GetDateTime())
         End Using
+        ' Doble clic en la línea sin fecha de baja: se abre sin fallar
+        Reabrir(b, id)
+        Dim fila = b.dtg_empleados.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("cod_empleado").Value) = 97002)
+        DobleClic(b.dtg_empleados, fila.Index)
         CerrarVentanas()
     End Sub
 

@@ -148,6 +148,15 @@ Public Class CierreMensualTests
         Dim r = Reserva(b)
         Assert.Equal(1D, CDec(r("compensacion_por_desplazamiento")))
         Assert.Equal(0D, CDec(r("importe_compensacion")))
+
+        'Salarios con la caja del desplazado vacía: se guarda el local y el otro queda en 0
+        Seleccionar(cierre, a)
+        op = Opciones(cierre, "2")
+        ControlesDe(Of TextBox)(op).Single(Function(c) c.Name = "txt_sal_local").Text = "1500"
+        textos = Contestando(Sub() ControlesDe(Of Button)(op).Single.PerformClick())
+        Assert.Contains(textos, Function(t) t.Contains("Se han modificado los datos indicados"))
+        Assert.Equal(1500D, CDec(Reserva(a)("salario_local")))
+        Assert.Equal(0D, CDec(Reserva(a)("salario_desplazado")))
         CerrarVentanas()
     End Sub
 
