@@ -200,9 +200,9 @@ Public Class Clase_VisorPDF
             campo_tipo_fichero = ", id_tipo_fichero"
             valor_campo_tipo_documento = ", " & id_tipo_fichero
         End If
-        Dim extension As String = ruta.Split(".")(ruta.Split(".").Count - 1)
+        Dim extension As String = System.IO.Path.GetExtension(ruta).TrimStart("."c)
         'obtenemos el nombre del archivo sin extension
-        Dim nombre_sin_extension As String = ruta.Split("\")(ruta.Split("\").Count - 1).Split(".")(0)
+        Dim nombre_sin_extension As String = System.IO.Path.GetFileNameWithoutExtension(ruta.Split("\")(ruta.Split("\").Count - 1))
         'obtenemos la ruta sin nombre
         ruta = ruta.Substring(0, ruta.Length - nombre_sin_extension.Length)
         ' Text values go through escapar_sql. tam_bytes and the type id are numbers and are not
@@ -229,7 +229,7 @@ Public Class Clase_VisorPDF
         End If
         Dim fs As System.IO.FileStream
         ' ruta_origen is the folder of the file; Path.Combine adds the separator of the system.
-        Dim nombre As String = System.IO.Path.Combine(ruta_origen, nombre_sin_extension & "." & extension)
+        Dim nombre As String = System.IO.Path.Combine(ruta_origen, (nombre_sin_extension & "." & extension).TrimEnd("."c))
         sftpClient.ChangeDirectory(ruta_destino)
         fs = New System.IO.FileStream(nombre, IO.FileMode.Open)
         sftpClient.BufferSize = 4 * 1024

@@ -477,8 +477,8 @@ WHERE s.f_eliminar IS NULL " & sentencia_solicitud & sentencia, "color")
                 If (id_upload_documento_uploads <> -1) Then
                     'Subir el archivo con el sftp
                     '- Subir el fichero y confirmar que se ha subido llamando a una función en Clase_VisorPDF
-                    ext = nombre_fichero.Split(".")(1)
-                    nombre_fichero = nombre_fichero.Split(".")(0)
+                    ext = System.IO.Path.GetExtension(nombre_fichero).TrimStart("."c)
+                    nombre_fichero = System.IO.Path.GetFileNameWithoutExtension(nombre_fichero)
 
                     ruta = consultas.consulta_string("SELECT r.ruta FROM tipos_ficheros as t LEFT JOIN rutas as r on r.id_ruta=t.id_ruta WHERE t.id_tipo_fichero = " & id_tipo_fichero, "ruta")
 

@@ -92,7 +92,7 @@ Partial Public Class Nuevo_Alojamiento
             MsgBox("Datos incompletos")
             Exit Sub
 
-        ElseIf dtp_checkin.Text = "" Or dtp_checkout.Text = "" Or cb_asunto.Text = "" Then
+        ElseIf dtp_checkin.Text.Trim = "" Or dtp_checkout.Text.Trim = "" Or cb_asunto.Text = "" Then
 
             MsgBox("No ha introducido asunto o fechas de checkin-checkout. Proceso cancelado")
             Exit Sub

@@ -116,7 +116,7 @@ Partial Public Class Nuevo_Alojamiento
                 MsgBox("fechas no validas, revisar ida/vuelta. Proceso cancelado")
                 Exit Sub
             End If
-        ElseIf dtp_ida.Text = "" Then
+        ElseIf dtp_ida.Text.Trim = "" Then
             MsgBox("Revisa la fecha de ida. Proceso cancelado")
             Exit Sub
         End If
@@ -199,7 +199,7 @@ Partial Public Class Nuevo_Alojamiento
 
 
                 ' A blank custom format hides the dates on screen only. Value keeps the last date,
-                ' and the next build reads that date again.
+                ' but the text is a space, so a one-way trip asks for the date again.
                 dtp_ida.Format = DateTimePickerFormat.Custom
                 dtp_ida.CustomFormat = " "
                 dtp_vuelta.Format = DateTimePickerFormat.Custom

@@ -350,6 +350,7 @@ Partial Public Class empleados_para_proceso
                         Dim resultado_estructura As String = CStr(consultas.update_insert_select_tabla(dt_estructura, "cptcn_nodo_estructura", "id_estructura", CInt(id_estructura_empleado)))
 
                         Dim id_listado As String = consultas.consulta_string("SELECT id_listado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_estructura = " & id_estructura_empleado, "id_listado")
+                        If id_listado = "" Then Continue For
                         Dim confirmado As String = consultas.consulta_string("SELECT confirmado FROM cptcn_listados WHERE f_eliminar IS NULL AND id_listado = " & id_listado, "confirmado")
                         ' Only the exact value "Confirmado" is carried over. Any other value,
                         ' including an empty result, is stored as "".

@@ -70,6 +70,10 @@ Public Class AlojamientosTests
         Pulsar(f.gb_hotel, "bt_seleccionar_hotel")
         Dim cb_tipo = Buscar(Of ComboBox)(f.gb_regimen_alojamiento, "cb_tipo_habitacion")
         cb_tipo.SelectedIndex = cb_tipo.FindStringExact(tipo)
+        'Un clic en cada fecha, como el usuario, la enseña otra vez tras un guardado
+        For Each nombre In {"dtp_chekin", "dtp_chekout"}
+            Evento(Buscar(Of DateTimePicker)(f.gb_regimen_alojamiento, nombre), "OnMouseDown", ProcesosTests.Clic())
+        Next
         Buscar(Of DateTimePicker)(f.gb_regimen_alojamiento, "dtp_chekin").Value = checkin
         Buscar(Of DateTimePicker)(f.gb_regimen_alojamiento, "dtp_chekout").Value = checkout
         Buscar(Of TextBox)(f.gb_observaciones, "tb_observaciones_internas").Text = observaciones
@@ -151,9 +155,12 @@ Public Class AlojamientosTests
         Pulsar(f.gb_empleado, "bt_seleccionar_empleado")
         PrepararReserva(f, "PRUEBAS ALOJ", "DUI", #7/1/2031#, #7/10/2031#, MARCA & " primera")
         Responder(Sub() Pulsar(f.gb_regimen_alojamiento, "bt_generar_alojamiento"))
+        'Tras guardar, las fechas quedan en blanco: otra vez sin elegirlas no se guarda
+        Dim textos = Responder(Sub() Pulsar(f.gb_regimen_alojamiento, "bt_generar_alojamiento"))
+        Assert.Contains(textos, Function(t) t.Contains("No ha introducido asunto o fechas"))
         'Se solapa un día: rechazada. Empieza el día de salida: se admite.
         PrepararReserva(f, "PRUEBAS ALOJ", "DUI", #7/9/2031#, #7/12/2031#, MARCA & " solapada")
-        Dim textos = Responder(Sub() Pulsar(f.gb_regimen_alojamiento, "bt_generar_alojamiento"))
+        textos = Responder(Sub() Pulsar(f.gb_regimen_alojamiento, "bt_generar_alojamiento"))
         Assert.Contains(textos, Function(t) t.Contains("tienen una reserva activa"))
         Assert.Equal(0, Reservas("cod_empleado = 1002 AND checkin = '2031-07-09'").Rows.Count)
         PrepararReserva(f, "PRUEBAS ALOJ", "DUI", #7/10/2031#, #7/12/2031#, MARCA & " contigua")
@@ -450,6 +457,10 @@ Public Class AlojamientosTests
         Assert.True(IsDBNull(fila_v("texto_viaje")))
         Dim id_viaje = CInt(fila_v("id_viaje_reserva"))
         Assert.Equal(CStr(id_viaje), Buscar(Of TextBox)(f.gb_datos_transporte, "tb_num_viaje").Text)
+        'La fecha de ida queda en blanco: solo de ida y sin elegirla no se guarda
+        Buscar(Of CheckBox)(f.gb_datos_transporte, "ck_ida_vuelta").Checked = False
+        textos = Responder(Sub() Pulsar(f.gb_datos_transporte, "bt_generar_viaje"))
+        Assert.Contains("Revisa la fecha de ida. Proceso cancelado", textos)
 
         'Mostrar el viaje en otra ventana por su número
         CerrarVentanas()

@@ -102,7 +102,7 @@ Public Class DocumentosTests
         CerrarVentanas()
         SolicitudSinDocumentos()
         Dim marca As String = ""
-        Dim ruta = NuevoPdf("dni escaneado.pdf", marca)
+        Dim ruta = NuevoPdf("dni escaneado v1.2.pdf", marca)
         Dim clase_pdf As New Clase_VisorPDF(1, "1", 1)
         Assert.False(clase_pdf.existe_upload(ruta))
 
@@ -118,7 +118,7 @@ Public Class DocumentosTests
         Dim fila = Consulta("SELECT id_upload, nombre_fichero, extension, tam_bytes, hash, id_tipo_fichero FROM uploads WHERE hash = '" & clase_pdf.CreateMD5Sum(ruta) & "'")
         Assert.Equal(1, fila.Rows.Count)
         Dim id_upload = CInt(fila.Rows(0)("id_upload"))
-        Assert.Equal("dni escaneado", fila.Rows(0)("nombre_fichero"))
+        Assert.Equal("dni escaneado v1.2", fila.Rows(0)("nombre_fichero"))
         Assert.Equal("pdf", fila.Rows(0)("extension"))
         Assert.Equal(New FileInfo(ruta).Length, CLng(fila.Rows(0)("tam_bytes")))
         Assert.Equal(TIPO_DNI, CInt(fila.Rows(0)("id_tipo_fichero")))
@@ -147,6 +147,12 @@ Public Class DocumentosTests
         For Each pid In visores
             Process.GetProcessById(pid).Kill()
         Next
+
+        ' Un fichero sin punto en el nombre también se sube, con la extensión vacía
+        Dim sin_punto = NuevoPdf("dni escaneado", marca)
+        textos = EligiendoFichero(Sub() subido = enviar.subir_documento(frm, Opcion(menu, "Subir Documento")), sin_punto)
+        Assert.True(subido, String.Join(" | ", textos))
+        Assert.Equal("", CStr(Escalar("SELECT extension FROM uploads WHERE nombre_fichero = 'dni escaneado' AND hash = '" & clase_pdf.CreateMD5Sum(sin_punto) & "'")))
         CerrarVentanas()
     End Sub
 

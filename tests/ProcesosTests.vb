@@ -595,19 +595,23 @@ Public Class ProcesosTests
         GetType(Control).GetMethod("OnMouseClick", flags).Invoke(bt, {Clic()})
     End Sub
 
-    <Fact>
-    Public Sub Mover_empleado_lleva_los_marcados_al_turno_elegido()
-        Dim p = EstructuraConDosCandidatos()
+    'Marca los candidatos, pone en verde el subcapítulo y el turno NOCHE y pulsa Mover Empleado; devuelve el subcapítulo
+    Private Function MoverCandidatosANoche(p As SeleccionPersonal) As Integer
         For Each n In Nodos(Arbol(p))
             n.Checked = CStr(n.Tag) = "1000"
         Next
-
-        'Subcapítulo y turno NOCHE en verde, y Mover Empleado
         Dim candidatos = ControlesDe(Of empleados_para_proceso)(Panel(p).Panel2).Single
         Dim subcapitulo = CInt(Escalar($"SELECT MAX(id_subcapitulo) FROM cptcn_subcapitulos WHERE id_proceso_seleccion = {ESTRUCTURA}"))
         ElegirVerde(candidatos.bt_subcapitulo_observ, subcapitulo)
         ElegirVerde(candidatos.bt_turno_observ, 3)
         Contestando(Sub() candidatos.bt_mover_empleado.PerformClick())
+        Return subcapitulo
+    End Function
+
+    <Fact>
+    Public Sub Mover_empleado_lleva_los_marcados_al_turno_elegido()
+        Dim p = EstructuraConDosCandidatos()
+        Dim subcapitulo = MoverCandidatosANoche(p)
         For Each cod In {92001, 92002}
             Dim l = FilaListado(ESTRUCTURA, cod)
             Assert.Equal(3, CInt(l("id_turno")))
@@ -615,6 +619,15 @@ Public Class ProcesosTests
         Next
         Assert.Equal({"PROCESOS PRUEBA, ALBERTO", "PROCESOS PRUEBA, BEATRIZ"}, Nodo(p, "NOCHE").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text.Substring(0, 24)).OrderBy(Function(t) t).ToArray)
         Assert.Empty(Nodo(p, "TUBERO").Nodes)
+        CerrarVentanas()
+    End Sub
+
+    <Fact>
+    Public Sub Mover_empleado_sin_listado_vigente_mueve_los_demas_sin_fallar()
+        Dim p = EstructuraConDosCandidatos()
+        Ejecutar($"UPDATE cptcn_listados SET f_eliminar = Now() WHERE id_proceso_seleccion = {ESTRUCTURA} AND cod_empleado = 92001")
+        MoverCandidatosANoche(p)
+        Assert.Equal(3, CInt(FilaListado(ESTRUCTURA, 92002)("id_turno")))
         CerrarVentanas()
     End Sub
 
